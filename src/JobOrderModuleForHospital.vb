@@ -968,7 +968,7 @@ Module JobOrderModuleForHospital
                     hospitalMealOrder.TotalCalorie = -1
                 End If
                 ' Mark the meal row itself so the Other loop below does not list it again.
-                dtResult(i)("AlreadyProcess") = 1
+                dtResult.Rows(i)("AlreadyProcess") = 1
 
                 hospitalOrderData.MealList.Add(hospitalMealOrder)
             End If
