@@ -1,20 +1,20 @@
 Public Class PrintJobOrderDetail_Data
 
     Public Enum ItemPrintStatus
-        Removed = 0
+        Removed = 3
     End Enum
 End Class
 
 
 
 Public Enum EnumDisplayReceiptVATableType
-    DisplayReceiptVATableTotalOnly = 0
+    DisplayReceiptVATableTotalOnly = 1
 End Enum
 
 Public Enum EnumFrontEndBackEndFunctionID
-    FunctionID_CancelOrder = 0
-    FunctionID_MoveOrder = 1
-    FunctionID_MoveOrderTable = 2
+    FunctionID_CancelOrder = 11
+    FunctionID_MoveOrder = 10
+    FunctionID_MoveOrderTable = 13
 End Enum
 
 Public Enum EnumOrderColumnDetailType
@@ -88,8 +88,8 @@ Public Enum JobOrderToDB_Feature
 End Enum
 
 Public Enum OrderFunction
-    CheckerPrint = 0
-    CustomerSummaryPrice = 1
+    CheckerPrint = 1
+    CustomerSummaryPrice = 2
 End Enum
 
 Public Enum POSPrintJobOrderClasses
@@ -121,7 +121,7 @@ Public Enum PrintComponent_Property_Enum
 End Enum
 
 Public Enum PrintJobOrderDepositDetailTypeEnum
-    LongDate = 0
+    LongDate = 1
 End Enum
 
 Public Enum PrintJobOrderSpaceBetweenOrderEnum

@@ -115,7 +115,7 @@ Namespace FrontUtil
 
 
         Public Enum AddAmountOrderType
-            AddNewRecord = 0
+            AddNewRecord = 1
         End Enum
 
         Public Class DepositSaleMode_ConfigSettingData
@@ -124,7 +124,7 @@ Namespace FrontUtil
         End Class
 
         Public Enum ProgramFor
-            PrintManager = 0
+            PrintManager = 2
         End Enum
     End Class
 

@@ -3,34 +3,59 @@
 
 Namespace POSTypeClass
 
+    ''' <summary>
+    ''' A printer redirect: the orders of one printer (or of the KDS) go to another printer.
+    ''' </summary>
     Public Class Data_RedirectPrinterTo
+        Public ProductLevelID As Integer
+        Public IsForKDS As Integer
+        Public FromPrinterID As Integer
+        Public ToPrinterID As Integer
+        Public ToPrinterName As String
+        Public UpdateDate As Date
+        Public StaffID As Integer
+        Public StaffCode As String
+        Public StaffFirstName As String
+        Public StaffLastName As String
+
         Public Shared Function NewRedirectPrinter(productLevelID As Integer, isForKDS As Integer, fromPrinterID As Integer, toPrinterID As Integer, toPrinterName As String, updateDate As Date, staffID As Integer, staffCode As String, staffFirstName As String, staffLastName As String) As Data_RedirectPrinterTo
-            Throw New NotImplementedException("P-KDS")
+            Dim redirect As New Data_RedirectPrinterTo
+            redirect.ProductLevelID = productLevelID
+            redirect.IsForKDS = isForKDS
+            redirect.FromPrinterID = fromPrinterID
+            redirect.ToPrinterID = toPrinterID
+            redirect.ToPrinterName = toPrinterName
+            redirect.UpdateDate = updateDate
+            redirect.StaffID = staffID
+            redirect.StaffCode = staffCode
+            redirect.StaffFirstName = staffFirstName
+            redirect.StaffLastName = staffLastName
+            Return redirect
         End Function
     End Class
 
     Public Enum KDSType
-        ForDelivery = 0
+        ForDelivery = 2
     End Enum
 
     Public Enum MainSystemForCompany
-        MainForCoffeeShop = 0
-        RestaurantOnly = 1
-        RestaurantType = 2
-        Company_Elvatia = 3
-        CalvoTor = 4
-        CZ = 5
-        BriviDex = 6
-        MELBEVEX = 7
+        MainForCoffeeShop = 1
+        RestaurantOnly = 0
+        RestaurantType = 0
+        Company_Elvatia = 2
+        CalvoTor = 3
+        CZ = 4
+        BriviDex = 5
+        MELBEVEX = 6
     End Enum
 
     Public Enum OrderStatus
-        Cancel = 0
-        OrderReturn = 1
+        Cancel = 3
+        OrderReturn = 4
     End Enum
 
     Public Enum OutOfStockProduct
-        Check = 0
+        Check = 1
     End Enum
 
     Public Enum POSOrderStatus
@@ -39,44 +64,74 @@ Namespace POSTypeClass
     End Enum
 
     Public Enum POSTransactionType
-        MoveAllTableWithPrice = 0
-        MovePartialTableWithPrice = 1
-        MoveAllTableNoPrice = 2
-        MovePartialTableNoPrice = 3
+        MoveAllTableWithPrice = 1
+        MovePartialTableWithPrice = 2
+        MoveAllTableNoPrice = 3
+        MovePartialTableNoPrice = 4
     End Enum
 
+    ''' <summary>
+    ''' One line of a slip handed to a client that prints it itself: its kind (PrintLineType),
+    ''' its texts, font and colour.
+    ''' </summary>
     Public Class PrintDataListToPrinter_Data
+        Public Const LINETYPE_LEFT As Integer = 1
+        Public Const LINETYPE_CENTER As Integer = 2
+        Public Const LINETYPE_ACROSSPAGE As Integer = 3
+        Public Const LINETYPE_2COLUMN As Integer = 4
+        Public Const LINETYPE_3COLUMN As Integer = 5
+        Public Const LINETYPE_DOTLINE As Integer = 6
+        Public Const LINETYPE_BLANKLINE As Integer = 7
+        Public Const LINETYPE_BARCODE As Integer = 8
+
         Public PrintLineType As Integer
+        Public LeftText As String = ""
+        Public CenterText As String = ""
+        Public RightText As String = ""
+        Public PrintFont As Font
+        Public IsRedColor As Boolean
+
+        Private Shared Function NewLine(lineType As Integer, leftText As String, centerText As String, rightText As String, font As Font, isRedColor As Boolean) As PrintDataListToPrinter_Data
+            Dim line As New PrintDataListToPrinter_Data
+            line.PrintLineType = lineType
+            line.LeftText = leftText
+            line.CenterText = centerText
+            line.RightText = rightText
+            line.PrintFont = font
+            line.IsRedColor = isRedColor
+            Return line
+        End Function
+
         Public Shared Function NewPrintReceiptDataForPrintLeft(text As String, font As Font, isRedColor As Boolean) As PrintDataListToPrinter_Data
-            Throw New NotImplementedException("P-DBMODE")
+            Return NewLine(LINETYPE_LEFT, text, "", "", font, isRedColor)
         End Function
 
         Public Shared Function NewPrintReceiptDataForPrintCenter(text As String, font As Font, isRedColor As Boolean) As PrintDataListToPrinter_Data
-            Throw New NotImplementedException("P-DBMODE")
+            Return NewLine(LINETYPE_CENTER, "", text, "", font, isRedColor)
         End Function
 
         Public Shared Function NewPrintReceiptDataForPrintAcrossPage(text As String, font As Font) As PrintDataListToPrinter_Data
-            Throw New NotImplementedException("P-DBMODE")
+            Return NewLine(LINETYPE_ACROSSPAGE, text, "", "", font, False)
         End Function
 
         Public Shared Function NewPrintReceiptDataFor2Column(leftText As String, rightText As String, font As Font) As PrintDataListToPrinter_Data
-            Throw New NotImplementedException("P-DBMODE")
+            Return NewLine(LINETYPE_2COLUMN, leftText, "", rightText, font, False)
         End Function
 
         Public Shared Function NewPrintReceiptDataFor3Column(leftText As String, centerText As String, rightText As String, font As Font) As PrintDataListToPrinter_Data
-            Throw New NotImplementedException("P-DBMODE")
+            Return NewLine(LINETYPE_3COLUMN, leftText, centerText, rightText, font, False)
         End Function
 
         Public Shared Function NewPrintReceiptDataForDotLine(font As Font) As PrintDataListToPrinter_Data
-            Throw New NotImplementedException("P-DBMODE")
+            Return NewLine(LINETYPE_DOTLINE, "", "", "", font, False)
         End Function
 
         Public Shared Function NewPrintReceiptDataForBlankLine(font As Font) As PrintDataListToPrinter_Data
-            Throw New NotImplementedException("P-DBMODE")
+            Return NewLine(LINETYPE_BLANKLINE, "", "", "", font, False)
         End Function
 
         Public Shared Function NewPrintReceiptDataForPrintBarCode(barcodeText As String, font As Font) As PrintDataListToPrinter_Data
-            Throw New NotImplementedException("P-DBMODE")
+            Return NewLine(LINETYPE_BARCODE, barcodeText, "", "", font, False)
         End Function
     End Class
 
@@ -87,28 +142,28 @@ Namespace POSTypeClass
     End Enum
 
     Public Enum RoundTo
-        TW_0_01 = 0
+        TW_0_01 = 1
     End Enum
 
     Public Enum SaleMode
-        WaitFood = 0
-        DepositSaleMode = 1
+        WaitFood = 2
+        DepositSaleMode = 8
     End Enum
 
     Public Enum ShopType
-        Restaurant = 0
-        FastFood = 1
+        Restaurant = 1
+        FastFood = 2
         FastFoodType = 2
-        CounterType = 3
-        MainCounter = 4
-        Traditional = 5
-        BowlingAndBilliard = 6
-        Bowling = 7
-        BarShop = 8
-        KTV = 9
-        Table = 10
-        TakeAway = 11
-        Retail = 12
+        CounterType = 2
+        MainCounter = 1
+        Traditional = 4
+        BowlingAndBilliard = 5
+        Bowling = 5
+        BarShop = 6
+        KTV = 7
+        Table = 1
+        TakeAway = 2
+        Retail = 3
     End Enum
 
 End Namespace

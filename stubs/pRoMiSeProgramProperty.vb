@@ -4,43 +4,66 @@
 Namespace pRoMiSeProgramProperty
 
     Public Enum BackendProgramProperty
-        IsUseTELROMEXQueueForKDSAndFront = 0
+        IsUseTELROMEXQueueForKDSAndFront = 146
     End Enum
 
     Public Class ProgramPropertyFunction
+        ''' <summary>
+        ''' The program property list is a DataTable of rows (PropertyID, PropertyValue,
+        ''' PropertyTextValue), as clsUtilData loads it from the database.
+        ''' </summary>
+        Private Shared Function FindProperty(propertyList As Object, propertyID As Integer) As DataRow
+            Dim dtProperty As DataTable = TryCast(propertyList, DataTable)
+            If dtProperty Is Nothing Then Return Nothing
+            Dim foundRows() As DataRow = dtProperty.Select("PropertyID = " & propertyID)
+            If foundRows.Length = 0 Then Return Nothing
+            Return foundRows(0)
+        End Function
+
         Public Shared Function GetProgramPropertyValue(propertyList As Object, propertyID As Integer, defaultValue As Integer) As Integer
-            Throw New NotImplementedException("P-CORE")
+            Dim propertyRow As DataRow = FindProperty(propertyList, propertyID)
+            If propertyRow Is Nothing OrElse IsDBNull(propertyRow("PropertyValue")) Then Return defaultValue
+            Return CInt(propertyRow("PropertyValue"))
         End Function
 
         Public Shared Function GetProgramPropertyValue(propertyList As Object, propertyID As Integer) As Integer
-            Throw New NotImplementedException("P-CORE")
+            Return GetProgramPropertyValue(propertyList, propertyID, 0)
         End Function
 
         Public Shared Function GetProgramPropertyTextValue(propertyList As Object, propertyID As Integer, defaultValue As String) As String
-            Throw New NotImplementedException("P-CORE")
+            Dim propertyRow As DataRow = FindProperty(propertyList, propertyID)
+            If propertyRow Is Nothing OrElse IsDBNull(propertyRow("PropertyTextValue")) Then Return defaultValue
+            Return CStr(propertyRow("PropertyTextValue"))
         End Function
 
+        ''' <summary>
+        ''' Element index of a split settings string as a number: the default when the element
+        ''' is missing, empty or not a number.
+        ''' </summary>
         Public Shared Function GetPropertyValueFromArray(propertyValues As String(), index As Integer, defaultValue As Integer) As Integer
-            Throw New NotImplementedException("P-CORE")
+            Dim value As Integer
+            If Integer.TryParse(GetPropertyTextValueFromArray(propertyValues, index, ""), value) Then Return value
+            Return defaultValue
         End Function
 
         Public Shared Function GetPropertyTextValueFromArray(propertyValues As String(), index As Integer, defaultValue As String) As String
-            Throw New NotImplementedException("P-CORE")
+            If propertyValues Is Nothing OrElse index < 0 OrElse index >= propertyValues.Length Then Return defaultValue
+            If propertyValues(index) Is Nothing OrElse propertyValues(index).Trim() = "" Then Return defaultValue
+            Return propertyValues(index).Trim()
         End Function
 
-
         Public Enum ProgramProperty
-            StartGroupNoForDeliveryGroupMealWhenPrint = 0
-            PrintInquiryOrder = 1
-            PrintProductPriceForCustomer = 2
-            SetPaperPrintNoForOrderForPrintWhenSubmitOrder = 3
-            PrintBillReceiptReferenceNo = 4
+            StartGroupNoForDeliveryGroupMealWhenPrint = 141
+            PrintInquiryOrder = 142
+            PrintProductPriceForCustomer = 143
+            SetPaperPrintNoForOrderForPrintWhenSubmitOrder = 144
+            PrintBillReceiptReferenceNo = 145
         End Enum
     End Class
 
     Public Enum ProgramPropertyMenber
-        BarCodeOrderPrinting = 0
-        ShowPriceInJobOrder = 1
+        BarCodeOrderPrinting = 31
+        ShowPriceInJobOrder = 25
     End Enum
 
 End Namespace

@@ -5,40 +5,71 @@ Imports POSTypeClass
 Namespace pRoMiSeUtil
 
     Public Class pRoMiSeUtil
+        Private Const MILLIMETER_PER_INCH As Single = 25.4!
+
         Public Shared Function FormatDateTimeForMySQL(dateTimeValue As Date) As String
-            Throw New NotImplementedException("P-CORE")
+            Return dateTimeValue.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture)
         End Function
 
         Public Shared Function FormatDateForMySQL(dateValue As Date) As String
-            Throw New NotImplementedException("P-CORE")
+            Return dateValue.ToString("yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture)
         End Function
 
         Public Shared Function FormatDateTimeForDisplay(dateTimeValue As Date, formatString As String, cultureName As String) As String
-            Throw New NotImplementedException("P-SUBMIT")
+            Return dateTimeValue.ToString(formatString, Globalization.CultureInfo.GetCultureInfo(cultureName))
         End Function
 
+        ''' <summary>
+        ''' Puts each row's prefix (for example the sale mode's "TA ") before its name.
+        ''' </summary>
         Public Shared Sub SetProductNameBySaleMode(dtData As DataTable, nameColumn As String, prefixColumn As String)
-            Throw New NotImplementedException("P-SUBMIT")
+            For Each dataRow As DataRow In dtData.Rows
+                If dataRow.RowState = DataRowState.Deleted OrElse IsDBNull(dataRow(prefixColumn)) Then Continue For
+                If CStr(dataRow(prefixColumn)) = "" Then Continue For
+                dataRow(nameColumn) = CStr(dataRow(prefixColumn)) & CStr(If(IsDBNull(dataRow(nameColumn)), "", dataRow(nameColumn)))
+            Next
         End Sub
 
         Public Shared Function ConvertImageWidthFromPixelToMillimeter(image As Image) As Single
-            Throw New NotImplementedException("P-CORE")
+            Return image.Width / image.HorizontalResolution * MILLIMETER_PER_INCH
         End Function
 
         Public Shared Function ConvertWidthMilimeterToPixelForNewImage(image As Image, widthInMillimeter As Single) As Integer
-            Throw New NotImplementedException("P-CORE")
+            Return CInt(Math.Floor(widthInMillimeter / MILLIMETER_PER_INCH * image.HorizontalResolution))
         End Function
 
+        ''' <summary>
+        ''' Doubles quotes and backslashes so the text can stand inside '...' in SQL or a
+        ''' DataTable filter.
+        ''' </summary>
         Public Shared Function ReplaceSuitableStringForSQL(text As String) As String
-            Throw New NotImplementedException("P-SUBMIT")
+            If text Is Nothing Then Return ""
+            Return text.Replace("\", "\\").Replace("'", "''")
         End Function
 
         Public Shared Sub CalculateAgeFromBirthDay(atDate As Date, birthDay As Date, ByRef years As Integer, ByRef months As Integer, ByRef days As Integer)
-            Throw New NotImplementedException("P-FORMS")
+            Dim totalMonths As Integer = (atDate.Year - birthDay.Year) * 12 + atDate.Month - birthDay.Month
+            If atDate.Day < birthDay.Day Then totalMonths -= 1
+            If totalMonths < 0 Then totalMonths = 0
+            years = totalMonths \ 12
+            months = totalMonths Mod 12
+            days = (atDate.Date - birthDay.Date.AddMonths(totalMonths)).Days
         End Sub
 
+        ''' <summary>
+        ''' Rounds a price to noDigit decimals: roundType 1 rounds up, 2 rounds down, any other
+        ''' value rounds half away from zero. roundTo names the smallest coin (TW_0_01: 0.01).
+        ''' </summary>
         Public Shared Function RoundingPrice(price As Decimal, roundType As Integer, roundTo As RoundTo, noDigit As Integer) As Decimal
-            Throw New NotImplementedException("P-SUBMIT")
+            Dim factor As Decimal = CDec(Math.Pow(10, noDigit))
+            Select Case roundType
+                Case 1
+                    Return Math.Ceiling(price * factor) / factor
+                Case 2
+                    Return Math.Floor(price * factor) / factor
+                Case Else
+                    Return Math.Round(price, noDigit, MidpointRounding.AwayFromZero)
+            End Select
         End Function
     End Class
 
