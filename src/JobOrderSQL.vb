@@ -1,4 +1,5 @@
 Imports MySql.Data.MySqlClient
+Imports POSDBSQLFront
 Imports POSMySQL.POSControl
 
 ''' <summary>
@@ -6,359 +7,364 @@ Imports POSMySQL.POSControl
 ''' saved print jobs, KDS processes, printer redirects, the order book and staff logins.
 ''' </summary>
 Public Module JobOrderSQL
-    Public Sub CheckAndAddUseFontTypeForPrintJobOrderLineDetail(dbUtil As CDBUtil, conn As MySqlConnection)
-        Throw New NotImplementedException("P-CORE")
+    Public Sub CheckAndAddUseFontTypeForPrintJobOrderLineDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection)
+        ' Databases made before fonts could be chosen per line lack the UseFontType column.
+        If POSUtilSQL.IsTableExist(dbUtil, conn, "PrintJobOrderLineDetail") = False Then Exit Sub
+        If POSUtilSQL.GetTableInfo(dbUtil, conn, "PrintJobOrderLineDetail").Select("Field = 'UseFontType'").Length > 0 Then Exit Sub
+        dbUtil.Execute("ALTER TABLE PrintJobOrderLineDetail ADD UseFontType INT NOT NULL DEFAULT 0", conn)
     End Sub
 
-    Public Function GetPrintJobOrderFieldData(dbUtil As CDBUtil, conn As MySqlConnection) As DataTable
-        Throw New NotImplementedException("P-CORE")
+    Public Function GetPrintJobOrderFieldData(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection) As DataTable
+        Return POSUtilSQL.GetTableInfo(dbUtil, conn, "PrintJobOrderDetail")
     End Function
 
-    Public Function GetDeliveryConfigSettingForPrint(dbUtil As CDBUtil, conn As MySqlConnection) As DataTable
+    Public Function GetDeliveryConfigSettingForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection) As DataTable
         Throw New NotImplementedException("P-FORMS")
     End Function
 
-    Public Function GetPrinterTemperaryReDirectTo(dbUtil As CDBUtil, conn As MySqlConnection, shopID As Integer, isForKDS As Integer, withStaffDetail As Boolean) As DataTable
+    Public Function GetPrinterTemperaryReDirectTo(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal isForKDS As Integer, ByVal withStaffDetail As Boolean) As DataTable
         Throw New NotImplementedException("P-KDS")
     End Function
 
-    Public Function GetLastTemperaryReDirectToPrinterID(dbUtil As CDBUtil, conn As MySqlConnection, shopID As Integer, isForKDS As Integer) As Integer
+    Public Function GetLastTemperaryReDirectToPrinterID(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal isForKDS As Integer) As Integer
         Throw New NotImplementedException("P-KDS")
     End Function
 
-    Public Sub ResetPrinterTemperaryReDirectTo(dbUtil As CDBUtil, conn As MySqlConnection, shopID As Integer, isForKDS As Integer, productLevelID As Integer)
+    Public Sub ResetPrinterTemperaryReDirectTo(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal isForKDS As Integer, ByVal productLevelID As Integer)
         Throw New NotImplementedException("P-KDS")
     End Sub
 
-    Public Sub SetPrinterTemperaryReDirectTo(dbUtil As CDBUtil, conn As MySqlConnection, shopID As Integer, isForKDS As Integer, productLevelID As Integer, toPrinterID As Integer, staffID As Integer, updateDateTime As String)
+    Public Sub SetPrinterTemperaryReDirectTo(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal isForKDS As Integer, ByVal productLevelID As Integer, ByVal toPrinterID As Integer, ByVal staffID As Integer, ByVal updateDateTime As String)
         Throw New NotImplementedException("P-KDS")
     End Sub
 
-    Public Sub InsertPrinterTemperaryReDirectToHistory(dbUtil As CDBUtil, conn As MySqlConnection, shopID As Integer, isForKDS As Integer, productLevelID As Integer, toPrinterID As Integer, isSetRedirect As Integer, staffID As Integer, historyDateTime As String)
+    Public Sub InsertPrinterTemperaryReDirectToHistory(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal isForKDS As Integer, ByVal productLevelID As Integer, ByVal toPrinterID As Integer, ByVal isSetRedirect As Integer, ByVal staffID As Integer, ByVal historyDateTime As String)
         Throw New NotImplementedException("P-KDS")
     End Sub
 
-    Public Function GetAllKDSOrderProcessForRedirectToPrint(dbUtil As CDBUtil, conn As MySqlConnection, shopID As Integer, saleDate As String) As DataTable
+    Public Function GetAllKDSOrderProcessForRedirectToPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal saleDate As String) As DataTable
         Throw New NotImplementedException("P-KDS")
     End Function
 
-    Public Function GetPrinterDeviceName(dbUtil As CDBUtil, conn As MySqlConnection, printerID As Integer) As String
-        Throw New NotImplementedException("P-CORE")
+    Public Function GetPrinterDeviceName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal printerID As Integer) As String
+        Dim dtPrinter As DataTable = dbUtil.List("SELECT PrinterDeviceName FROM Printers WHERE PrinterID = @p0", conn, printerID)
+        If dtPrinter.Rows.Count = 0 Then Return ""
+        Return CStr(dtPrinter.Rows(0)("PrinterDeviceName"))
     End Function
 
-    Public Function GetComputerPrinterName(dbUtil As CDBUtil, conn As MySqlConnection, computerID As Integer) As String
+    Public Function GetComputerPrinterName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal computerID As Integer) As String
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function GetComputerName(dbUtil As CDBUtil, conn As MySqlConnection, computerID As Integer) As String
+    Public Function GetComputerName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal computerID As Integer) As String
         Throw New NotImplementedException("P-REPRINT")
     End Function
 
-    Public Function GetCheckerPrinterIDForComputer(dbUtil As CDBUtil, conn As MySqlConnection, computerID As Integer) As String
+    Public Function GetCheckerPrinterIDForComputer(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal computerID As Integer) As String
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function IsComputerMobileOriOrder(dbUtil As CDBUtil, conn As MySqlConnection, computerID As Integer) As Boolean
+    Public Function IsComputerMobileOriOrder(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal computerID As Integer) As Boolean
         Throw New NotImplementedException("P-DBMODE")
     End Function
 
-    Public Function GetPrinterList(dbUtil As CDBUtil, conn As MySqlConnection, printerID As Integer) As DataTable
+    Public Function GetPrinterList(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal printerID As Integer) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function GetPrinterDetailFronPrinterName(dbUtil As CDBUtil, conn As MySqlConnection, printerName As String()) As DataTable
+    Public Function GetPrinterDetailFronPrinterName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal printerName As String()) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function GetGroupOfPrinterName(dbUtil As CDBUtil, conn As MySqlConnection, printerNameList As String) As DataTable
+    Public Function GetGroupOfPrinterName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal printerNameList As String) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function ListGroupOfPrinterDeviceName(dbUtil As CDBUtil, conn As MySqlConnection, printerIDList As String, hasPrinterFromPrintByTableZone As Boolean, tableID As Integer) As DataTable
+    Public Function ListGroupOfPrinterDeviceName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal printerIDList As String, ByVal hasPrinterFromPrintByTableZone As Boolean, ByVal tableID As Integer) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function ListPrinterSummaryByComputer(dbUtil As CDBUtil, conn As MySqlConnection, computerID As Integer, summaryType As Integer) As DataTable
+    Public Function ListPrinterSummaryByComputer(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal computerID As Integer, ByVal summaryType As Integer) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function ListRedictPrinterFromTablePrinter(dbUtil As CDBUtil, conn As MySqlConnection) As DataTable
+    Public Function ListRedictPrinterFromTablePrinter(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function GetSeatName(dbUtil As CDBUtil, conn As MySqlConnection, seatID As Integer) As DataTable
+    Public Function GetSeatName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal seatID As Integer) As DataTable
         Throw New NotImplementedException("P-KDS")
     End Function
 
-    Public Function GetStaffDetail(dbUtil As CDBUtil, conn As MySqlConnection, staffIDList As String) As DataTable
+    Public Function GetStaffDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal staffIDList As String) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function IsLoginGrant(dbUtil As CDBUtil, conn As MySqlConnection, staffCode As String, password As String) As DataTable
+    Public Function IsLoginGrant(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal staffCode As String, ByVal password As String) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function IsStaffCanAccessThisShop(dbUtil As CDBUtil, conn As MySqlConnection, staffRoleID As Integer, shopID As Integer) As Boolean
+    Public Function IsStaffCanAccessThisShop(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal staffRoleID As Integer, ByVal shopID As Integer) As Boolean
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Sub UpdateZeroSaleModeInOrderToDineInSaleMode(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer)
+    Public Sub UpdateZeroSaleModeInOrderToDineInSaleMode(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer)
         Throw New NotImplementedException("P-SUBMIT")
     End Sub
 
-    Public Function GetTransactionQueueNo(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, isFromTempTable As Boolean) As String
+    Public Function GetTransactionQueueNo(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFromTempTable As Boolean) As String
         Throw New NotImplementedException("P-REPRINT")
     End Function
 
-    Public Function GetNameAndNumberOfCustomer(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, isFrontTable As Boolean) As DataTable
+    Public Function GetNameAndNumberOfCustomer(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function GetTransactionNameAndMemberCode(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer) As DataTable
+    Public Function GetTransactionNameAndMemberCode(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function GetTableNoForTransaction(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer) As DataTable
+    Public Function GetTableNoForTransaction(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function GetTableZoneAndName(dbUtil As CDBUtil, conn As MySqlConnection, tableID As Integer) As DataTable
+    Public Function GetTableZoneAndName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal tableID As Integer) As DataTable
         Throw New NotImplementedException("P-FORMS")
     End Function
 
-    Public Function GetMemberReligionForHospital(dbUtil As CDBUtil, conn As MySqlConnection, memberDiscountID As Integer) As DataTable
+    Public Function GetMemberReligionForHospital(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal memberDiscountID As Integer) As DataTable
         Throw New NotImplementedException("P-FORMS")
     End Function
 
-    Public Function GetMoveTableFromTransactionDetailFromMoveToTransaction(dbUtil As CDBUtil, conn As MySqlConnection, moveToTransID As Integer, moveToComputerID As Integer, moveOrderIDList As String, isFromTempTable As Boolean) As DataTable
+    Public Function GetMoveTableFromTransactionDetailFromMoveToTransaction(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal moveToTransID As Integer, ByVal moveToComputerID As Integer, ByVal moveOrderIDList As String, ByVal isFromTempTable As Boolean) As DataTable
         Throw New NotImplementedException("P-REPRINT")
     End Function
 
-    Public Function GetTransactionTotalPriceAndDiscountDetail(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderIDList As String, isFromTempTable As Boolean, dataFromDepositOrder As Boolean) As DataTable
+    Public Function GetTransactionTotalPriceAndDiscountDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderIDList As String, ByVal isFromTempTable As Boolean, ByVal dataFromDepositOrder As Boolean) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function GetNoOfSubmitOrderFromTransaction(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, isFromTempTable As Boolean) As Integer
+    Public Function GetNoOfSubmitOrderFromTransaction(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFromTempTable As Boolean) As Integer
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Sub UpdateNoOfSubmitOrderFromTransaction(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, isFromTempTable As Boolean)
+    Public Sub UpdateNoOfSubmitOrderFromTransaction(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFromTempTable As Boolean)
         Throw New NotImplementedException("P-SUBMIT")
     End Sub
 
-    Public Function GetMaxOrderNumberInOrderBookRecord(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer) As Integer
+    Public Function GetMaxOrderNumberInOrderBookRecord(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As Integer
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Sub InsertNewBookOrder(dbUtil As CDBUtil, conn As MySqlConnection, transaction As MySqlTransaction, orderDetailID As Integer, transID As Integer, computerID As Integer, orderBookNo As String, orderNumber As Integer)
+    Public Sub InsertNewBookOrder(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal orderDetailID As Integer, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderBookNo As String, ByVal orderNumber As Integer)
         Throw New NotImplementedException("P-SUBMIT")
     End Sub
 
-    Public Sub DeleteExistBookOrder(dbUtil As CDBUtil, conn As MySqlConnection, orderDetailID As Integer, transID As Integer, computerID As Integer)
+    Public Sub DeleteExistBookOrder(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal orderDetailID As Integer, ByVal transID As Integer, ByVal computerID As Integer)
         Throw New NotImplementedException("P-SUBMIT")
     End Sub
 
-    Public Function GetListOfOrderDetailID(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderDetailIDList As String, statusList As String) As String
+    Public Function GetListOfOrderDetailID(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal statusList As String) As String
         Throw New NotImplementedException("P-REPRINT")
     End Function
 
-    Public Function GetOrderDetailIDFromOrderLink(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderDetailIDList As String, isFromFrontTable As Boolean) As DataTable
+    Public Function GetOrderDetailIDFromOrderLink(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal isFromFrontTable As Boolean) As DataTable
         Throw New NotImplementedException("P-REPRINT")
     End Function
 
-    Public Function GetProductForUpdateOutOfStockProduct(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, whereProductID As String) As DataTable
+    Public Function GetProductForUpdateOutOfStockProduct(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal whereProductID As String) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function GetProductSetFromFlexibleProductForHospital(dbUtil As CDBUtil, conn As MySqlConnection, productID As Integer) As DataTable
+    Public Function GetProductSetFromFlexibleProductForHospital(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal productID As Integer) As DataTable
         Throw New NotImplementedException("P-FORMS")
     End Function
 
-    Public Function GetSelectComponentForPrint(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderDetailID As Integer, productID As Integer, saleMode As Integer, saleDate As Date, flag As Boolean, isFromTempTable As Boolean) As DataTable
+    Public Function GetSelectComponentForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailID As Integer, ByVal productID As Integer, ByVal saleMode As Integer, ByVal saleDate As Date, ByVal flag As Boolean, ByVal isFromTempTable As Boolean) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function GetReprintHeaderText(dbUtil As CDBUtil, conn As MySqlConnection, frontFunctionID As Integer, shopID As Integer) As String
+    Public Function GetReprintHeaderText(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal frontFunctionID As Integer, ByVal shopID As Integer) As String
         Throw New NotImplementedException("P-REPRINT")
     End Function
 
-    Public Sub UpdateNoReprintOrder(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderDetailIDList As String, noReprint As Integer, isFromTempTable As Boolean, isEditWithPromotionCard As Boolean)
+    Public Sub UpdateNoReprintOrder(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal noReprint As Integer, ByVal isFromTempTable As Boolean, ByVal isEditWithPromotionCard As Boolean)
         Throw New NotImplementedException("P-REPRINT")
     End Sub
 
-    Public Sub InsertReprintOrderHistory(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderDetailID As Integer, tableID As Integer, productID As Integer, productName As String, amount As Decimal, reprintComputerID As Integer, staffID As Integer, reprintDateTime As String, frontFunctionID As Integer)
+    Public Sub InsertReprintOrderHistory(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailID As Integer, ByVal tableID As Integer, ByVal productID As Integer, ByVal productName As String, ByVal amount As Decimal, ByVal reprintComputerID As Integer, ByVal staffID As Integer, ByVal reprintDateTime As String, ByVal frontFunctionID As Integer)
         Throw New NotImplementedException("P-REPRINT")
     End Sub
 
-    Public Function ListOfOrderForPrint(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, printToKitchen As Integer, kioskIsExpressKitchen As Boolean, orderFromComID As Integer) As DataTable
+    Public Function ListOfOrderForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal printToKitchen As Integer, ByVal kioskIsExpressKitchen As Boolean, ByVal orderFromComID As Integer) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Sub InsertAllTransactionDataIntoPrinterDetailTemp(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderDetailIDList As String, printerIDList As String(), isFromTempTable As Boolean, processID As String, kdsStepList As String, kdsID As Integer, isForKDS As Boolean, option2 As Boolean, orderFromComID As Integer, secondIDList As String(), forPrintKDSType As Integer)
+    Public Sub InsertAllTransactionDataIntoPrinterDetailTemp(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal printerIDList As String(), isFromTempTable As Boolean, processID As String, kdsStepList As String, kdsID As Integer, isForKDS As Boolean, option2 As Boolean, orderFromComID As Integer, secondIDList As String(), forPrintKDSType As Integer)
         Throw New NotImplementedException("P-SUBMIT")
     End Sub
 
-    Public Sub CheckAndRemoveNotPrintMelnevexDeliveryInPrinterDetailTemp(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, isFromTempTable As Boolean, shopID As Integer)
+    Public Sub CheckAndRemoveNotPrintMelnevexDeliveryInPrinterDetailTemp(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFromTempTable As Boolean, ByVal shopID As Integer)
         Throw New NotImplementedException("P-FORMS")
     End Sub
 
-    Public Sub DeleteDataInPrinterDetailTemp(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderDetailIDList As String, printFromComputerID As Integer)
+    Public Sub DeleteDataInPrinterDetailTemp(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal printFromComputerID As Integer)
         Throw New NotImplementedException("P-SUBMIT")
     End Sub
 
-    Public Sub DropTablePrintOrderDetailTemp(dbUtil As CDBUtil, conn As MySqlConnection, orderFromComID As Integer)
+    Public Sub DropTablePrintOrderDetailTemp(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal orderFromComID As Integer)
         Throw New NotImplementedException("P-SUBMIT")
     End Sub
 
-    Public Function GetOrderForPrint(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderDetailIDList As String, recordInOrderBook As Integer, hasCheckerSystem As Integer, displayPriceAtProductSetParent As Boolean, assignSeatWhenOrder As Boolean, assignGroupNoWhenOrder As Boolean, orderFromComID As Integer, ByRef dtOrderHeader As DataTable, ByRef dtOrderCommentOrKDS As DataTable, isSplitTransaction As Boolean, hasPrinterFromPrintByTableZone As Boolean, groupNoOrPropertyValue As Integer, isFromTempTable As Boolean, includeSummary As Boolean, printToKitchen As Integer, flag As Boolean, dtOrderDetailField As DataTable) As DataTable
+    Public Function GetOrderForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal recordInOrderBook As Integer, ByVal hasCheckerSystem As Integer, ByVal displayPriceAtProductSetParent As Boolean, ByVal assignSeatWhenOrder As Boolean, ByVal assignGroupNoWhenOrder As Boolean, ByVal orderFromComID As Integer, ByRef dtOrderHeader As DataTable, ByRef dtOrderCommentOrKDS As DataTable, ByVal isSplitTransaction As Boolean, ByVal hasPrinterFromPrintByTableZone As Boolean, ByVal groupNoOrPropertyValue As Integer, ByVal isFromTempTable As Boolean, ByVal includeSummary As Boolean, ByVal printToKitchen As Integer, ByVal flag As Boolean, ByVal dtOrderDetailField As DataTable) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function GetOrderForPrintSummaryPrice(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderIDList As String, dtCustomerPriceAndDiscount As DataTable, includeComment As Integer, isCombineProduct As Boolean, notIncludeOrderForPrinterID As String, summaryAmountForPrinterID As String, includeOrderComment As Boolean, displayPriceAtProductSetParent As Boolean, assignGroupNoWhenOrder As Boolean, isFromTempTable As Boolean, orderFromComID As Integer, dataFromDepositOrder As Boolean, dtOrderDetailField As DataTable) As DataTable
+    Public Function GetOrderForPrintSummaryPrice(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderIDList As String, ByVal dtCustomerPriceAndDiscount As DataTable, ByVal includeComment As Integer, ByVal isCombineProduct As Boolean, ByVal notIncludeOrderForPrinterID As String, ByVal summaryAmountForPrinterID As String, ByVal includeOrderComment As Boolean, ByVal displayPriceAtProductSetParent As Boolean, ByVal assignGroupNoWhenOrder As Boolean, ByVal isFromTempTable As Boolean, ByVal orderFromComID As Integer, ByVal dataFromDepositOrder As Boolean, ByVal dtOrderDetailField As DataTable) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function GetOrderForDisplayInSelectOwnPrinter(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderDetailIDList As String) As DataTable
+    Public Function GetOrderForDisplayInSelectOwnPrinter(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function GetOrderForPrintToHospital(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderDetailIDList As String, isFrontTable As Boolean, ByRef dtComponent As DataTable, ByRef dtUdOption As DataTable) As DataTable
+    Public Function GetOrderForPrintToHospital(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal isFrontTable As Boolean, ByRef dtComponent As DataTable, ByRef dtUdOption As DataTable) As DataTable
         Throw New NotImplementedException("P-FORMS")
     End Function
 
-    Public Function GetSummaryPriceHeaderFooter(dbUtil As CDBUtil, conn As MySqlConnection, shopID As Integer, headerFooterType As Integer) As DataTable
+    Public Function GetSummaryPriceHeaderFooter(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal headerFooterType As Integer) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Sub UpdateOrderStaffComIDAndOrderPrintStatusAndSubmitTime(dbUtil As CDBUtil, conn As MySqlConnection, transaction As MySqlTransaction, orderDetailIDs As Integer(), transID As Integer, computerID As Integer, orderStaffID As Integer, orderFromComID As Integer, orderFromTableID As Integer, orderPrintStatus As Integer, submitOrderTime As String, skipPrintOrder As Boolean, calculateAllStepProcess As Boolean, printToKitchen As Integer, updateDataInDepositOrderTable As Boolean)
+    Public Sub UpdateOrderStaffComIDAndOrderPrintStatusAndSubmitTime(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal orderDetailIDs As Integer(), transID As Integer, computerID As Integer, orderStaffID As Integer, orderFromComID As Integer, orderFromTableID As Integer, orderPrintStatus As Integer, submitOrderTime As String, skipPrintOrder As Boolean, calculateAllStepProcess As Boolean, printToKitchen As Integer, updateDataInDepositOrderTable As Boolean)
         Throw New NotImplementedException("P-SUBMIT")
     End Sub
 
-    Public Sub UpdatePrinterIDForPrintOrder(dbUtil As CDBUtil, conn As MySqlConnection, transaction As MySqlTransaction, transID As Integer, computerID As Integer, orderDetailIDList As String, printerIDList As String, printGroup As Integer, updateDataInDepositOrderTable As Boolean)
+    Public Sub UpdatePrinterIDForPrintOrder(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal printerIDList As String, ByVal printGroup As Integer, ByVal updateDataInDepositOrderTable As Boolean)
         Throw New NotImplementedException("P-SUBMIT")
     End Sub
 
-    Public Function GetOrderIDNotAlreadyInKDSOrderProcessDetail(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderDetailIDList As String, ByRef newOrderDetailIDs As Integer()) As String
+    Public Function GetOrderIDNotAlreadyInKDSOrderProcessDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByRef newOrderDetailIDs As Integer()) As String
         Throw New NotImplementedException("P-KDS")
     End Function
 
-    Public Function GetAllOrderIDInKDSOrderProcessDetail(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer) As String
+    Public Function GetAllOrderIDInKDSOrderProcessDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As String
         Throw New NotImplementedException("P-KDS")
     End Function
 
-    Public Sub InsertKDSRefreshData(dbUtil As CDBUtil, conn As MySqlConnection, fromComputerID As String, refreshKDSIDList As String, refreshType As Integer, submitDateTime As String)
-        Throw New NotImplementedException("P-KDS")
-    End Sub
-
-    Public Function GetKDSOrderProcessForAutoPrint(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderProcessDetailIDList As String) As DataTable
-        Throw New NotImplementedException("P-KDS")
-    End Function
-
-    Public Sub UpdatePrinterIDInKDSOrderProcessDetail(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderProcessDetailIDList As String, kdsStep As Integer, toPrinterID As Integer)
+    Public Sub InsertKDSRefreshData(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal fromComputerID As String, ByVal refreshKDSIDList As String, ByVal refreshType As Integer, ByVal submitDateTime As String)
         Throw New NotImplementedException("P-KDS")
     End Sub
 
-    Public Function GetKDSProcessHeader(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, processIDList As String, isFromTempTable As Boolean) As DataTable
+    Public Function GetKDSOrderProcessForAutoPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderProcessDetailIDList As String) As DataTable
         Throw New NotImplementedException("P-KDS")
     End Function
 
-    Public Function GetKDSOrderForPrint(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, processIDList As String, kdsStepList As String, kdsID As Integer, orderDetailIDList As String, isFromTempTable As Boolean, printFromComputerID As Integer) As DataTable
-        Throw New NotImplementedException("P-KDS")
-    End Function
-
-    Public Function GetKDSPrintJobOrderDetailForPrint(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, printDateTime As Date, isFrontTable As Boolean) As DataTable
-        Throw New NotImplementedException("P-KDS")
-    End Function
-
-    Public Sub MovePrintKDSJobOrderDetailToRealTable(dbUtil As CDBUtil, conn As MySqlConnection, transaction As MySqlTransaction, dtKDSPrintJobOrderField As DataTable, transID As Integer, computerID As Integer, printNoList As String, printDateTime As String, serverDateTime As String, printComputerID As Integer, printStatus As Integer)
+    Public Sub UpdatePrinterIDInKDSOrderProcessDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderProcessDetailIDList As String, ByVal kdsStep As Integer, ByVal toPrinterID As Integer)
         Throw New NotImplementedException("P-KDS")
     End Sub
 
-    Public Sub DeleteFinishPrintKDSJobOrderDetail(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, printNoList As String)
-        Throw New NotImplementedException("P-KDS")
-    End Sub
-
-    Public Function GetPrintJobOrderPrintNo(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, saleDate As Date, isForKDS As Boolean) As Integer
-        Throw New NotImplementedException("P-DBMODE")
-    End Function
-
-    Public Function GenerateStringForAddPrintJobOrderLineDetail(transID As Integer, computerID As Integer, printNo As Integer, lineNo As Integer, printAtLeft As String, printAtCenter As String, printAtRight As String, extraText As String, lineType As Integer, useFontType As Integer, isPrintRedColor As Integer, isPrintSummary As Integer, printerID As Integer, printerName As String, printerProperty As String, saleDate As String) As String
-        Throw New NotImplementedException("P-DBMODE")
-    End Function
-
-    Public Function GenerateStringForAddPrintJobOrder(transID As Integer, computerID As Integer, orderDetailID As Integer, printNo As Integer, isPrintSummary As Integer, insertDateTime As String, saleDate As String, orderFromComID As Integer, printStatus As Integer) As String
-        Throw New NotImplementedException("P-DBMODE")
-    End Function
-
-    Public Function GenerateStringForAddKDSPrintJobOrder(dtKDSPrintJobOrderField As DataTable, transID As Integer, computerID As Integer, orderDetailID As Integer, kdsProcessID As Integer, kdsStep As Integer, kdsID As Integer, printNo As Integer, printKDSType As Integer, saleMode As Integer, saleModeName As String, productHeader As String, productName As String, productComment As String, productSetType As Integer, orderLinkID As Integer, amount As Decimal, kdsDate As String, kdsStartTime As String, kdsFinishTime As String, processStartTime As String, processFinishTime As String, processMinute As Integer, displayTableName As String, seatNo As String, kdsOrderNo As Integer, kdsStatus As Integer, printStaffName As String, insertDateTime As String, printerID As Integer, printerName As String, printerProperty As String, orderFromComID As Integer, printStatus As Integer) As String
+    Public Function GetKDSProcessHeader(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal processIDList As String, ByVal isFromTempTable As Boolean) As DataTable
         Throw New NotImplementedException("P-KDS")
     End Function
 
-    Public Sub AddDataIntoPrintJobLineDetail(dbUtil As CDBUtil, conn As MySqlConnection, valuesSQL As String)
-        Throw New NotImplementedException("P-DBMODE")
-    End Sub
+    Public Function GetKDSOrderForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal processIDList As String, ByVal kdsStepList As String, ByVal kdsID As Integer, ByVal orderDetailIDList As String, ByVal isFromTempTable As Boolean, ByVal printFromComputerID As Integer) As DataTable
+        Throw New NotImplementedException("P-KDS")
+    End Function
 
-    Public Sub AddDataIntoPrintJobDetail(dbUtil As CDBUtil, conn As MySqlConnection, valuesSQL As String)
-        Throw New NotImplementedException("P-DBMODE")
-    End Sub
+    Public Function GetKDSPrintJobOrderDetailForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal printDateTime As Date, ByVal isFrontTable As Boolean) As DataTable
+        Throw New NotImplementedException("P-KDS")
+    End Function
 
-    Public Sub AddDataIntoKDSPrintJobDetail(dbUtil As CDBUtil, conn As MySqlConnection, dtKDSPrintJobOrderField As DataTable, valuesSQL As String)
+    Public Sub MovePrintKDSJobOrderDetailToRealTable(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal dtKDSPrintJobOrderField As DataTable, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNoList As String, ByVal printDateTime As String, ByVal serverDateTime As String, ByVal printComputerID As Integer, ByVal printStatus As Integer)
         Throw New NotImplementedException("P-KDS")
     End Sub
 
-    Public Function GetAllTransactionPrintNoInJobOrderDetail(dbUtil As CDBUtil, conn As MySqlConnection, computerIDList As String, saleDate As Date) As DataTable
+    Public Sub DeleteFinishPrintKDSJobOrderDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNoList As String)
+        Throw New NotImplementedException("P-KDS")
+    End Sub
+
+    Public Function GetPrintJobOrderPrintNo(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal saleDate As Date, ByVal isForKDS As Boolean) As Integer
         Throw New NotImplementedException("P-DBMODE")
     End Function
 
-    Public Function GetAllTransactionPrintJobOrderDetail(dbUtil As CDBUtil, conn As MySqlConnection, computerIDList As String, saleDate As Date) As DataTable
+    Public Function GenerateStringForAddPrintJobOrderLineDetail(ByVal transID As Integer, ByVal computerID As Integer, ByVal printNo As Integer, ByVal lineNo As Integer, ByVal printAtLeft As String, ByVal printAtCenter As String, ByVal printAtRight As String, ByVal extraText As String, ByVal lineType As Integer, ByVal useFontType As Integer, ByVal isPrintRedColor As Integer, ByVal isPrintSummary As Integer, ByVal printerID As Integer, ByVal printerName As String, ByVal printerProperty As String, ByVal saleDate As String) As String
         Throw New NotImplementedException("P-DBMODE")
     End Function
 
-    Public Function GetPrintJobOrderLineDetailForPrint(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, isFrontTable As Boolean, printerID As Integer, printDateTime As Date, flag As Boolean, groupOfPrintNo As String) As DataTable
+    Public Function GenerateStringForAddPrintJobOrder(ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailID As Integer, ByVal printNo As Integer, ByVal isPrintSummary As Integer, ByVal insertDateTime As String, ByVal saleDate As String, ByVal orderFromComID As Integer, ByVal printStatus As Integer) As String
         Throw New NotImplementedException("P-DBMODE")
     End Function
 
-    Public Function GetPrintJobOrderDetailForPrintHospitalForm(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, isFrontTable As Boolean, printDateTime As Date, flag As Boolean, groupOfPrintNo As String) As DataTable
+    Public Function GenerateStringForAddKDSPrintJobOrder(ByVal dtKDSPrintJobOrderField As DataTable, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailID As Integer, ByVal kdsProcessID As Integer, ByVal kdsStep As Integer, ByVal kdsID As Integer, ByVal printNo As Integer, ByVal printKDSType As Integer, ByVal saleMode As Integer, ByVal saleModeName As String, ByVal productHeader As String, ByVal productName As String, ByVal productComment As String, ByVal productSetType As Integer, ByVal orderLinkID As Integer, ByVal amount As Decimal, ByVal kdsDate As String, ByVal kdsStartTime As String, ByVal kdsFinishTime As String, ByVal processStartTime As String, ByVal processFinishTime As String, ByVal processMinute As Integer, ByVal displayTableName As String, ByVal seatNo As String, ByVal kdsOrderNo As Integer, ByVal kdsStatus As Integer, ByVal printStaffName As String, ByVal insertDateTime As String, ByVal printerID As Integer, ByVal printerName As String, ByVal printerProperty As String, ByVal orderFromComID As Integer, ByVal printStatus As Integer) As String
+        Throw New NotImplementedException("P-KDS")
+    End Function
+
+    Public Sub AddDataIntoPrintJobLineDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal valuesSQL As String)
+        Throw New NotImplementedException("P-DBMODE")
+    End Sub
+
+    Public Sub AddDataIntoPrintJobDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal valuesSQL As String)
+        Throw New NotImplementedException("P-DBMODE")
+    End Sub
+
+    Public Sub AddDataIntoKDSPrintJobDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal dtKDSPrintJobOrderField As DataTable, ByVal valuesSQL As String)
+        Throw New NotImplementedException("P-KDS")
+    End Sub
+
+    Public Function GetAllTransactionPrintNoInJobOrderDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal computerIDList As String, ByVal saleDate As Date) As DataTable
+        Throw New NotImplementedException("P-DBMODE")
+    End Function
+
+    Public Function GetAllTransactionPrintJobOrderDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal computerIDList As String, ByVal saleDate As Date) As DataTable
+        Throw New NotImplementedException("P-DBMODE")
+    End Function
+
+    Public Function GetPrintJobOrderLineDetailForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean, ByVal printerID As Integer, ByVal printDateTime As Date, ByVal flag As Boolean, ByVal groupOfPrintNo As String) As DataTable
+        Throw New NotImplementedException("P-DBMODE")
+    End Function
+
+    Public Function GetPrintJobOrderDetailForPrintHospitalForm(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean, ByVal printDateTime As Date, ByVal flag As Boolean, ByVal groupOfPrintNo As String) As DataTable
         Throw New NotImplementedException("P-FORMS")
     End Function
 
-    Public Function GetPrintJobOrderLineDetailForPrintHospitalForm(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, printNo As String, isFrontTable As Boolean) As DataTable
+    Public Function GetPrintJobOrderLineDetailForPrintHospitalForm(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNo As String, ByVal isFrontTable As Boolean) As DataTable
         Throw New NotImplementedException("P-FORMS")
     End Function
 
-    Public Sub UpdatePrinterNameInPrintJobOrderLineDetail(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, isFrontTable As Boolean, groupOfPrintNo As String, printerName As String)
+    Public Sub UpdatePrinterNameInPrintJobOrderLineDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean, ByVal groupOfPrintNo As String, ByVal printerName As String)
         Throw New NotImplementedException("P-DBMODE")
     End Sub
 
-    Public Sub MovePrintJobOrderDetailToRealTable(dbUtil As CDBUtil, conn As MySqlConnection, transaction As MySqlTransaction, dtPrintJobOrderField As DataTable, transID As Integer, computerID As Integer, printNoList As String, printDateTime As String, serverDateTime As String, printComputerID As Integer, printStatus As Integer)
+    Public Sub MovePrintJobOrderDetailToRealTable(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal dtPrintJobOrderField As DataTable, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNoList As String, ByVal printDateTime As String, ByVal serverDateTime As String, ByVal printComputerID As Integer, ByVal printStatus As Integer)
         Throw New NotImplementedException("P-DBMODE")
     End Sub
 
-    Public Sub UpdatePrintJobOrderStatus(dbUtil As CDBUtil, conn As MySqlConnection, transaction As MySqlTransaction, transID As Integer, computerID As Integer, printNoList As String, printStatus As Integer, isFrontTable As Boolean, isForKDS As Boolean)
+    Public Sub UpdatePrintJobOrderStatus(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNoList As String, ByVal printStatus As Integer, ByVal isFrontTable As Boolean, ByVal isForKDS As Boolean)
         Throw New NotImplementedException("P-DBMODE")
     End Sub
 
-    Public Sub InsertPrintJobOrderRecordLog(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, printNoList As String, printDateTime As String, printComputerID As Integer, isForKDS As Boolean)
+    Public Sub InsertPrintJobOrderRecordLog(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNoList As String, ByVal printDateTime As String, ByVal printComputerID As Integer, ByVal isForKDS As Boolean)
         Throw New NotImplementedException("P-DBMODE")
     End Sub
 
-    Public Function ListTransactionInPrintJobOrderLineDetail(dbUtil As CDBUtil, conn As MySqlConnection, shopID As Integer, saleDate As Date, isFrontTable As Boolean) As DataTable
+    Public Function ListTransactionInPrintJobOrderLineDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal saleDate As Date, ByVal isFrontTable As Boolean) As DataTable
         Throw New NotImplementedException("P-DBMODE")
     End Function
 
-    Public Function GetMaxPrintNoRecord(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer) As Integer
+    Public Function GetMaxPrintNoRecord(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As Integer
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Sub InsertOrderPrintNoRecord(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderDetailID As Integer, printRecordNo As Integer)
+    Public Sub InsertOrderPrintNoRecord(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailID As Integer, ByVal printRecordNo As Integer)
         Throw New NotImplementedException("P-SUBMIT")
     End Sub
 
-    Public Function GetPrintNoRecordForPrintOrder(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderDetailIDList As String, isTempTable As Boolean) As DataTable
+    Public Function GetPrintNoRecordForPrintOrder(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal isTempTable As Boolean) As DataTable
         Throw New NotImplementedException("P-REPRINT")
     End Function
 
-    Public Sub SendMessageToPrintManager(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, fromComputerID As Integer, fromStaffID As Integer, tableID As Integer, noteForPrint As String)
+    Public Sub SendMessageToPrintManager(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal fromComputerID As Integer, ByVal fromStaffID As Integer, ByVal tableID As Integer, ByVal noteForPrint As String)
         Throw New NotImplementedException("P-DBMODE")
     End Sub
 End Module

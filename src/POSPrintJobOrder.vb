@@ -82,12 +82,12 @@ Partial Public Class POSPrintJobOrder
     ''' constructor calls it last.
     ''' </summary>
     Private Sub InitialJobOrderVariable()
-        jobOrderPrintCopyPrinterName = GetCopyPrinterName(clsUtilData.POSShopProperty("PrinterForPrintToKitchenCopy"))
         If IsDBNull(clsUtilData.POSComputerProperty("PrinterName")) Then
             jobOrderComputerPrinterName = ""
         Else
             jobOrderComputerPrinterName = clsUtilData.POSComputerProperty("PrinterName")
         End If
+        jobOrderPrintCopyPrinterName = GetCopyPrinterName(clsUtilData.POSShopProperty("PrinterForPrintToKitchenCopy"))
 
         arrayPOSOrderToPrint = New List(Of PrintJobOrder_Data)
         arrayPOSKDSToPrint = New List(Of KDSDetailForPrint_Data)

@@ -4,15 +4,15 @@
 Namespace FrontCenterObjectLib
 
     Public Class FrontObjLib
-        Public Shared Sub SendMessageKdsToFrontPrintManager(sendFromComputerID As Integer)
+        Public Shared Sub SendMessageKdsToFrontPrintManager(ByVal sendFromComputerID As Integer)
             Throw New NotImplementedException("P-KDS")
         End Sub
 
-        Public Shared Sub SendMessageRefreshToQueue(conn As MySqlConnection, dbUtil As CDBUtil, sendFromComputerID As Integer)
+        Public Shared Sub SendMessageRefreshToQueue(ByVal conn As MySqlConnection, ByVal dbUtil As CDBUtil, ByVal sendFromComputerID As Integer)
             Throw New NotImplementedException("P-KDS")
         End Sub
 
-        Public Shared Sub SendMessageRefreshToQueueTELROMEX(conn As MySqlConnection, dbUtil As CDBUtil, sendFromComputerID As Integer, saleDate As String, shopID As Integer)
+        Public Shared Sub SendMessageRefreshToQueueTELROMEX(ByVal conn As MySqlConnection, ByVal dbUtil As CDBUtil, ByVal sendFromComputerID As Integer, ByVal saleDate As String, ByVal shopID As Integer)
             Throw New NotImplementedException("P-KDS")
         End Sub
     End Class

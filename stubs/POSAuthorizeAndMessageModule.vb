@@ -4,8 +4,8 @@
 Namespace POSAuthorizeAndMessageModule
 
     Public Class POSFrontAuthorizeAndMessage
-        Public Shared Sub MessageDialog(messageText As String, captionText As String, icon As MessageBoxIcon)
-            Throw New NotImplementedException("P-CORE")
+        Public Shared Sub MessageDialog(ByVal messageText As String, ByVal captionText As String, ByVal icon As MessageBoxIcon)
+            MessageBox.Show(messageText, captionText, MessageBoxButtons.OK, icon)
         End Sub
     End Class
 

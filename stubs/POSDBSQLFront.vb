@@ -4,89 +4,93 @@
 Namespace POSDBSQLFront
 
     Public Class POSManageTransaction
-        Public Shared Function GetTransactionDetail(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, isFrontTable As Boolean) As DataTable
+        Public Shared Function GetTransactionDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean) As DataTable
             Throw New NotImplementedException("P-SUBMIT")
         End Function
 
-        Public Shared Function GetTransactionSaleMode(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, isFrontTable As Boolean) As Integer
+        Public Shared Function GetTransactionSaleMode(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean) As Integer
             Throw New NotImplementedException("P-SUBMIT")
         End Function
 
-        Public Shared Function GetTransactionSaleDate(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer) As Date
+        Public Shared Function GetTransactionSaleDate(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As Date
             Throw New NotImplementedException("P-REPRINT")
         End Function
 
-        Public Shared Function GetTableName(dbUtil As CDBUtil, conn As MySqlConnection, tableID As Integer) As String
+        Public Shared Function GetTableName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal tableID As Integer) As String
             Throw New NotImplementedException("P-SUBMIT")
         End Function
 
-        Public Shared Function GetDepositTransactionDetail(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer) As DataTable
+        Public Shared Function GetDepositTransactionDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As DataTable
             Throw New NotImplementedException("P-SUBMIT")
         End Function
 
-        Public Shared Function GetBillDetailReferenceNo(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, isFrontTable As Boolean) As Integer
+        Public Shared Function GetBillDetailReferenceNo(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean) As Integer
             Throw New NotImplementedException("P-SUBMIT")
         End Function
 
-        Public Shared Function CreateAndUpdateBillDetailReferenceNo(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, shopID As Integer, saleDate As String) As Integer
+        Public Shared Function CreateAndUpdateBillDetailReferenceNo(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal shopID As Integer, ByVal saleDate As String) As Integer
             Throw New NotImplementedException("P-SUBMIT")
         End Function
     End Class
 
     Public Class POSMemberStaff
-        Public Shared Function GetStaffDetail(dbUtil As CDBUtil, conn As MySqlConnection, staffID As Integer) As DataTable
+        Public Shared Function GetStaffDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal staffID As Integer) As DataTable
             Throw New NotImplementedException("P-SUBMIT")
         End Function
 
-        Public Shared Function GetStaffDetail(dbUtil As CDBUtil, conn As MySqlConnection, staffCode As String) As DataTable
+        Public Shared Function GetStaffDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal staffCode As String) As DataTable
             Throw New NotImplementedException("P-SUBMIT")
         End Function
 
-        Public Shared Function GetMemberDetail(dbUtil As CDBUtil, conn As MySqlConnection, memberID As Integer) As DataTable
+        Public Shared Function GetMemberDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal memberID As Integer) As DataTable
             Throw New NotImplementedException("P-FORMS")
         End Function
     End Class
 
     Public Class POSProductSQL
-        Public Shared Function GetProductInProductSet(dbUtil As CDBUtil, conn As MySqlConnection, productID As Integer, saleDate As Date, saleMode As Integer) As DataTable
+        Public Shared Function GetProductInProductSet(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal productID As Integer, ByVal saleDate As Date, ByVal saleMode As Integer) As DataTable
             Throw New NotImplementedException("P-SUBMIT")
         End Function
 
-        Public Shared Function GetCurrentOutOfStockProduct(dbUtil As CDBUtil, conn As MySqlConnection, whereProductID As String, shopID As Integer) As DataTable
+        Public Shared Function GetCurrentOutOfStockProduct(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal whereProductID As String, ByVal shopID As Integer) As DataTable
             Throw New NotImplementedException("P-SUBMIT")
         End Function
 
-        Public Shared Sub UpdateOutOfStockProduct(dbUtil As CDBUtil, conn As MySqlConnection, transaction As MySqlTransaction, productID As Integer, shopID As Integer, currentStock As Decimal, updateDateTime As String, staffID As Integer)
+        Public Shared Sub UpdateOutOfStockProduct(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal productID As Integer, ByVal shopID As Integer, ByVal currentStock As Decimal, ByVal updateDateTime As String, ByVal staffID As Integer)
             Throw New NotImplementedException("P-SUBMIT")
         End Sub
     End Class
 
     Public Class POSUtilSQL
-        Public Shared Function GetServerCurrentDateTime(dbUtil As CDBUtil, conn As MySqlConnection) As Date
-            Throw New NotImplementedException("P-CORE")
+        Public Shared Function GetServerCurrentDateTime(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection) As Date
+            Return CDate(dbUtil.List("SELECT NOW() AS ServerDateTime", conn).Rows(0)("ServerDateTime"))
         End Function
 
-        Public Shared Function GetCurrentSaleDate(dbUtil As CDBUtil, conn As MySqlConnection, shopID As Integer) As Date
-            Throw New NotImplementedException("P-CORE")
+        Public Shared Function GetCurrentSaleDate(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer) As Date
+            Dim dtSaleDate As DataTable = dbUtil.List("SELECT MAX(SaleDate) AS SaleDate FROM SaleDateOfShop WHERE ShopID = @p0 AND IsEndDay = 0", conn, shopID)
+            If IsDBNull(dtSaleDate.Rows(0)("SaleDate")) Then Return GetServerCurrentDateTime(dbUtil, conn).Date
+            Return CDate(dtSaleDate.Rows(0)("SaleDate"))
         End Function
 
-        Public Shared Sub InsertErrorDetail(dbUtil As CDBUtil, conn As MySqlConnection, errorText As String)
-            Throw New NotImplementedException("P-CORE")
+        Public Shared Sub InsertErrorDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal errorText As String)
+            dbUtil.Execute("INSERT INTO ErrorDetail (ErrorText, ErrorDateTime) VALUES (@p0, NOW())", conn, errorText)
         End Sub
 
-        Public Shared Function IsTableExist(dbUtil As CDBUtil, conn As MySqlConnection, tableName As String) As Boolean
-            Throw New NotImplementedException("P-CORE")
+        Public Shared Function IsTableExist(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal tableName As String) As Boolean
+            Return dbUtil.List("SELECT TABLE_NAME FROM information_schema.TABLES WHERE TABLE_SCHEMA = DATABASE() AND TABLE_NAME = @p0", conn, tableName).Rows.Count > 0
         End Function
 
-        Public Shared Function GetTableInfo(dbUtil As CDBUtil, conn As MySqlConnection, tableName As String) As DataTable
-            Throw New NotImplementedException("P-KDS")
+        Public Shared Function GetTableInfo(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal tableName As String) As DataTable
+            ' The columns of the table, one row each, as SHOW COLUMNS gives them.
+            Return dbUtil.List("SELECT COLUMN_NAME AS Field, COLUMN_TYPE AS Type, IS_NULLABLE AS `Null`, COLUMN_KEY AS `Key`, COLUMN_DEFAULT AS `Default`, EXTRA AS Extra" &
+                               " FROM information_schema.COLUMNS WHERE TABLE_SCHEMA = DATABASE() AND TABLE_NAME = @p0 ORDER BY ORDINAL_POSITION", conn, tableName)
         End Function
 
-        Public Shared Function GetReceiptHeaderOrFooter(dbUtil As CDBUtil, conn As MySqlConnection, shopID As Integer, headerFooterType As Integer) As DataTable
+        Public Shared Function GetReceiptHeaderOrFooter(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal headerFooterType As Integer) As DataTable
             Throw New NotImplementedException("P-REPRINT")
         End Function
 
-        Public Shared Sub UnLockAllTable(dbUtil As CDBUtil, conn As MySqlConnection)
+        Public Shared Sub UnLockAllTable(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection)
             Throw New NotImplementedException("P-KDS")
         End Sub
     End Class

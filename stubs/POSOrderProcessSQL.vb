@@ -4,37 +4,37 @@
 Namespace POSOrderProcessSQL
 
     Public Class JobOrderSQL
-        Public Shared Function GetTransactionNameForPrintKDS(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer) As String
+        Public Shared Function GetTransactionNameForPrintKDS(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As String
             Throw New NotImplementedException("P-KDS")
         End Function
     End Class
 
     Public Class POSOrderProcessSQL
-        Public Shared Sub InsertPrintOrderIntoOrderProcessDetailFront(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderDetailIDList As String, tableID As Integer, saleDate As Date, shopID As Integer, orderFromComID As Integer, startGroupNo As Short)
+        Public Shared Sub InsertPrintOrderIntoOrderProcessDetailFront(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal tableID As Integer, ByVal saleDate As Date, ByVal shopID As Integer, ByVal orderFromComID As Integer, ByVal startGroupNo As Short)
             Throw New NotImplementedException("P-SUBMIT")
         End Sub
 
-        Public Shared Sub KDS_InsertPrintOrderIntoOrderKDSProcessDetailFront(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderDetailIDList As String, assignSeatWhenOrder As Boolean, orderStaffID As Integer, orderDateTime As Date, tableID As Integer, saleDate As Date, shopID As Integer, orderFromComID As Integer, startGroupNoOrCommandType As Integer, isAutoSend As Boolean, ByRef kdsHeaderIDs As Integer(), ByRef refreshKDSIDList As String, orderIDListOrKDSProcessID As String, ByRef kdsHeaderSaleMode As Integer)
+        Public Shared Sub KDS_InsertPrintOrderIntoOrderKDSProcessDetailFront(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal assignSeatWhenOrder As Boolean, ByVal orderStaffID As Integer, ByVal orderDateTime As Date, ByVal tableID As Integer, ByVal saleDate As Date, ByVal shopID As Integer, ByVal orderFromComID As Integer, ByVal startGroupNoOrCommandType As Integer, ByVal isAutoSend As Boolean, ByRef kdsHeaderIDs As Integer(), ByRef refreshKDSIDList As String, orderIDListOrKDSProcessID As String, ByRef kdsHeaderSaleMode As Integer)
             Throw New NotImplementedException("P-KDS")
         End Sub
 
-        Public Shared Sub KDS_SetAllCanAddDetailInKDSHeaderToCanNotAdd(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer)
+        Public Shared Sub KDS_SetAllCanAddDetailInKDSHeaderToCanNotAdd(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer)
             Throw New NotImplementedException("P-KDS")
         End Sub
 
-        Public Shared Sub KDS_SetCanAddDetailInKDSHeader(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, processIDList As String, canAddDetail As Integer, isFromTempTable As Boolean)
+        Public Shared Sub KDS_SetCanAddDetailInKDSHeader(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal processIDList As String, ByVal canAddDetail As Integer, ByVal isFromTempTable As Boolean)
             Throw New NotImplementedException("P-KDS")
         End Sub
 
-        Public Shared Function KDS_GetHeaderThatNotPrintFromCanStillAddDetail(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer) As DataTable
+        Public Shared Function KDS_GetHeaderThatNotPrintFromCanStillAddDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As DataTable
             Throw New NotImplementedException("P-KDS")
         End Function
 
-        Public Shared Sub KDS_PreapreDataForDisplaySummaryProcessDetail(dtKDSOrder As DataTable)
+        Public Shared Sub KDS_PreapreDataForDisplaySummaryProcessDetail(ByVal dtKDSOrder As DataTable)
             Throw New NotImplementedException("P-KDS")
         End Sub
 
-        Public Shared Sub KDS_FinishProcessDetail(dbUtil As CDBUtil, conn As MySqlConnection, transID As Integer, computerID As Integer, orderProcessDetailID As Integer, kdsProcessID As Integer, kdsID As Integer, kdsStep As Integer, nextStep As Integer, staffID As Integer, finishDateTime As Date, keepItemOnKDSLine As Integer, statusKDSItemIDs As Integer())
+        Public Shared Sub KDS_FinishProcessDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderProcessDetailID As Integer, ByVal kdsProcessID As Integer, ByVal kdsID As Integer, ByVal kdsStep As Integer, ByVal nextStep As Integer, ByVal staffID As Integer, ByVal finishDateTime As Date, ByVal keepItemOnKDSLine As Integer, ByVal statusKDSItemIDs As Integer())
             Throw New NotImplementedException("P-KDS")
         End Sub
     End Class

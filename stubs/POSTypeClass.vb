@@ -18,7 +18,7 @@ Namespace POSTypeClass
         Public StaffFirstName As String
         Public StaffLastName As String
 
-        Public Shared Function NewRedirectPrinter(productLevelID As Integer, isForKDS As Integer, fromPrinterID As Integer, toPrinterID As Integer, toPrinterName As String, updateDate As Date, staffID As Integer, staffCode As String, staffFirstName As String, staffLastName As String) As Data_RedirectPrinterTo
+        Public Shared Function NewRedirectPrinter(ByVal productLevelID As Integer, ByVal isForKDS As Integer, ByVal fromPrinterID As Integer, ByVal toPrinterID As Integer, ByVal toPrinterName As String, ByVal updateDate As Date, ByVal staffID As Integer, ByVal staffCode As String, ByVal staffFirstName As String, ByVal staffLastName As String) As Data_RedirectPrinterTo
             Dim redirect As New Data_RedirectPrinterTo
             redirect.ProductLevelID = productLevelID
             redirect.IsForKDS = isForKDS
@@ -91,7 +91,7 @@ Namespace POSTypeClass
         Public PrintFont As Font
         Public IsRedColor As Boolean
 
-        Private Shared Function NewLine(lineType As Integer, leftText As String, centerText As String, rightText As String, font As Font, isRedColor As Boolean) As PrintDataListToPrinter_Data
+        Private Shared Function NewLine(ByVal lineType As Integer, ByVal leftText As String, ByVal centerText As String, ByVal rightText As String, ByVal font As Font, ByVal isRedColor As Boolean) As PrintDataListToPrinter_Data
             Dim line As New PrintDataListToPrinter_Data
             line.PrintLineType = lineType
             line.LeftText = leftText
@@ -102,35 +102,35 @@ Namespace POSTypeClass
             Return line
         End Function
 
-        Public Shared Function NewPrintReceiptDataForPrintLeft(text As String, font As Font, isRedColor As Boolean) As PrintDataListToPrinter_Data
+        Public Shared Function NewPrintReceiptDataForPrintLeft(ByVal text As String, ByVal font As Font, ByVal isRedColor As Boolean) As PrintDataListToPrinter_Data
             Return NewLine(LINETYPE_LEFT, text, "", "", font, isRedColor)
         End Function
 
-        Public Shared Function NewPrintReceiptDataForPrintCenter(text As String, font As Font, isRedColor As Boolean) As PrintDataListToPrinter_Data
+        Public Shared Function NewPrintReceiptDataForPrintCenter(ByVal text As String, ByVal font As Font, ByVal isRedColor As Boolean) As PrintDataListToPrinter_Data
             Return NewLine(LINETYPE_CENTER, "", text, "", font, isRedColor)
         End Function
 
-        Public Shared Function NewPrintReceiptDataForPrintAcrossPage(text As String, font As Font) As PrintDataListToPrinter_Data
+        Public Shared Function NewPrintReceiptDataForPrintAcrossPage(ByVal text As String, ByVal font As Font) As PrintDataListToPrinter_Data
             Return NewLine(LINETYPE_ACROSSPAGE, text, "", "", font, False)
         End Function
 
-        Public Shared Function NewPrintReceiptDataFor2Column(leftText As String, rightText As String, font As Font) As PrintDataListToPrinter_Data
+        Public Shared Function NewPrintReceiptDataFor2Column(ByVal leftText As String, ByVal rightText As String, ByVal font As Font) As PrintDataListToPrinter_Data
             Return NewLine(LINETYPE_2COLUMN, leftText, "", rightText, font, False)
         End Function
 
-        Public Shared Function NewPrintReceiptDataFor3Column(leftText As String, centerText As String, rightText As String, font As Font) As PrintDataListToPrinter_Data
+        Public Shared Function NewPrintReceiptDataFor3Column(ByVal leftText As String, ByVal centerText As String, ByVal rightText As String, ByVal font As Font) As PrintDataListToPrinter_Data
             Return NewLine(LINETYPE_3COLUMN, leftText, centerText, rightText, font, False)
         End Function
 
-        Public Shared Function NewPrintReceiptDataForDotLine(font As Font) As PrintDataListToPrinter_Data
+        Public Shared Function NewPrintReceiptDataForDotLine(ByVal font As Font) As PrintDataListToPrinter_Data
             Return NewLine(LINETYPE_DOTLINE, "", "", "", font, False)
         End Function
 
-        Public Shared Function NewPrintReceiptDataForBlankLine(font As Font) As PrintDataListToPrinter_Data
+        Public Shared Function NewPrintReceiptDataForBlankLine(ByVal font As Font) As PrintDataListToPrinter_Data
             Return NewLine(LINETYPE_BLANKLINE, "", "", "", font, False)
         End Function
 
-        Public Shared Function NewPrintReceiptDataForPrintBarCode(barcodeText As String, font As Font) As PrintDataListToPrinter_Data
+        Public Shared Function NewPrintReceiptDataForPrintBarCode(ByVal barcodeText As String, ByVal font As Font) As PrintDataListToPrinter_Data
             Return NewLine(LINETYPE_BARCODE, barcodeText, "", "", font, False)
         End Function
     End Class

@@ -4,15 +4,15 @@
 Namespace clsAdjustFormAndControl
 
     Public Class AdjustForm
-        Public Shared Function AdjustSizeByScreenResolution(designSize As Size) As Size
+        Public Shared Function AdjustSizeByScreenResolution(ByVal designSize As Size) As Size
             Throw New NotImplementedException("P-SUBMIT")
         End Function
 
-        Public Shared Sub AdjustControlByScreenResolution(ctrl As Control)
+        Public Shared Sub AdjustControlByScreenResolution(ByVal ctrl As Control)
             Throw New NotImplementedException("P-SUBMIT")
         End Sub
 
-        Public Shared Sub AdjustColumnInListviewByScreenResolution(lvw As ListView)
+        Public Shared Sub AdjustColumnInListviewByScreenResolution(ByVal lvw As ListView)
             Throw New NotImplementedException("P-SUBMIT")
         End Sub
     End Class
