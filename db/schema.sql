@@ -25,7 +25,12 @@ CREATE TABLE ShopProperty (
   NotPrintOrderWhenCreateOrderProcess INT NOT NULL DEFAULT 0,
   DisplayReceiptVATableType INT NOT NULL DEFAULT 0,
   FastFoodAddCustomerDetailForNewTransaction INT NOT NULL DEFAULT 0,
-  ReleaseReserveTime INT NOT NULL DEFAULT 0
+  ReleaseReserveTime INT NOT NULL DEFAULT 0,
+  AssignSeatWhenOrder TINYINT NOT NULL DEFAULT 0,
+  AssignGroupNoWhenOrder TINYINT NOT NULL DEFAULT 0,
+  DisplayPriceAtProductSetParent TINYINT NOT NULL DEFAULT 0,
+  AddProductInProductSetInOrder TINYINT NOT NULL DEFAULT 0,
+  CalculateAllStepProcessTime TINYINT NOT NULL DEFAULT 0
 );
 
 -- Computers of the shops (clsUtilData.POSComputerProperty), one row a computer.
@@ -65,4 +70,159 @@ CREATE TABLE Printers (
   PrinterDeviceName VARCHAR(100) NOT NULL DEFAULT '',
   PrinterStatus INT NOT NULL DEFAULT 1,
   PrinterProperty VARCHAR(255) NOT NULL DEFAULT ''
+);
+
+-- Sale modes (dine in 1, take away 2, ...): PrefixTextPrinting goes before the names on tickets.
+CREATE TABLE SaleMode (
+  SaleModeID INT NOT NULL PRIMARY KEY,
+  SaleModeName VARCHAR(50) NOT NULL DEFAULT '',
+  PrefixTextPrinting VARCHAR(20) NOT NULL DEFAULT ''
+);
+
+-- Products and the kitchen printers they print on (PrinterID -99: the front chooses one).
+CREATE TABLE Products (
+  ProductID INT NOT NULL PRIMARY KEY,
+  ProductName VARCHAR(200) NOT NULL DEFAULT '',
+  ProductSetType INT NOT NULL DEFAULT 0,
+  PrintGroup INT NOT NULL DEFAULT 1,
+  PrintOrdering INT NOT NULL DEFAULT 0,
+  PrintFlexibleProductFromItsOwnPrinter INT NOT NULL DEFAULT 0,
+  DurationTime INT NOT NULL DEFAULT 0
+);
+CREATE TABLE ProductPrinter (
+  ProductID INT NOT NULL,
+  PrinterID INT NOT NULL,
+  PRIMARY KEY (ProductID, PrinterID)
+);
+-- What a product is made of, printed under it when the shop prints components.
+CREATE TABLE ProductComponent (
+  ProductID INT NOT NULL,
+  MaterialName VARCHAR(100) NOT NULL,
+  MaterialAmount DECIMAL(12,3) NOT NULL DEFAULT 1,
+  UnitSmallName VARCHAR(20) NOT NULL DEFAULT ''
+);
+
+CREATE TABLE TableNo (
+  TableID INT NOT NULL PRIMARY KEY,
+  TableName VARCHAR(50) NOT NULL DEFAULT ''
+);
+
+CREATE TABLE Staffs (
+  StaffID INT NOT NULL PRIMARY KEY,
+  StaffCode VARCHAR(20) NOT NULL DEFAULT '',
+  StaffFirstName VARCHAR(50) NOT NULL DEFAULT '',
+  StaffLastName VARCHAR(50) NOT NULL DEFAULT '',
+  Activated TINYINT NOT NULL DEFAULT 1
+);
+
+-- A sale (bill) of a computer, and the tables it stands on (more than one when merged).
+CREATE TABLE OrderTransactionFront (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  ShopID INT NOT NULL,
+  SaleDate DATE NOT NULL,
+  SaleMode INT NOT NULL DEFAULT 1,
+  TableID INT NOT NULL DEFAULT 0,
+  IsSplitTransaction TINYINT NOT NULL DEFAULT 0,
+  TransactionName VARCHAR(100) NULL,
+  MemberCode VARCHAR(50) NULL,
+  QueueName VARCHAR(50) NULL,
+  NoCustomer INT NOT NULL DEFAULT 0,
+  ServiceCharge DECIMAL(12,2) NOT NULL DEFAULT 0,
+  ServiceChargeVAT DECIMAL(12,2) NOT NULL DEFAULT 0,
+  TransactionExcludeVAT DECIMAL(12,2) NOT NULL DEFAULT 0,
+  PRIMARY KEY (TransactionID, ComputerID)
+);
+CREATE TABLE TransactionTable (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  TableID INT NOT NULL,
+  PRIMARY KEY (TransactionID, ComputerID, TableID)
+);
+
+-- The orders of a sale. A comment is an order too (ProductSetType 14, or 15 with a price),
+-- linked to its order by OrderLinkID. OrderPrintStatus 0 waits to be sent to the kitchen;
+-- 1 (5 bonus, 6 spa) was sent at SubmitOrderDateTime.
+CREATE TABLE OrderDetailFront (
+  OrderDetailID INT NOT NULL,
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  ProductID INT NOT NULL,
+  Amount DECIMAL(12,3) NOT NULL DEFAULT 1,
+  Price DECIMAL(12,2) NOT NULL DEFAULT 0,
+  OrderStatusID INT NOT NULL DEFAULT 1,
+  SaleMode INT NOT NULL DEFAULT 1,
+  OrderLinkID INT NOT NULL DEFAULT 0,
+  OrderGroupID INT NOT NULL DEFAULT 0,
+  SeatNo VARCHAR(10) NOT NULL DEFAULT '',
+  SplitNo INT NOT NULL DEFAULT -1,
+  Comment VARCHAR(200) NOT NULL DEFAULT '',
+  PrinterID INT NULL,
+  PrintGroup INT NULL,
+  OrderPrintStatus INT NOT NULL DEFAULT 0,
+  OrderStaffID INT NOT NULL DEFAULT 0,
+  OrderComputerID INT NOT NULL DEFAULT 0,
+  OrderTableID INT NOT NULL DEFAULT 0,
+  SubmitOrderDateTime DATETIME NULL,
+  PRIMARY KEY (OrderDetailID, TransactionID, ComputerID)
+);
+CREATE TABLE OrderGroupFront (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  OrderGroupID INT NOT NULL,
+  GroupNoPrintName VARCHAR(50) NOT NULL DEFAULT '',
+  PRIMARY KEY (TransactionID, ComputerID, OrderGroupID)
+);
+
+-- Checker numbers (HasCheckerSystem 1 and 2): a running number of the shop's sale day for each
+-- order sent to the kitchen.
+CREATE TABLE OrderProcessDetailFront (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  OrderDetailID INT NOT NULL,
+  ShopID INT NOT NULL,
+  SaleDate DATE NOT NULL,
+  ProcessOrderNo INT NOT NULL,
+  TableID INT NOT NULL DEFAULT 0,
+  GroupNo INT NOT NULL DEFAULT 0,
+  OrderFromComputerID INT NOT NULL DEFAULT 0,
+  PRIMARY KEY (TransactionID, ComputerID, OrderDetailID)
+);
+
+-- Which order prints on which printer, while one computer submits or reprints.
+CREATE TABLE PrinterDetailTemp (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  OrderDetailID INT NOT NULL,
+  PrinterID INT NOT NULL,
+  ForPrintKDSType INT NOT NULL DEFAULT 0,
+  PrintFromComputerID INT NOT NULL,
+  PRIMARY KEY (TransactionID, ComputerID, OrderDetailID, PrinterID, PrintFromComputerID)
+);
+
+-- Order book (computer RecordInOrderBook): the book and number each submitted order went with.
+CREATE TABLE OrderBookRecord (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  OrderDetailID INT NOT NULL,
+  OrderBookNo VARCHAR(20) NOT NULL DEFAULT '',
+  OrderNumber INT NOT NULL DEFAULT 0,
+  PRIMARY KEY (TransactionID, ComputerID, OrderDetailID)
+);
+
+-- Paper print numbers ("P# n" on a ticket) of submitted orders.
+CREATE TABLE OrderPrintNoRecord (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  OrderDetailID INT NOT NULL,
+  PrintNo INT NOT NULL,
+  PRIMARY KEY (TransactionID, ComputerID, OrderDetailID)
+);
+
+-- Deposit sale mode (sale mode 4) of a shop: the printers its orders go to (a comma list of
+-- printer IDs) and whether its tickets carry the deposit details (1: short date, 2: long date).
+CREATE TABLE DepositSaleModeConfig (
+  ShopID INT NOT NULL PRIMARY KEY,
+  PrinterIDForJobOrder VARCHAR(100) NOT NULL DEFAULT '',
+  PrintDepositDetailInJobOrder INT NOT NULL DEFAULT 0
 );

@@ -310,7 +310,7 @@ Partial Public Class POSPrintJobOrder
 
             ' Runs before printing, after SaleMode has already been read into
             ' transactionSaleMode.
-            JobOrderSQL.UpdateZeroSaleModeInOrderToDineInSaleMode(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transID)
+            JobOrderSQL.UpdateZeroSaleModeInOrderToDineInSaleMode(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID)
 
             SubmitAndPrintProduct = SubmitAndPrintProduct(transID, comID, transactionSaleMode, tableID, orderStaffID, orderStaffCode, orderStaffFirstName, orderStaffLastName, saleDate, orderFromComID, isSplitTransaction, False, resultText)
         End If

@@ -167,12 +167,13 @@ Namespace FrontUtil
         End Function
 
         ''' <summary>
-        ''' Program properties and the company the program is set up for.
+        ''' Program properties, the company the program is set up for and the columns of the orders.
         ''' </summary>
         Public Shared Sub SetPOSMainProperty(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection)
             POSProgramPropertyList = dbUtil.List("SELECT PropertyID, PropertyValue, PropertyTextValue FROM ProgramProperty", conn)
             Dim dtMainProperty As DataTable = dbUtil.List("SELECT MainSystemCompany FROM POSMainProperty", conn)
             If dtMainProperty.Rows.Count > 0 Then POSMainSystemCompany = CType(dtMainProperty.Rows(0)("MainSystemCompany"), MainSystemForCompany)
+            dtOrderDetailField = POSDBSQLFront.POSUtilSQL.GetTableInfo(dbUtil, conn, "OrderDetailFront")
         End Sub
 
         ''' <summary>
@@ -199,6 +200,17 @@ Namespace FrontUtil
             POSShopID = shopID
             POSShopProperty = dtShop.Rows(0)
             POSCurrentInterface = CType(POSShopProperty("ShopType"), ShopType)
+            POSAssignSeatWhenOrder = CBool(POSShopProperty("AssignSeatWhenOrder"))
+            POSAssignGroupNoWhenOrder = CBool(POSShopProperty("AssignGroupNoWhenOrder"))
+            POSDisplayPriceAtProductSetParent = CBool(POSShopProperty("DisplayPriceAtProductSetParent"))
+            POSAddProductInProductSetInOrder = CBool(POSShopProperty("AddProductInProductSetInOrder"))
+            POSCalculateAllStepProcessTime = CBool(POSShopProperty("CalculateAllStepProcessTime"))
+            DepositSaleMode_ConfigSetting = New DepositSaleMode_ConfigSettingData
+            Dim dtDeposit As DataTable = dbUtil.List("SELECT PrinterIDForJobOrder, PrintDepositDetailInJobOrder FROM DepositSaleModeConfig WHERE ShopID = @p0", conn, shopID)
+            If dtDeposit.Rows.Count > 0 Then
+                DepositSaleMode_ConfigSetting.PrinterIDForJobOrder = CStr(dtDeposit.Rows(0)("PrinterIDForJobOrder")).Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
+                DepositSaleMode_ConfigSetting.PrintDepositDetailInJobOrder = CInt(dtDeposit.Rows(0)("PrintDepositDetailInJobOrder"))
+            End If
         End Sub
 
         Public Shared Sub SetShopPropertyAndOperateTimeVAT(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal computerID As Integer, ByVal programFor As clsUtilData.ProgramFor)
@@ -232,7 +244,7 @@ Namespace FrontUtil
 
         Public Class DepositSaleMode_ConfigSettingData
             Public PrintDepositDetailInJobOrder As Integer
-            Public PrinterIDForJobOrder As String()
+            Public PrinterIDForJobOrder As String() = {}
         End Class
 
         Public Enum ProgramFor

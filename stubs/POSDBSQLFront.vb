@@ -5,11 +5,14 @@ Namespace POSDBSQLFront
 
     Public Class POSManageTransaction
         Public Shared Function GetTransactionDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean) As DataTable
-            Throw New NotImplementedException("P-SUBMIT")
+            Return dbUtil.List("SELECT ShopID, SaleDate, SaleMode, TableID, IsSplitTransaction, ServiceCharge, ServiceChargeVAT, TransactionExcludeVAT" &
+                               " FROM OrderTransactionFront WHERE TransactionID = @p0 AND ComputerID = @p1", conn, transID, computerID)
         End Function
 
         Public Shared Function GetTransactionSaleMode(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean) As Integer
-            Throw New NotImplementedException("P-SUBMIT")
+            Dim dtTransaction As DataTable = GetTransactionDetail(dbUtil, conn, transID, computerID, isFrontTable)
+            If dtTransaction.Rows.Count = 0 Then Return 0
+            Return CInt(dtTransaction.Rows(0)("SaleMode"))
         End Function
 
         Public Shared Function GetTransactionSaleDate(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As Date
@@ -17,7 +20,9 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetTableName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal tableID As Integer) As String
-            Throw New NotImplementedException("P-SUBMIT")
+            Dim dtTable As DataTable = dbUtil.List("SELECT TableName FROM TableNo WHERE TableID = @p0", conn, tableID)
+            If dtTable.Rows.Count = 0 Then Return ""
+            Return CStr(dtTable.Rows(0)("TableName"))
         End Function
 
         Public Shared Function GetDepositTransactionDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As DataTable

@@ -147,7 +147,7 @@ Namespace POSTypeClass
 
     Public Enum SaleMode
         WaitFood = 2
-        DepositSaleMode = 8
+        DepositSaleMode = 4
     End Enum
 
     Public Enum ShopType

@@ -4,7 +4,7 @@
 Namespace pRoMiSeProgramProperty
 
     Public Enum BackendProgramProperty
-        IsUseTELROMEXQueueForKDSAndFront = 146
+        IsUseTELROMEXQueueForKDSAndFront = 141
     End Enum
 
     Public Class ProgramPropertyFunction
@@ -53,11 +53,11 @@ Namespace pRoMiSeProgramProperty
         End Function
 
         Public Enum ProgramProperty
-            StartGroupNoForDeliveryGroupMealWhenPrint = 141
-            PrintInquiryOrder = 142
-            PrintProductPriceForCustomer = 143
-            SetPaperPrintNoForOrderForPrintWhenSubmitOrder = 144
-            PrintBillReceiptReferenceNo = 145
+            StartGroupNoForDeliveryGroupMealWhenPrint = 26
+            PrintInquiryOrder = 44
+            PrintProductPriceForCustomer = 59
+            SetPaperPrintNoForOrderForPrintWhenSubmitOrder = 22
+            PrintBillReceiptReferenceNo = 82
         End Enum
     End Class
 

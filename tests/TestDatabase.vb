@@ -56,4 +56,45 @@ Friend Module TestDatabase
         Return Path.Combine(folder, "POSConfig.xml")
     End Function
 
+    Friend Function Scalar(ByVal conn As MySqlConnection, ByVal sql As String) As Object
+        Return New MySqlCommand(sql, conn).ExecuteScalar()
+    End Function
+
+    ''' <summary>
+    ''' A shop as a front sees it: shop 1 with front computer 1 (its printer KITCHEN1) and the
+    ''' print manager computer 9, kitchen printers 10 (KITCHEN1) and 20 (BAR), a table, staff,
+    ''' products and sale transaction 100 of computer 1 on table 5 with its waiting orders. The
+    ''' front's settings are then loaded into clsUtilData.
+    ''' </summary>
+    Friend Function OpenShopWithOrders(ByVal hasCheckerSystem As Integer) As MySqlConnection
+        Dim conn As MySqlConnection = OpenEmptyDatabase()
+        Run(conn, "INSERT INTO ShopProperty (ShopID, ShopName, ShopType, HasCheckerSystem) VALUES (1, 'Main', 1, " & hasCheckerSystem & ");" &
+                  "INSERT INTO ComputerName (ComputerID, ComputerName, ShopID, PrinterName) VALUES (1, 'FRONT-1', 1, 'KITCHEN1'), (9, 'PRINT-MANAGER', 1, NULL);" &
+                  "INSERT INTO SaleDateOfShop (ShopID, SaleDate) VALUES (1, '2026-12-15');" &
+                  "INSERT INTO Printers (PrinterID, PrinterName, PrinterDeviceName, PrinterStatus) VALUES (10, 'Kitchen', 'KITCHEN1', 1), (20, 'Bar', 'BAR', 1);" &
+                  "INSERT INTO SaleMode (SaleModeID, SaleModeName, PrefixTextPrinting) VALUES (1, 'Dine In', ''), (2, 'Take Away', 'TA ');" &
+                  "INSERT INTO TableNo (TableID, TableName) VALUES (5, 'T5');" &
+                  "INSERT INTO Staffs (StaffID, StaffCode, StaffFirstName, StaffLastName) VALUES (7, 'S07', 'Somchai', 'Jaidee');" &
+                  "INSERT INTO Products (ProductID, ProductName, ProductSetType) VALUES (1, 'Fried Rice', 0), (2, 'Green Curry', 0), (3, 'Iced Tea', 0), (50, 'No Chili', 14);" &
+                  "INSERT INTO ProductPrinter (ProductID, PrinterID) VALUES (1, 10), (2, 10), (3, 20);" &
+                  "INSERT INTO OrderTransactionFront (TransactionID, ComputerID, ShopID, SaleDate, SaleMode, TableID, NoCustomer) VALUES (100, 1, 1, '2026-12-15', 1, 5, 2);" &
+                  "INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, OrderLinkID) VALUES" &
+                  " (1, 100, 1, 1, 2, 60, 0), (2, 100, 1, 2, 1, 80, 0), (3, 100, 1, 3, 3, 25, 0), (4, 100, 1, 50, 1, 0, 1);")
+        LoadFrontSettings(conn, 1)
+        Return conn
+    End Function
+
+    ''' <summary>
+    ''' What a front program does at its start: read its config file and its computer's and
+    ''' shop's settings into clsUtilData.
+    ''' </summary>
+    Friend Sub LoadFrontSettings(ByVal conn As MySqlConnection, ByVal computerID As Integer)
+        Dim dbUtil As New POSMySQL.POSControl.CDBUtil
+        FrontUtil.clsUtilData.InitailProgramFrontVariable(CopyOfExampleConfig(), True, True, True, True, True)
+        FrontUtil.clsUtilData.SetPOSMainProperty(dbUtil, conn)
+        FrontUtil.clsUtilData.SetPOSComputerPropertyAndPaymentAvailable(dbUtil, conn, computerID, 0, 0)
+        FrontUtil.clsUtilData.SetShopPropertyAndOperateTimeVAT(dbUtil, conn, 1, computerID)
+        FrontUtil.clsUtilData.POSCurrentDate = New Date(2026, 12, 15)
+    End Sub
+
 End Module

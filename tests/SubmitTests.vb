@@ -1,0 +1,76 @@
+Imports FrontUtil
+Imports POSMySQL.POSControl
+
+Public Class SubmitTests
+
+    Private Function Submit(ByVal conn As MySql.Data.MySqlClient.MySqlConnection, ByRef resultText As String) As Boolean
+        Dim front As New POSPrintJobOrder.POSPrintJobOrder(New CDBUtil, conn)
+        Return front.SubmitAndPrintProduct(100, 1, 5, 7, "S07", "Somchai", "Jaidee", New Date(2026, 12, 15), 1, False, resultText)
+    End Function
+
+    <Fact>
+    Public Sub SubmitPrintsOneTicketPerPrinterAndMarksTheOrdersSent()
+        Using conn = TestDatabase.OpenShopWithOrders(0)
+            PrintedPdf.ClearQueues()
+            Dim resultText As String = "not set"
+
+            Assert.True(Submit(conn, resultText))
+
+            Dim kitchen = PrintedPdf.Tickets("KITCHEN1")
+            Assert.Equal(1, kitchen.Count)
+            Assert.Contains("T5", kitchen(0))
+            Assert.Contains("S07 Somchai", kitchen(0))
+            Assert.Contains("2 Fried Rice", kitchen(0))
+            Assert.Contains("1 Green Curry", kitchen(0))
+            Assert.Contains("No Chili", kitchen(0))
+            Assert.DoesNotContain("Iced Tea", kitchen(0))
+            Dim bar = PrintedPdf.Tickets("BAR")
+            Assert.Equal(1, bar.Count)
+            Assert.Contains("3 Iced Tea", bar(0))
+            Assert.Equal("", resultText)
+            Assert.Equal(0L, TestDatabase.Scalar(conn, "SELECT COUNT(*) FROM OrderDetailFront WHERE OrderPrintStatus = 0 OR SubmitOrderDateTime IS NULL OR OrderStaffID <> 7"))
+            Assert.Equal(0L, TestDatabase.Scalar(conn, "SELECT COUNT(*) FROM PrinterDetailTemp"))
+
+            PrintedPdf.ClearQueues()
+            Assert.True(Submit(conn, resultText))
+            Assert.Empty(PrintedPdf.Tickets("KITCHEN1"))
+            Assert.Empty(PrintedPdf.Tickets("BAR"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PrintManagerLeavesOffOrdersOfAPrinterNotInUse()
+        Using conn = TestDatabase.OpenShopWithOrders(0)
+            TestDatabase.Run(conn, "UPDATE Printers SET PrinterStatus = 0 WHERE PrinterID = 20; UPDATE OrderDetailFront SET SaleMode = 0 WHERE OrderDetailID = 2;")
+            TestDatabase.LoadFrontSettings(conn, 9)
+            Dim printManager As New POSPrintJobOrder.POSPrintJobOrder(New CDBUtil, conn, TestDatabase.CopyOfExampleConfig(), 9, 1)
+            PrintedPdf.ClearQueues()
+
+            Assert.True(printManager.SubmitAndPrintProduct(100, 1, 5, 7, New Date(2026, 12, 15), 1, ""))
+
+            Dim kitchen = PrintedPdf.Tickets("KITCHEN1")
+            Assert.Equal(1, kitchen.Count)
+            Assert.Contains("Green Curry", kitchen(0))
+            Assert.Contains("S07 Somchai", kitchen(0))
+            Assert.Empty(PrintedPdf.Tickets("BAR"))
+            ' The print manager's submit turns sale mode 0 into dine in on the transaction's own computer.
+            Assert.Equal(1, CInt(TestDatabase.Scalar(conn, "SELECT SaleMode FROM OrderDetailFront WHERE OrderDetailID = 2")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CheckerSystemNumbersTheOrdersSent()
+        Using conn = TestDatabase.OpenShopWithOrders(1)
+            TestDatabase.Run(conn, "INSERT INTO OrderProcessDetailFront (TransactionID, ComputerID, OrderDetailID, ShopID, SaleDate, ProcessOrderNo) VALUES (99, 1, 1, 1, '2026-12-15', 41);")
+            PrintedPdf.ClearQueues()
+
+            Assert.True(Submit(conn, ""))
+
+            Dim numbers = (New CDBUtil).List("SELECT OrderDetailID, ProcessOrderNo FROM OrderProcessDetailFront WHERE TransactionID = 100 ORDER BY OrderDetailID", conn)
+            Assert.Equal({1, 2, 3}, numbers.Rows.Cast(Of DataRow).Select(Function(row) CInt(row("OrderDetailID"))).ToArray())
+            Assert.Equal({42, 43, 44}, numbers.Rows.Cast(Of DataRow).Select(Function(row) CInt(row("ProcessOrderNo"))).ToArray())
+            Assert.Contains("# 44", PrintedPdf.Tickets("BAR")(0))
+        End Using
+    End Sub
+
+End Class
