@@ -40,11 +40,11 @@ Namespace POSDBSQLFront
 
     Public Class POSMemberStaff
         Public Shared Function GetStaffDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal staffID As Integer) As DataTable
-            Throw New NotImplementedException("P-SUBMIT")
+            Return dbUtil.List("SELECT StaffID, StaffCode, StaffFirstName, StaffLastName, Activated FROM Staffs WHERE StaffID = @p0", conn, staffID)
         End Function
 
         Public Shared Function GetStaffDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal staffCode As String) As DataTable
-            Throw New NotImplementedException("P-SUBMIT")
+            Return dbUtil.List("SELECT StaffID, StaffCode, StaffFirstName, StaffLastName, Activated FROM Staffs WHERE StaffCode = @p0", conn, staffCode)
         End Function
 
         Public Shared Function GetMemberDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal memberID As Integer) As DataTable
