@@ -18,34 +18,6 @@ Public Module JobOrderSQL
         Return POSUtilSQL.GetTableInfo(dbUtil, conn, "PrintJobOrderDetail")
     End Function
 
-    Public Function GetDeliveryConfigSettingForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection) As DataTable
-        Throw New NotImplementedException("P-FORMS")
-    End Function
-
-    Public Function GetPrinterTemperaryReDirectTo(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal isForKDS As Integer, ByVal withStaffDetail As Boolean) As DataTable
-        Throw New NotImplementedException("P-KDS")
-    End Function
-
-    Public Function GetLastTemperaryReDirectToPrinterID(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal isForKDS As Integer) As Integer
-        Throw New NotImplementedException("P-KDS")
-    End Function
-
-    Public Sub ResetPrinterTemperaryReDirectTo(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal isForKDS As Integer, ByVal productLevelID As Integer)
-        Throw New NotImplementedException("P-KDS")
-    End Sub
-
-    Public Sub SetPrinterTemperaryReDirectTo(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal isForKDS As Integer, ByVal productLevelID As Integer, ByVal toPrinterID As Integer, ByVal staffID As Integer, ByVal updateDateTime As String)
-        Throw New NotImplementedException("P-KDS")
-    End Sub
-
-    Public Sub InsertPrinterTemperaryReDirectToHistory(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal isForKDS As Integer, ByVal productLevelID As Integer, ByVal toPrinterID As Integer, ByVal isSetRedirect As Integer, ByVal staffID As Integer, ByVal historyDateTime As String)
-        Throw New NotImplementedException("P-KDS")
-    End Sub
-
-    Public Function GetAllKDSOrderProcessForRedirectToPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal saleDate As String) As DataTable
-        Throw New NotImplementedException("P-KDS")
-    End Function
-
     Public Function GetPrinterDeviceName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal printerID As Integer) As String
         Dim dtPrinter As DataTable = dbUtil.List("SELECT PrinterDeviceName FROM Printers WHERE PrinterID = @p0", conn, printerID)
         If dtPrinter.Rows.Count = 0 Then Return ""
@@ -58,16 +30,8 @@ Public Module JobOrderSQL
         Return CStr(dtComputer.Rows(0)("PrinterName"))
     End Function
 
-    Public Function GetComputerName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal computerID As Integer) As String
-        Throw New NotImplementedException("P-REPRINT")
-    End Function
-
     Public Function GetCheckerPrinterIDForComputer(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal computerID As Integer) As String
         Throw New NotImplementedException("P-SUBMIT")
-    End Function
-
-    Public Function IsComputerMobileOriOrder(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal computerID As Integer) As Boolean
-        Throw New NotImplementedException("P-DBMODE")
     End Function
 
     Public Function GetPrinterList(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal printerID As Integer) As DataTable
@@ -102,10 +66,6 @@ Public Module JobOrderSQL
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function GetSeatName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal seatID As Integer) As DataTable
-        Throw New NotImplementedException("P-KDS")
-    End Function
-
     Public Function GetStaffDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal staffIDList As String) As DataTable
         Dim parameterValues As New List(Of Object)
         Return dbUtil.List("SELECT StaffID, StaffCode, StaffFirstName, StaffLastName FROM Staffs WHERE StaffID IN (" & InList(staffIDList, parameterValues) & ")", conn, parameterValues.ToArray())
@@ -123,10 +83,6 @@ Public Module JobOrderSQL
         dbUtil.Execute("UPDATE OrderDetailFront SET SaleMode = 1 WHERE TransactionID = @p0 AND ComputerID = @p1 AND SaleMode = 0", conn, transID, computerID)
     End Sub
 
-    Public Function GetTransactionQueueNo(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFromTempTable As Boolean) As String
-        Throw New NotImplementedException("P-REPRINT")
-    End Function
-
     Public Function GetNameAndNumberOfCustomer(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean) As DataTable
         Return dbUtil.List("SELECT NoCustomer, QueueName FROM OrderTransactionFront WHERE TransactionID = @p0 AND ComputerID = @p1", conn, transID, computerID)
     End Function
@@ -138,18 +94,6 @@ Public Module JobOrderSQL
     Public Function GetTableNoForTransaction(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As DataTable
         Return dbUtil.List("SELECT tt.TableID, t.TableName FROM TransactionTable tt INNER JOIN TableNo t ON t.TableID = tt.TableID" &
                            " WHERE tt.TransactionID = @p0 AND tt.ComputerID = @p1 ORDER BY t.TableName", conn, transID, computerID)
-    End Function
-
-    Public Function GetTableZoneAndName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal tableID As Integer) As DataTable
-        Throw New NotImplementedException("P-FORMS")
-    End Function
-
-    Public Function GetMemberReligionForHospital(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal memberDiscountID As Integer) As DataTable
-        Throw New NotImplementedException("P-FORMS")
-    End Function
-
-    Public Function GetMoveTableFromTransactionDetailFromMoveToTransaction(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal moveToTransID As Integer, ByVal moveToComputerID As Integer, ByVal moveOrderIDList As String, ByVal isFromTempTable As Boolean) As DataTable
-        Throw New NotImplementedException("P-REPRINT")
     End Function
 
     Public Function GetTransactionTotalPriceAndDiscountDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderIDList As String, ByVal isFromTempTable As Boolean, ByVal dataFromDepositOrder As Boolean) As DataTable
@@ -176,20 +120,8 @@ Public Module JobOrderSQL
         Throw New NotImplementedException("P-SUBMIT")
     End Sub
 
-    Public Function GetListOfOrderDetailID(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal statusList As String) As String
-        Throw New NotImplementedException("P-REPRINT")
-    End Function
-
-    Public Function GetOrderDetailIDFromOrderLink(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal isFromFrontTable As Boolean) As DataTable
-        Throw New NotImplementedException("P-REPRINT")
-    End Function
-
     Public Function GetProductForUpdateOutOfStockProduct(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal whereProductID As String) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
-    End Function
-
-    Public Function GetProductSetFromFlexibleProductForHospital(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal productID As Integer) As DataTable
-        Throw New NotImplementedException("P-FORMS")
     End Function
 
     Public Function GetSelectComponentForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailID As Integer, ByVal productID As Integer, ByVal saleMode As Integer, ByVal saleDate As Date, ByVal flag As Boolean, ByVal isFromTempTable As Boolean) As DataTable
@@ -199,18 +131,6 @@ Public Module JobOrderSQL
                            " WHERE od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID = @p2 AND pc.ProductID = @p3 ORDER BY pc.MaterialName",
                            conn, transID, computerID, orderDetailID, productID)
     End Function
-
-    Public Function GetReprintHeaderText(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal frontFunctionID As Integer, ByVal shopID As Integer) As String
-        Throw New NotImplementedException("P-REPRINT")
-    End Function
-
-    Public Sub UpdateNoReprintOrder(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal noReprint As Integer, ByVal isFromTempTable As Boolean, ByVal isEditWithPromotionCard As Boolean)
-        Throw New NotImplementedException("P-REPRINT")
-    End Sub
-
-    Public Sub InsertReprintOrderHistory(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailID As Integer, ByVal tableID As Integer, ByVal productID As Integer, ByVal productName As String, ByVal amount As Decimal, ByVal reprintComputerID As Integer, ByVal staffID As Integer, ByVal reprintDateTime As String, ByVal frontFunctionID As Integer)
-        Throw New NotImplementedException("P-REPRINT")
-    End Sub
 
     Public Function ListOfOrderForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal printToKitchen As Integer, ByVal kioskIsExpressKitchen As Boolean, ByVal orderFromComID As Integer) As DataTable
         ' The orders not sent yet, each with the printer of its product (the lowest ID when it has
@@ -246,10 +166,6 @@ Public Module JobOrderSQL
             dbUtil.Execute(insertInto & "SELECT od.TransactionID, od.ComputerID, od.OrderDetailID, pr.PrinterID, " & kdsTypeParameter & ", @p2 FROM OrderDetailFront od, Printers pr" &
                            " WHERE" & orderFilter & " AND pr.PrinterID IN (" & InList(String.Join(",", secondIDList), parameterValues) & ")", conn, parameterValues.ToArray())
         End If
-    End Sub
-
-    Public Sub CheckAndRemoveNotPrintMelnevexDeliveryInPrinterDetailTemp(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFromTempTable As Boolean, ByVal shopID As Integer)
-        Throw New NotImplementedException("P-FORMS")
     End Sub
 
     Public Sub DeleteDataInPrinterDetailTemp(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal printFromComputerID As Integer)
@@ -306,10 +222,6 @@ Public Module JobOrderSQL
         Throw New NotImplementedException("P-SUBMIT")
     End Function
 
-    Public Function GetOrderForPrintToHospital(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal isFrontTable As Boolean, ByRef dtComponent As DataTable, ByRef dtUdOption As DataTable) As DataTable
-        Throw New NotImplementedException("P-FORMS")
-    End Function
-
     Public Function GetSummaryPriceHeaderFooter(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal headerFooterType As Integer) As DataTable
         Throw New NotImplementedException("P-SUBMIT")
     End Function
@@ -328,114 +240,6 @@ Public Module JobOrderSQL
                                     conn, transaction, parameterValues.ToArray())
     End Sub
 
-    Public Function GetOrderIDNotAlreadyInKDSOrderProcessDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByRef newOrderDetailIDs As Integer()) As String
-        Throw New NotImplementedException("P-KDS")
-    End Function
-
-    Public Function GetAllOrderIDInKDSOrderProcessDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As String
-        Throw New NotImplementedException("P-KDS")
-    End Function
-
-    Public Sub InsertKDSRefreshData(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal fromComputerID As String, ByVal refreshKDSIDList As String, ByVal refreshType As Integer, ByVal submitDateTime As String)
-        Throw New NotImplementedException("P-KDS")
-    End Sub
-
-    Public Function GetKDSOrderProcessForAutoPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderProcessDetailIDList As String) As DataTable
-        Throw New NotImplementedException("P-KDS")
-    End Function
-
-    Public Sub UpdatePrinterIDInKDSOrderProcessDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderProcessDetailIDList As String, ByVal kdsStep As Integer, ByVal toPrinterID As Integer)
-        Throw New NotImplementedException("P-KDS")
-    End Sub
-
-    Public Function GetKDSProcessHeader(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal processIDList As String, ByVal isFromTempTable As Boolean) As DataTable
-        Throw New NotImplementedException("P-KDS")
-    End Function
-
-    Public Function GetKDSOrderForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal processIDList As String, ByVal kdsStepList As String, ByVal kdsID As Integer, ByVal orderDetailIDList As String, ByVal isFromTempTable As Boolean, ByVal printFromComputerID As Integer) As DataTable
-        Throw New NotImplementedException("P-KDS")
-    End Function
-
-    Public Function GetKDSPrintJobOrderDetailForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal printDateTime As Date, ByVal isFrontTable As Boolean) As DataTable
-        Throw New NotImplementedException("P-KDS")
-    End Function
-
-    Public Sub MovePrintKDSJobOrderDetailToRealTable(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal dtKDSPrintJobOrderField As DataTable, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNoList As String, ByVal printDateTime As String, ByVal serverDateTime As String, ByVal printComputerID As Integer, ByVal printStatus As Integer)
-        Throw New NotImplementedException("P-KDS")
-    End Sub
-
-    Public Sub DeleteFinishPrintKDSJobOrderDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNoList As String)
-        Throw New NotImplementedException("P-KDS")
-    End Sub
-
-    Public Function GetPrintJobOrderPrintNo(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal saleDate As Date, ByVal isForKDS As Boolean) As Integer
-        Throw New NotImplementedException("P-DBMODE")
-    End Function
-
-    Public Function GenerateStringForAddPrintJobOrderLineDetail(ByVal transID As Integer, ByVal computerID As Integer, ByVal printNo As Integer, ByVal lineNo As Integer, ByVal printAtLeft As String, ByVal printAtCenter As String, ByVal printAtRight As String, ByVal extraText As String, ByVal lineType As Integer, ByVal useFontType As Integer, ByVal isPrintRedColor As Integer, ByVal isPrintSummary As Integer, ByVal printerID As Integer, ByVal printerName As String, ByVal printerProperty As String, ByVal saleDate As String) As String
-        Throw New NotImplementedException("P-DBMODE")
-    End Function
-
-    Public Function GenerateStringForAddPrintJobOrder(ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailID As Integer, ByVal printNo As Integer, ByVal isPrintSummary As Integer, ByVal insertDateTime As String, ByVal saleDate As String, ByVal orderFromComID As Integer, ByVal printStatus As Integer) As String
-        Throw New NotImplementedException("P-DBMODE")
-    End Function
-
-    Public Function GenerateStringForAddKDSPrintJobOrder(ByVal dtKDSPrintJobOrderField As DataTable, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailID As Integer, ByVal kdsProcessID As Integer, ByVal kdsStep As Integer, ByVal kdsID As Integer, ByVal printNo As Integer, ByVal printKDSType As Integer, ByVal saleMode As Integer, ByVal saleModeName As String, ByVal productHeader As String, ByVal productName As String, ByVal productComment As String, ByVal productSetType As Integer, ByVal orderLinkID As Integer, ByVal amount As Decimal, ByVal kdsDate As String, ByVal kdsStartTime As String, ByVal kdsFinishTime As String, ByVal processStartTime As String, ByVal processFinishTime As String, ByVal processMinute As Integer, ByVal displayTableName As String, ByVal seatNo As String, ByVal kdsOrderNo As Integer, ByVal kdsStatus As Integer, ByVal printStaffName As String, ByVal insertDateTime As String, ByVal printerID As Integer, ByVal printerName As String, ByVal printerProperty As String, ByVal orderFromComID As Integer, ByVal printStatus As Integer) As String
-        Throw New NotImplementedException("P-KDS")
-    End Function
-
-    Public Sub AddDataIntoPrintJobLineDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal valuesSQL As String)
-        Throw New NotImplementedException("P-DBMODE")
-    End Sub
-
-    Public Sub AddDataIntoPrintJobDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal valuesSQL As String)
-        Throw New NotImplementedException("P-DBMODE")
-    End Sub
-
-    Public Sub AddDataIntoKDSPrintJobDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal dtKDSPrintJobOrderField As DataTable, ByVal valuesSQL As String)
-        Throw New NotImplementedException("P-KDS")
-    End Sub
-
-    Public Function GetAllTransactionPrintNoInJobOrderDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal computerIDList As String, ByVal saleDate As Date) As DataTable
-        Throw New NotImplementedException("P-DBMODE")
-    End Function
-
-    Public Function GetAllTransactionPrintJobOrderDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal computerIDList As String, ByVal saleDate As Date) As DataTable
-        Throw New NotImplementedException("P-DBMODE")
-    End Function
-
-    Public Function GetPrintJobOrderLineDetailForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean, ByVal printerID As Integer, ByVal printDateTime As Date, ByVal flag As Boolean, ByVal groupOfPrintNo As String) As DataTable
-        Throw New NotImplementedException("P-DBMODE")
-    End Function
-
-    Public Function GetPrintJobOrderDetailForPrintHospitalForm(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean, ByVal printDateTime As Date, ByVal flag As Boolean, ByVal groupOfPrintNo As String) As DataTable
-        Throw New NotImplementedException("P-FORMS")
-    End Function
-
-    Public Function GetPrintJobOrderLineDetailForPrintHospitalForm(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNo As String, ByVal isFrontTable As Boolean) As DataTable
-        Throw New NotImplementedException("P-FORMS")
-    End Function
-
-    Public Sub UpdatePrinterNameInPrintJobOrderLineDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean, ByVal groupOfPrintNo As String, ByVal printerName As String)
-        Throw New NotImplementedException("P-DBMODE")
-    End Sub
-
-    Public Sub MovePrintJobOrderDetailToRealTable(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal dtPrintJobOrderField As DataTable, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNoList As String, ByVal printDateTime As String, ByVal serverDateTime As String, ByVal printComputerID As Integer, ByVal printStatus As Integer)
-        Throw New NotImplementedException("P-DBMODE")
-    End Sub
-
-    Public Sub UpdatePrintJobOrderStatus(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNoList As String, ByVal printStatus As Integer, ByVal isFrontTable As Boolean, ByVal isForKDS As Boolean)
-        Throw New NotImplementedException("P-DBMODE")
-    End Sub
-
-    Public Sub InsertPrintJobOrderRecordLog(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNoList As String, ByVal printDateTime As String, ByVal printComputerID As Integer, ByVal isForKDS As Boolean)
-        Throw New NotImplementedException("P-DBMODE")
-    End Sub
-
-    Public Function ListTransactionInPrintJobOrderLineDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal saleDate As Date, ByVal isFrontTable As Boolean) As DataTable
-        Throw New NotImplementedException("P-DBMODE")
-    End Function
-
     Public Function GetMaxPrintNoRecord(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As Integer
         Throw New NotImplementedException("P-SUBMIT")
     End Function
@@ -444,13 +248,6 @@ Public Module JobOrderSQL
         Throw New NotImplementedException("P-SUBMIT")
     End Sub
 
-    Public Function GetPrintNoRecordForPrintOrder(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal isTempTable As Boolean) As DataTable
-        Throw New NotImplementedException("P-REPRINT")
-    End Function
-
-    Public Sub SendMessageToPrintManager(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal fromComputerID As Integer, ByVal fromStaffID As Integer, ByVal tableID As Integer, ByVal noteForPrint As String)
-        Throw New NotImplementedException("P-DBMODE")
-    End Sub
     ' Puts the IDs of a comma list ("11, 12") in parameterValues and gives their parameters
     ' ("@p3, @p4"); an empty list gives NULL, which matches nothing.
     Private Function InList(ByVal idList As String, ByVal parameterValues As List(Of Object)) As String
