@@ -107,6 +107,14 @@ Namespace FrontUtil
         Public Shared StringFormat_PrintReceiptTime As String = "HH:mm"
         Public Shared StringFormat_PrintReceiptDateTime As String = "dd/MM/yyyy HH:mm"
 
+        ' Where the other programs listen: the print manager (print jobs kept in the database,
+        ' KDS refreshes) and the queue display. The config file's PrintManager and QueueDisplay
+        ' elements name them; unset, nothing is sent.
+        Public Shared POSPrintManagerAddress As String = ""
+        Public Shared POSPrintManagerPort As Integer
+        Public Shared POSQueueDisplayAddress As String = ""
+        Public Shared POSQueueDisplayPort As Integer
+
         ' Folder of the log files; the config file's LogFile element names it.
         Private Shared logFolder As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Log")
 
@@ -116,6 +124,17 @@ Namespace FrontUtil
         Public Shared Sub InitailProgramFrontVariable(ByVal xmlConfigFilePath As String, ByVal loadLogSetting As Boolean, ByVal loadStringFormat As Boolean, ByVal loadReceiptPrinter As Boolean, ByVal loadLanguage As Boolean, ByVal loadJobOrderFont As Boolean)
             Dim config As XElement = XDocument.Load(xmlConfigFilePath).Root
             Dim configElement As XElement
+
+            configElement = config.Element("PrintManager")
+            If configElement IsNot Nothing Then
+                POSPrintManagerAddress = configElement.@Address
+                POSPrintManagerPort = CInt(configElement.@Port)
+            End If
+            configElement = config.Element("QueueDisplay")
+            If configElement IsNot Nothing Then
+                POSQueueDisplayAddress = configElement.@Address
+                POSQueueDisplayPort = CInt(configElement.@Port)
+            End If
 
             configElement = config.Element("LogFile")
             If loadLogSetting AndAlso configElement IsNot Nothing Then
