@@ -30,7 +30,12 @@ CREATE TABLE ShopProperty (
   AssignGroupNoWhenOrder TINYINT NOT NULL DEFAULT 0,
   DisplayPriceAtProductSetParent TINYINT NOT NULL DEFAULT 0,
   AddProductInProductSetInOrder TINYINT NOT NULL DEFAULT 0,
-  CalculateAllStepProcessTime TINYINT NOT NULL DEFAULT 0
+  CalculateAllStepProcessTime TINYINT NOT NULL DEFAULT 0,
+  OutOfStockType INT NOT NULL DEFAULT 0,
+  AmountWhenAddOrderType INT NOT NULL DEFAULT 0,
+  ServiceChargePercent DECIMAL(5,2) NOT NULL DEFAULT 0,
+  TotalTransactionRoundType INT NOT NULL DEFAULT 0,
+  NoDigitForRoundingDecimal INT NOT NULL DEFAULT 2
 );
 
 -- Computers of the shops (clsUtilData.POSComputerProperty), one row a computer.
@@ -44,7 +49,8 @@ CREATE TABLE ComputerName (
   IsTouchScreen INT NOT NULL DEFAULT 0,
   ReceiptPaperWidth INT NOT NULL DEFAULT 76,
   ReceiptMarginLeft INT NOT NULL DEFAULT 2,
-  JobOrderToDBFeature INT NOT NULL DEFAULT 0
+  JobOrderToDBFeature INT NOT NULL DEFAULT 0,
+  CheckerPrinterID VARCHAR(100) NOT NULL DEFAULT ''
 );
 
 -- Sale days of a shop: the open one (IsEndDay 0) is the current sale date.
@@ -69,7 +75,8 @@ CREATE TABLE Printers (
   PrinterName VARCHAR(100) NOT NULL DEFAULT '',
   PrinterDeviceName VARCHAR(100) NOT NULL DEFAULT '',
   PrinterStatus INT NOT NULL DEFAULT 1,
-  PrinterProperty VARCHAR(255) NOT NULL DEFAULT ''
+  PrinterProperty VARCHAR(255) NOT NULL DEFAULT '',
+  BackupPrinterDeviceName VARCHAR(100) NOT NULL DEFAULT ''
 );
 
 -- Sale modes (dine in 1, take away 2, ...): PrefixTextPrinting goes before the names on tickets.
@@ -112,7 +119,9 @@ CREATE TABLE Staffs (
   StaffCode VARCHAR(20) NOT NULL DEFAULT '',
   StaffFirstName VARCHAR(50) NOT NULL DEFAULT '',
   StaffLastName VARCHAR(50) NOT NULL DEFAULT '',
-  Activated TINYINT NOT NULL DEFAULT 1
+  Activated TINYINT NOT NULL DEFAULT 1,
+  StaffRoleID INT NOT NULL DEFAULT 0,
+  StaffPassword VARCHAR(64) NOT NULL DEFAULT ''
 );
 
 -- A sale (bill) of a computer, and the tables it stands on (more than one when merged).
@@ -131,6 +140,8 @@ CREATE TABLE OrderTransactionFront (
   ServiceCharge DECIMAL(12,2) NOT NULL DEFAULT 0,
   ServiceChargeVAT DECIMAL(12,2) NOT NULL DEFAULT 0,
   TransactionExcludeVAT DECIMAL(12,2) NOT NULL DEFAULT 0,
+  NoOfSubmitOrder INT NOT NULL DEFAULT 0,
+  BillReferenceNo INT NOT NULL DEFAULT 0,
   PRIMARY KEY (TransactionID, ComputerID)
 );
 CREATE TABLE TransactionTable (
@@ -150,6 +161,7 @@ CREATE TABLE OrderDetailFront (
   ProductID INT NOT NULL,
   Amount DECIMAL(12,3) NOT NULL DEFAULT 1,
   Price DECIMAL(12,2) NOT NULL DEFAULT 0,
+  Discount DECIMAL(12,2) NOT NULL DEFAULT 0,
   OrderStatusID INT NOT NULL DEFAULT 1,
   SaleMode INT NOT NULL DEFAULT 1,
   OrderLinkID INT NOT NULL DEFAULT 0,
@@ -216,7 +228,7 @@ CREATE TABLE OrderPrintNoRecord (
   ComputerID INT NOT NULL,
   OrderDetailID INT NOT NULL,
   PrintNo INT NOT NULL,
-  PRIMARY KEY (TransactionID, ComputerID, OrderDetailID)
+  PRIMARY KEY (TransactionID, ComputerID, OrderDetailID, PrintNo)
 );
 
 -- Deposit sale mode (sale mode 4) of a shop: the printers its orders go to (a comma list of
@@ -225,4 +237,68 @@ CREATE TABLE DepositSaleModeConfig (
   ShopID INT NOT NULL PRIMARY KEY,
   PrinterIDForJobOrder VARCHAR(100) NOT NULL DEFAULT '',
   PrintDepositDetailInJobOrder INT NOT NULL DEFAULT 0
+);
+
+-- Staff roles: the permissions a role has and the shops it may work in.
+CREATE TABLE StaffRolePermission (
+  StaffRoleID INT NOT NULL,
+  PermissionName VARCHAR(50) NOT NULL,
+  PRIMARY KEY (StaffRoleID, PermissionName)
+);
+CREATE TABLE StaffRoleShop (
+  StaffRoleID INT NOT NULL,
+  ShopID INT NOT NULL,
+  PRIMARY KEY (StaffRoleID, ShopID)
+);
+-- Staff at work in a shop's sale day (those the front may pick as who ordered).
+CREATE TABLE StaffWorkingSession (
+  ShopID INT NOT NULL,
+  SaleDate DATE NOT NULL,
+  StaffID INT NOT NULL,
+  PRIMARY KEY (ShopID, SaleDate, StaffID)
+);
+
+-- Lines of a shop's printed headers and footers by type (7: foot of the summary-price slips).
+CREATE TABLE ReceiptHeaderFooter (
+  ShopID INT NOT NULL,
+  HeaderFooterType INT NOT NULL,
+  LineNo INT NOT NULL,
+  TextInLine VARCHAR(200) NULL,
+  PRIMARY KEY (ShopID, HeaderFooterType, LineNo)
+);
+
+-- A computer's own printer for a summary printer named in the program property (SummaryType
+-- 0 checker, 1 customer).
+CREATE TABLE PrinterForSummaryByComputer (
+  ComputerID INT NOT NULL,
+  SummaryType INT NOT NULL,
+  PropertyPrinterDeviceName VARCHAR(100) NOT NULL,
+  ComputerPrinterDeviceName VARCHAR(100) NOT NULL,
+  PRIMARY KEY (ComputerID, SummaryType, PropertyPrinterDeviceName)
+);
+
+-- The products a product set (ProductSetType 1) is made of, for the stock.
+CREATE TABLE ProductSetItem (
+  SetProductID INT NOT NULL,
+  ProductID INT NOT NULL,
+  ProductAmount DECIMAL(12,3) NOT NULL DEFAULT 1,
+  PRIMARY KEY (SetProductID, ProductID)
+);
+-- Stock of the products a shop counts (clsUtilData.POSOutOfStockType Check).
+CREATE TABLE ProductStock (
+  ShopID INT NOT NULL,
+  ProductID INT NOT NULL,
+  CurrentStock DECIMAL(12,3) NOT NULL DEFAULT 0,
+  UpdateDateTime DATETIME NULL,
+  UpdateStaffID INT NOT NULL DEFAULT 0,
+  PRIMARY KEY (ShopID, ProductID)
+);
+
+-- When and by whom a deposit (advance) order is picked up.
+CREATE TABLE DepositTransaction (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  PickupDate DATE NOT NULL,
+  PickupTime DATETIME NULL,
+  PRIMARY KEY (TransactionID, ComputerID)
 );

@@ -31,11 +31,15 @@ Public Module JobOrderSQL
     End Function
 
     Public Function GetCheckerPrinterIDForComputer(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal computerID As Integer) As String
-        Throw New NotImplementedException("P-SUBMIT")
+        ' The printers whose orders this computer's checker slip lists, as "10, 20" ("" for all).
+        Dim dtComputer As DataTable = dbUtil.List("SELECT CheckerPrinterID FROM ComputerName WHERE ComputerID = @p0", conn, computerID)
+        If dtComputer.Rows.Count = 0 Then Return ""
+        Return CStr(dtComputer.Rows(0)("CheckerPrinterID"))
     End Function
 
     Public Function GetPrinterList(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal printerID As Integer) As DataTable
-        Throw New NotImplementedException("P-SUBMIT")
+        ' The printers in use that the front may choose for orders of the given printer ID (-99).
+        Return dbUtil.List("SELECT PrinterID, PrinterName, PrinterDeviceName FROM Printers WHERE PrinterStatus = 1 AND PrinterID <> @p0 ORDER BY PrinterID", conn, printerID)
     End Function
 
     Public Function GetPrinterDetailFronPrinterName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal printerName As String()) As DataTable
@@ -55,15 +59,17 @@ Public Module JobOrderSQL
     End Function
 
     Public Function ListGroupOfPrinterDeviceName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal printerIDList As String, ByVal hasPrinterFromPrintByTableZone As Boolean, ByVal tableID As Integer) As DataTable
-        Throw New NotImplementedException("P-SUBMIT")
+        Dim parameterValues As New List(Of Object)
+        Return dbUtil.List("SELECT PrinterID, PrinterDeviceName FROM Printers WHERE PrinterID IN (" & InList(printerIDList, parameterValues) & ")", conn, parameterValues.ToArray())
     End Function
 
     Public Function ListPrinterSummaryByComputer(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal computerID As Integer, ByVal summaryType As Integer) As DataTable
-        Throw New NotImplementedException("P-SUBMIT")
+        Return dbUtil.List("SELECT PropertyPrinterDeviceName, ComputerPrinterDeviceName FROM PrinterForSummaryByComputer WHERE ComputerID = @p0 AND SummaryType = @p1", conn, computerID, summaryType)
     End Function
 
     Public Function ListRedictPrinterFromTablePrinter(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection) As DataTable
-        Throw New NotImplementedException("P-SUBMIT")
+        ' Printers that stand in for another: a slip for BackupPrinterDeviceName goes to PrinterDeviceName.
+        Return dbUtil.List("SELECT PrinterDeviceName, BackupPrinterDeviceName FROM Printers WHERE BackupPrinterDeviceName <> ''", conn)
     End Function
 
     Public Function GetStaffDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal staffIDList As String) As DataTable
@@ -72,11 +78,13 @@ Public Module JobOrderSQL
     End Function
 
     Public Function IsLoginGrant(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal staffCode As String, ByVal password As String) As DataTable
-        Throw New NotImplementedException("P-SUBMIT")
+        ' One row a permission of the staff's role when the code and the password (SHA1 hex) match.
+        Return dbUtil.List("SELECT s.StaffID, s.StaffCode, s.StaffFirstName, s.StaffRoleID, s.Activated, rp.PermissionName FROM Staffs s" &
+                           " INNER JOIN StaffRolePermission rp ON rp.StaffRoleID = s.StaffRoleID WHERE s.StaffCode = @p0 AND s.StaffPassword = @p1", conn, staffCode, password)
     End Function
 
     Public Function IsStaffCanAccessThisShop(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal staffRoleID As Integer, ByVal shopID As Integer) As Boolean
-        Throw New NotImplementedException("P-SUBMIT")
+        Return dbUtil.List("SELECT ShopID FROM StaffRoleShop WHERE StaffRoleID = @p0 AND ShopID = @p1", conn, staffRoleID, shopID).Rows.Count > 0
     End Function
 
     Public Sub UpdateZeroSaleModeInOrderToDineInSaleMode(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer)
@@ -97,31 +105,48 @@ Public Module JobOrderSQL
     End Function
 
     Public Function GetTransactionTotalPriceAndDiscountDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderIDList As String, ByVal isFromTempTable As Boolean, ByVal dataFromDepositOrder As Boolean) As DataTable
-        Throw New NotImplementedException("P-SUBMIT")
+        ' TotalPrice before and SalePrice after the orders' discounts, of the given orders or, with
+        ' an empty list, of the whole transaction.
+        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Dim sql As String = "SELECT SUM(Price * Amount) AS TotalPrice, SUM(Price * Amount - Discount) AS SalePrice FROM OrderDetailFront" &
+                            " WHERE TransactionID = @p0 AND ComputerID = @p1 AND OrderStatusID NOT IN (3, 4)"
+        If orderIDList <> "" Then sql &= " AND OrderDetailID IN (" & InList(orderIDList, parameterValues) & ")"
+        Return dbUtil.List(sql, conn, parameterValues.ToArray())
     End Function
 
     Public Function GetNoOfSubmitOrderFromTransaction(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFromTempTable As Boolean) As Integer
-        Throw New NotImplementedException("P-SUBMIT")
+        ' The number of the submit being printed: the submits so far are counted once it is done.
+        Dim dtTransaction As DataTable = dbUtil.List("SELECT NoOfSubmitOrder + 1 AS NoOfSubmitOrder FROM OrderTransactionFront WHERE TransactionID = @p0 AND ComputerID = @p1", conn, transID, computerID)
+        If dtTransaction.Rows.Count = 0 Then Return 0
+        Return CInt(dtTransaction.Rows(0)("NoOfSubmitOrder"))
     End Function
 
     Public Sub UpdateNoOfSubmitOrderFromTransaction(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFromTempTable As Boolean)
-        Throw New NotImplementedException("P-SUBMIT")
+        dbUtil.Execute("UPDATE OrderTransactionFront SET NoOfSubmitOrder = NoOfSubmitOrder + 1 WHERE TransactionID = @p0 AND ComputerID = @p1", conn, transID, computerID)
     End Sub
 
     Public Function GetMaxOrderNumberInOrderBookRecord(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As Integer
-        Throw New NotImplementedException("P-SUBMIT")
+        ' The number the next submit of the transaction takes in the order book.
+        Return CInt(dbUtil.List("SELECT IFNULL(MAX(OrderNumber), 0) + 1 AS NextOrderNumber FROM OrderBookRecord WHERE TransactionID = @p0 AND ComputerID = @p1",
+                                conn, transID, computerID).Rows(0)("NextOrderNumber"))
     End Function
 
     Public Sub InsertNewBookOrder(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal orderDetailID As Integer, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderBookNo As String, ByVal orderNumber As Integer)
-        Throw New NotImplementedException("P-SUBMIT")
+        dbUtil.ExecuteInTransaction("REPLACE INTO OrderBookRecord (TransactionID, ComputerID, OrderDetailID, OrderBookNo, OrderNumber) VALUES (@p0, @p1, @p2, @p3, @p4)",
+                                    conn, transaction, transID, computerID, orderDetailID, orderBookNo, orderNumber)
     End Sub
 
     Public Sub DeleteExistBookOrder(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal orderDetailID As Integer, ByVal transID As Integer, ByVal computerID As Integer)
-        Throw New NotImplementedException("P-SUBMIT")
+        dbUtil.Execute("DELETE FROM OrderBookRecord WHERE TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", conn, transID, computerID, orderDetailID)
     End Sub
 
     Public Function GetProductForUpdateOutOfStockProduct(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal whereProductID As String) As DataTable
-        Throw New NotImplementedException("P-SUBMIT")
+        ' The products of the given orders with the amount ordered of each (whereProductID holds
+        ' order detail IDs).
+        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Return dbUtil.List("SELECT od.ProductID, p.ProductSetType, od.SaleMode, SUM(od.Amount) AS TotalAmount FROM OrderDetailFront od INNER JOIN Products p ON p.ProductID = od.ProductID" &
+                           " WHERE od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID IN (" & InList(whereProductID, parameterValues) & ")" &
+                           " GROUP BY od.ProductID, p.ProductSetType, od.SaleMode", conn, parameterValues.ToArray())
     End Function
 
     Public Function GetSelectComponentForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailID As Integer, ByVal productID As Integer, ByVal saleMode As Integer, ByVal saleDate As Date, ByVal flag As Boolean, ByVal isFromTempTable As Boolean) As DataTable
@@ -190,7 +215,8 @@ Public Module JobOrderSQL
                 " IFNULL(pr.PrinterProperty, '') AS PrinterProperty, IFNULL(od.PrintGroup, p.PrintGroup) AS PrintGroup, od.SplitNo, od.OrderLinkID, od.OrderGroupID," &
                 " IFNULL(og.GroupNoPrintName, '') AS GroupNoPrintName, p.PrintOrdering, t.ForPrintKDSType, IFNULL(c.ComputerName, '') AS OrderComputerName," &
                 " IFNULL(op.ProcessOrderNo, -1) AS ProcessOrderNo, IFNULL(ob.OrderBookNo, '') AS OrderBookNo, IFNULL(ob.OrderNumber, 0) AS OrderNumber," &
-                " IFNULL(pn.PrintNo, -1) AS PrintRecordNo, p.DurationTime, od.SaleMode, od.Amount, od.Price, od.SeatNo, '' AS SeatPrintName, od.Comment," &
+                " IFNULL((SELECT MAX(pn.PrintNo) FROM OrderPrintNoRecord pn WHERE pn.TransactionID = od.TransactionID AND pn.ComputerID = od.ComputerID AND pn.OrderDetailID = od.OrderDetailID), -1) AS PrintRecordNo," &
+                " p.DurationTime, od.SaleMode, od.Amount, od.Price, od.SeatNo, '' AS SeatPrintName, od.Comment," &
                 " (SELECT SUM(a.Amount) FROM OrderDetailFront a WHERE a.TransactionID = od.TransactionID AND a.ComputerID = od.ComputerID AND a.ProductID = od.ProductID) AS TotalAmount," &
                 " IFNULL(lp.ProductName, '') AS ProductLinkName, '' AS RoomName, 0 AS RoomCapacity, 0 AS SubRoomNumber, od.SubmitOrderDateTime AS StartTime" &
                 " FROM OrderDetailFront od INNER JOIN Products p ON p.ProductID = od.ProductID" &
@@ -201,7 +227,6 @@ Public Module JobOrderSQL
                 " LEFT JOIN ComputerName c ON c.ComputerID = od.OrderComputerID" &
                 " LEFT JOIN OrderProcessDetailFront op ON op.TransactionID = od.TransactionID AND op.ComputerID = od.ComputerID AND op.OrderDetailID = od.OrderDetailID" &
                 " LEFT JOIN OrderBookRecord ob ON ob.TransactionID = od.TransactionID AND ob.ComputerID = od.ComputerID AND ob.OrderDetailID = od.OrderDetailID" &
-                " LEFT JOIN OrderPrintNoRecord pn ON pn.TransactionID = od.TransactionID AND pn.ComputerID = od.ComputerID AND pn.OrderDetailID = od.OrderDetailID" &
                 " LEFT JOIN OrderDetailFront lo ON lo.TransactionID = od.TransactionID AND lo.ComputerID = od.ComputerID AND lo.OrderDetailID = od.OrderLinkID" &
                 " LEFT JOIN Products lp ON lp.ProductID = lo.ProductID" &
                 " WHERE" & orderFilter & " AND p.ProductSetType NOT IN (14, 15) ORDER BY t.PrinterID, od.OrderDetailID", conn, parameterValues.ToArray())
@@ -215,15 +240,36 @@ Public Module JobOrderSQL
     End Function
 
     Public Function GetOrderForPrintSummaryPrice(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderIDList As String, ByVal dtCustomerPriceAndDiscount As DataTable, ByVal includeComment As Integer, ByVal isCombineProduct As Boolean, ByVal notIncludeOrderForPrinterID As String, ByVal summaryAmountForPrinterID As String, ByVal includeOrderComment As Boolean, ByVal displayPriceAtProductSetParent As Boolean, ByVal assignGroupNoWhenOrder As Boolean, ByVal isFromTempTable As Boolean, ByVal orderFromComID As Integer, ByVal dataFromDepositOrder As Boolean, ByVal dtOrderDetailField As DataTable) As DataTable
-        Throw New NotImplementedException("P-SUBMIT")
+        ' The orders of the summary slip with their price. Orders printed on a printer of
+        ' notIncludeOrderForPrinterID are left out; with summaryAmountForPrinterID only orders
+        ' printed there count. isCombineProduct adds up the rows of one product and price;
+        ' includeComment 0 leaves the comments out.
+        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Dim orderFilter As String = " od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID IN (" & InList(orderIDList, parameterValues) & ")"
+        If notIncludeOrderForPrinterID <> "" Then orderFilter &= " AND NOT " & PrintsOnPrinterOf(notIncludeOrderForPrinterID, parameterValues)
+        If summaryAmountForPrinterID <> "" Then orderFilter &= " AND " & PrintsOnPrinterOf(summaryAmountForPrinterID, parameterValues)
+        If includeComment = 0 Then orderFilter &= " AND p.ProductSetType NOT IN (14, 15)"
+        Dim columns As String = "od.OrderLinkID, od.OrderGroupID, IFNULL(og.GroupNoPrintName, '') AS GroupNoPrintName, p.ProductName, p.ProductSetType, p.DurationTime," &
+                                " od.Price, IFNULL(sm.PrefixTextPrinting, '') AS PrefixTextPrinting"
+        Dim fromOrders As String = " FROM OrderDetailFront od INNER JOIN Products p ON p.ProductID = od.ProductID LEFT JOIN SaleMode sm ON sm.SaleModeID = od.SaleMode" &
+                                   " LEFT JOIN OrderGroupFront og ON og.TransactionID = od.TransactionID AND og.ComputerID = od.ComputerID AND og.OrderGroupID = od.OrderGroupID WHERE" & orderFilter
+        If isCombineProduct Then
+            Return dbUtil.List("SELECT MIN(od.OrderDetailID) AS OrderDetailID, SUM(od.Amount) AS Amount, MAX(od.SubmitOrderDateTime) AS SubmitOrderDateTime, " & columns & fromOrders &
+                               " GROUP BY od.ProductID, od.Price, od.SaleMode, od.OrderLinkID, od.OrderGroupID, og.GroupNoPrintName, p.ProductName, p.ProductSetType, p.DurationTime, sm.PrefixTextPrinting" &
+                               " ORDER BY od.OrderGroupID, MIN(od.OrderDetailID)", conn, parameterValues.ToArray())
+        End If
+        Return dbUtil.List("SELECT od.OrderDetailID, od.Amount, od.SubmitOrderDateTime, " & columns & fromOrders & " ORDER BY od.OrderGroupID, od.OrderDetailID", conn, parameterValues.ToArray())
     End Function
 
     Public Function GetOrderForDisplayInSelectOwnPrinter(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String) As DataTable
-        Throw New NotImplementedException("P-SUBMIT")
+        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Return dbUtil.List("SELECT od.OrderDetailID, p.ProductName, od.Amount AS ProductAmount FROM OrderDetailFront od INNER JOIN Products p ON p.ProductID = od.ProductID" &
+                           " WHERE od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ") ORDER BY od.OrderDetailID",
+                           conn, parameterValues.ToArray())
     End Function
 
     Public Function GetSummaryPriceHeaderFooter(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal headerFooterType As Integer) As DataTable
-        Throw New NotImplementedException("P-SUBMIT")
+        Return dbUtil.List("SELECT TextInLine FROM ReceiptHeaderFooter WHERE ShopID = @p0 AND HeaderFooterType = @p1 ORDER BY LineNo", conn, shopID, headerFooterType)
     End Function
 
     Public Sub UpdateOrderStaffComIDAndOrderPrintStatusAndSubmitTime(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal orderDetailIDs As Integer(), transID As Integer, computerID As Integer, orderStaffID As Integer, orderFromComID As Integer, orderFromTableID As Integer, orderPrintStatus As Integer, submitOrderTime As String, skipPrintOrder As Boolean, calculateAllStepProcess As Boolean, printToKitchen As Integer, updateDataInDepositOrderTable As Boolean)
@@ -241,12 +287,29 @@ Public Module JobOrderSQL
     End Sub
 
     Public Function GetMaxPrintNoRecord(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As Integer
-        Throw New NotImplementedException("P-SUBMIT")
+        Return CInt(dbUtil.List("SELECT IFNULL(MAX(PrintNo), 0) AS MaxPrintNo FROM OrderPrintNoRecord WHERE TransactionID = @p0 AND ComputerID = @p1",
+                                conn, transID, computerID).Rows(0)("MaxPrintNo"))
     End Function
 
     Public Sub InsertOrderPrintNoRecord(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailID As Integer, ByVal printRecordNo As Integer)
-        Throw New NotImplementedException("P-SUBMIT")
+        dbUtil.Execute("INSERT IGNORE INTO OrderPrintNoRecord (TransactionID, ComputerID, OrderDetailID, PrintNo) VALUES (@p0, @p1, @p2, @p3)",
+                       conn, transID, computerID, orderDetailID, printRecordNo)
     End Sub
+
+    ''' <summary>
+    ''' The staff at work in the shop's sale day, for the front to pick who ordered.
+    ''' </summary>
+    Public Function ListStaffInWorkingSession(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal saleDate As Date) As DataTable
+        Return dbUtil.List("SELECT s.StaffID, s.StaffCode, s.StaffFirstName, s.StaffLastName FROM StaffWorkingSession w INNER JOIN Staffs s ON s.StaffID = w.StaffID" &
+                           " WHERE w.ShopID = @p0 AND w.SaleDate = @p1 AND s.Activated = 1 ORDER BY s.StaffCode", conn, shopID, saleDate.Date)
+    End Function
+
+    ' Whether the order od prints on one of the printers of the list: a printer of its product or
+    ' the one saved with it.
+    Private Function PrintsOnPrinterOf(ByVal printerIDList As String, ByVal parameterValues As List(Of Object)) As String
+        Return "(EXISTS (SELECT 1 FROM ProductPrinter pp WHERE pp.ProductID = od.ProductID AND pp.PrinterID IN (" & InList(printerIDList, parameterValues) & "))" &
+               " OR IFNULL(od.PrinterID, -1) IN (" & InList(printerIDList, parameterValues) & "))"
+    End Function
 
     ' Puts the IDs of a comma list ("11, 12") in parameterValues and gives their parameters
     ' ("@p3, @p4"); an empty list gives NULL, which matches nothing.

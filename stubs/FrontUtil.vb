@@ -224,6 +224,11 @@ Namespace FrontUtil
             POSDisplayPriceAtProductSetParent = CBool(POSShopProperty("DisplayPriceAtProductSetParent"))
             POSAddProductInProductSetInOrder = CBool(POSShopProperty("AddProductInProductSetInOrder"))
             POSCalculateAllStepProcessTime = CBool(POSShopProperty("CalculateAllStepProcessTime"))
+            POSOutOfStockType = CType(POSShopProperty("OutOfStockType"), OutOfStockProduct)
+            POSAmountWhenAddOrderType = CType(POSShopProperty("AmountWhenAddOrderType"), AddAmountOrderType)
+            POSServiceCharge = CDec(POSShopProperty("ServiceChargePercent"))
+            POSTotalTransactionRoundType = CInt(POSShopProperty("TotalTransactionRoundType"))
+            POSNoDigitForRoundingDecimal = CInt(POSShopProperty("NoDigitForRoundingDecimal"))
             DepositSaleMode_ConfigSetting = New DepositSaleMode_ConfigSettingData
             Dim dtDeposit As DataTable = dbUtil.List("SELECT PrinterIDForJobOrder, PrintDepositDetailInJobOrder FROM DepositSaleModeConfig WHERE ShopID = @p0", conn, shopID)
             If dtDeposit.Rows.Count > 0 Then
@@ -237,7 +242,8 @@ Namespace FrontUtil
         End Sub
 
         Public Shared Function RetrieveReceiptHeaderOrFooterString(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal textInLine As String, ByVal computerProperty As DataRow) As String
-            Throw New NotImplementedException("P-SUBMIT")
+            ' A header or footer line as it prints: [ComputerName] stands for this computer's name.
+            Return textInLine.Replace("[ComputerName]", CStr(computerProperty("ComputerName")))
         End Function
 
         ''' <summary>

@@ -26,15 +26,21 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetDepositTransactionDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As DataTable
-            Throw New NotImplementedException("P-SUBMIT")
+            Return dbUtil.List("SELECT d.PickupDate, d.PickupTime, t.TransactionName FROM DepositTransaction d INNER JOIN OrderTransactionFront t" &
+                               " ON t.TransactionID = d.TransactionID AND t.ComputerID = d.ComputerID WHERE d.TransactionID = @p0 AND d.ComputerID = @p1", conn, transID, computerID)
         End Function
 
         Public Shared Function GetBillDetailReferenceNo(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean) As Integer
-            Throw New NotImplementedException("P-SUBMIT")
+            Dim dtTransaction As DataTable = dbUtil.List("SELECT BillReferenceNo FROM OrderTransactionFront WHERE TransactionID = @p0 AND ComputerID = @p1", conn, transID, computerID)
+            If dtTransaction.Rows.Count = 0 Then Return 0
+            Return CInt(dtTransaction.Rows(0)("BillReferenceNo"))
         End Function
 
         Public Shared Function CreateAndUpdateBillDetailReferenceNo(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal shopID As Integer, ByVal saleDate As String) As Integer
-            Throw New NotImplementedException("P-SUBMIT")
+            ' The next reference number of the shop's sale day goes to the transaction.
+            dbUtil.Execute("UPDATE OrderTransactionFront t, (SELECT IFNULL(MAX(BillReferenceNo), 0) + 1 AS NextNo FROM OrderTransactionFront WHERE ShopID = @p2 AND SaleDate = @p3) n" &
+                           " SET t.BillReferenceNo = n.NextNo WHERE t.TransactionID = @p0 AND t.ComputerID = @p1", conn, transID, computerID, shopID, saleDate)
+            Return GetBillDetailReferenceNo(dbUtil, conn, transID, computerID, True)
         End Function
     End Class
 
@@ -54,15 +60,23 @@ Namespace POSDBSQLFront
 
     Public Class POSProductSQL
         Public Shared Function GetProductInProductSet(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal productID As Integer, ByVal saleDate As Date, ByVal saleMode As Integer) As DataTable
-            Throw New NotImplementedException("P-SUBMIT")
+            Return dbUtil.List("SELECT ProductID, ProductAmount FROM ProductSetItem WHERE SetProductID = @p0", conn, productID)
         End Function
 
         Public Shared Function GetCurrentOutOfStockProduct(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal whereProductID As String, ByVal shopID As Integer) As DataTable
-            Throw New NotImplementedException("P-SUBMIT")
+            ' whereProductID is a comma list of product IDs.
+            Dim parameterValues As New List(Of Object) From {shopID}
+            Dim parameterNames As New List(Of String)
+            For Each productID As String In whereProductID.Split(","c)
+                parameterNames.Add("@p" & parameterValues.Count)
+                parameterValues.Add(CInt(productID.Trim()))
+            Next
+            Return dbUtil.List("SELECT ProductID, CurrentStock FROM ProductStock WHERE ShopID = @p0 AND ProductID IN (" & String.Join(", ", parameterNames) & ")", conn, parameterValues.ToArray())
         End Function
 
         Public Shared Sub UpdateOutOfStockProduct(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal productID As Integer, ByVal shopID As Integer, ByVal currentStock As Decimal, ByVal updateDateTime As String, ByVal staffID As Integer)
-            Throw New NotImplementedException("P-SUBMIT")
+            dbUtil.ExecuteInTransaction("UPDATE ProductStock SET CurrentStock = @p2, UpdateDateTime = @p3, UpdateStaffID = @p4 WHERE ProductID = @p0 AND ShopID = @p1",
+                                        conn, transaction, productID, shopID, currentStock, updateDateTime, staffID)
         End Sub
     End Class
 
