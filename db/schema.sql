@@ -94,7 +94,10 @@ CREATE TABLE Products (
   PrintGroup INT NOT NULL DEFAULT 1,
   PrintOrdering INT NOT NULL DEFAULT 0,
   PrintFlexibleProductFromItsOwnPrinter INT NOT NULL DEFAULT 0,
-  DurationTime INT NOT NULL DEFAULT 0
+  DurationTime INT NOT NULL DEFAULT 0,
+  ProductDesp VARCHAR(100) NULL,
+  ProductDeptName VARCHAR(50) NOT NULL DEFAULT '',
+  Calorie DECIMAL(8,2) NOT NULL DEFAULT 0
 );
 CREATE TABLE ProductPrinter (
   ProductID INT NOT NULL,
@@ -111,7 +114,8 @@ CREATE TABLE ProductComponent (
 
 CREATE TABLE TableNo (
   TableID INT NOT NULL PRIMARY KEY,
-  TableName VARCHAR(50) NOT NULL DEFAULT ''
+  TableName VARCHAR(50) NOT NULL DEFAULT '',
+  ZoneID INT NOT NULL DEFAULT 0
 );
 
 CREATE TABLE Staffs (
@@ -137,6 +141,7 @@ CREATE TABLE OrderTransactionFront (
   MemberCode VARCHAR(50) NULL,
   QueueName VARCHAR(50) NULL,
   NoCustomer INT NOT NULL DEFAULT 0,
+  MemberDiscountID INT NOT NULL DEFAULT 0,
   ServiceCharge DECIMAL(12,2) NOT NULL DEFAULT 0,
   ServiceChargeVAT DECIMAL(12,2) NOT NULL DEFAULT 0,
   TransactionExcludeVAT DECIMAL(12,2) NOT NULL DEFAULT 0,
@@ -301,4 +306,33 @@ CREATE TABLE DepositTransaction (
   PickupDate DATE NOT NULL,
   PickupTime DATETIME NULL,
   PRIMARY KEY (TransactionID, ComputerID)
+);
+
+-- Zones of the tables (the wards of a hospital, whose tables are its beds).
+CREATE TABLE Zone (
+  ZoneID INT NOT NULL PRIMARY KEY,
+  ZoneName VARCHAR(50) NOT NULL DEFAULT ''
+);
+
+-- Members (a hospital's patients), whom a transaction names by MemberDiscountID.
+CREATE TABLE Members (
+  MemberID INT NOT NULL PRIMARY KEY,
+  MemberCode VARCHAR(20) NOT NULL DEFAULT '',
+  MemberFirstName VARCHAR(50) NULL,
+  MemberLastName VARCHAR(50) NULL,
+  MemberBirthDay DATE NULL,
+  Religion VARCHAR(30) NULL
+);
+
+-- Delivery slips (program property 140 = 2): the printers they go to (a comma list of printer
+-- IDs), the line-break character of names, whether prices print, and which sale modes print.
+CREATE TABLE DeliveryConfig (
+  PrinterIDForJobOrder VARCHAR(100) NULL,
+  NewLineChar VARCHAR(5) NULL,
+  PrintIncludePrice INT NOT NULL DEFAULT 0,
+  PrintSaleMode1 INT NOT NULL DEFAULT 0,
+  PrintSaleMode2 INT NOT NULL DEFAULT 0,
+  PrintSaleMode3 INT NOT NULL DEFAULT 1,
+  PrintSaleMode4 INT NOT NULL DEFAULT 0,
+  PrintSaleMode5 INT NOT NULL DEFAULT 0
 );

@@ -738,8 +738,7 @@ Module JobOrderModuleForHospital
     End Sub
 
     Friend Function PrepareJobOrderHospitalDetail(ByVal clsVariable As ClassGlobalVariable, ByVal transID As Integer, ByVal transComID As Integer, ByVal groupOfOrderID As String, ByVal reprintHeader As String, ByVal isFrontTable As Boolean, ByVal printDateTime As Date) As JobOrderHospital_Data
-        ' Point the document at the default printer first, because CreateMeasurementGraphics below
-        ' measures wrapped product names against this printer.
+        ' Point the document at the default printer first.
         pdocJobOrderHospital.PrinterSettings.PrinterName = PrintUtilNET.PritUtilNET.PrintDocumentDefaultPrinter(pdocJobOrderHospital.PrinterSettings)
 
         Dim hospitalOrderData As New JobOrderHospital_Data
@@ -926,7 +925,7 @@ Module JobOrderModuleForHospital
 
                         ' Names are wrapped to fit from X 45 to 205, the horizontal-form body.
                         ' This is used for both paper alignments.
-                        wordSeperateByLine = PrintUtilNET.PritUtilNET.TextArrayForMultilpleLine(pdocJobOrderHospital.PrinterSettings.CreateMeasurementGraphics, clsUtilData.POSJobOrderDetailFont, rowOrder(k)("ProductName"), HOSPITAL_BODY_START_PRODUCTNAME_XPOS, HOSPITAL_ENDBODY_XPOS)
+                        wordSeperateByLine = PrintUtilNET.PritUtilNET.TextArrayForMultilpleLine(Graphics.FromImage(New Bitmap(1, 1)), clsUtilData.POSJobOrderDetailFont, rowOrder(k)("ProductName"), HOSPITAL_BODY_START_PRODUCTNAME_XPOS, HOSPITAL_ENDBODY_XPOS)
                         'Print using Array that store from previous step
                         For l = 0 To wordSeperateByLine.Length - 1
                             If l = 0 Then

@@ -333,9 +333,9 @@ Partial Public Class POSPrintJobOrder
             End If
 
             For i = 0 To arrStrProductNameLine.Length - 1
-                ' Each segment is wrapped to the printer's measured width using the customer
-                ' summary font.
-                arrayLines = PrintUtilNET.PritUtilNET.TextArrayForMultilpleLine(Me.pdocJobOrder.PrinterSettings.CreateMeasurementGraphics(), clsUtilData.POSJobOrderCustomerSummaryFont, arrStrProductNameLine(i), 5, 40)
+                ' Each segment is wrapped to the width from 5 to 40 mm using the customer summary
+                ' font.
+                arrayLines = PrintUtilNET.PritUtilNET.TextArrayForMultilpleLine(Graphics.FromImage(New Bitmap(1, 1)), clsUtilData.POSJobOrderCustomerSummaryFont, arrStrProductNameLine(i), 5, 40)
                 For k = 0 To arrayLines.Length - 1
                     ' Only the first three wrapped lines of each segment are kept. Any further
                     ' text is dropped.

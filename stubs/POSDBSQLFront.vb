@@ -5,7 +5,7 @@ Namespace POSDBSQLFront
 
     Public Class POSManageTransaction
         Public Shared Function GetTransactionDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean) As DataTable
-            Return dbUtil.List("SELECT ShopID, SaleDate, SaleMode, TableID, IsSplitTransaction, ServiceCharge, ServiceChargeVAT, TransactionExcludeVAT" &
+            Return dbUtil.List("SELECT ShopID, SaleDate, SaleMode, TableID, IsSplitTransaction, ServiceCharge, ServiceChargeVAT, TransactionExcludeVAT, MemberDiscountID" &
                                " FROM OrderTransactionFront WHERE TransactionID = @p0 AND ComputerID = @p1", conn, transID, computerID)
         End Function
 
@@ -54,7 +54,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetMemberDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal memberID As Integer) As DataTable
-            Throw New NotImplementedException("P-FORMS")
+            Return dbUtil.List("SELECT MemberID, MemberCode, MemberFirstName, MemberLastName, MemberBirthDay FROM Members WHERE MemberID = @p0", conn, memberID)
         End Function
     End Class
 

@@ -1,0 +1,65 @@
+Imports POSMySQL.POSControl
+
+''' <summary>
+''' The job-order forms program property 140 chooses: 1 the hospital meal form, 2 the delivery slip.
+''' </summary>
+Public Class FormsTests
+
+    Private Function Submit(ByVal conn As MySql.Data.MySqlClient.MySqlConnection) As Boolean
+        Dim front As New POSPrintJobOrder.POSPrintJobOrder(New CDBUtil, conn)
+        Return front.SubmitAndPrintProduct(100, 1, 5, 7, "S07", "Somchai", "Jaidee", New Date(2026, 12, 15), 1, False, "")
+    End Function
+
+    <Fact>
+    Public Sub SubmitUnderTheHospitalFormPrintsTheMealForm()
+        Using conn = TestDatabase.OpenShopWithOrders(0)
+            TestDatabase.Run(conn, "INSERT INTO ProgramProperty (PropertyID, PropertyValue, PropertyTextValue) VALUES (140, 1, '1|0');" &
+                                   "INSERT INTO Zone (ZoneID, ZoneName) VALUES (3, 'Ward A'); UPDATE TableNo SET ZoneID = 3;" &
+                                   "INSERT INTO Members (MemberID, MemberCode, MemberFirstName, MemberLastName, MemberBirthDay, Religion) VALUES (500, 'HN0001', 'Somsri', 'Dee', '1980-05-01', 'Buddhist');" &
+                                   "UPDATE OrderTransactionFront SET MemberDiscountID = 500;" &
+                                   "INSERT INTO Products (ProductID, ProductName, ProductSetType, ProductDesp, ProductDeptName, Calorie) VALUES" &
+                                   " (60, 'Lunch', 1, NULL, '', 0), (61, 'Diet Menu A', 7, 'Soft diet', 'Nutrition', 0), (62, 'Rice Porridge', -6, NULL, '', 250), (63, 'Steamed Fish', -6, NULL, '', 180);" &
+                                   "INSERT INTO ProductSetItem (SetProductID, ProductID) VALUES (60, 61); INSERT INTO ProductPrinter (ProductID, PrinterID) VALUES (61, 10), (62, 10), (63, 10);" &
+                                   "DELETE FROM OrderDetailFront; INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, Amount, OrderLinkID) VALUES" &
+                                   " (11, 100, 1, 61, 1, 0), (12, 100, 1, 62, 1, 11), (13, 100, 1, 63, 2, 11);")
+            TestDatabase.LoadFrontSettings(conn, 1)
+            PrintedPdf.ClearQueues()
+
+            Assert.True(Submit(conn))
+
+            Dim form = PrintedPdf.Tickets("KITCHEN1").Single()
+            Assert.Contains("Ward A", form)
+            Assert.Contains("T5", form)
+            Assert.Contains("HN0001", form)
+            Assert.Contains("Somsri", form)
+            Assert.Contains("Buddhist", form)
+            Assert.Contains("Lunch", form)
+            Assert.Contains("Rice Porridge", form)
+            Assert.Contains("Steamed Fish", form)
+            Assert.Contains("610", form)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SubmitUnderTheDeliveryFormSendsOnlyDeliverySaleModeOrdersToTheDeliveryPrinter()
+        Using conn = TestDatabase.OpenShopWithOrders(0)
+            TestDatabase.Run(conn, "INSERT INTO ProgramProperty (PropertyID, PropertyValue) VALUES (140, 2);" &
+                                   "INSERT INTO Printers (PrinterID, PrinterName, PrinterDeviceName, PrinterStatus) VALUES (30, 'Delivery', 'DELIVERY', 1);" &
+                                   "INSERT INTO DeliveryConfig (PrinterIDForJobOrder, NewLineChar, PrintIncludePrice, PrintSaleMode2, PrintSaleMode3) VALUES ('30', '|', 1, 1, 0);" &
+                                   "UPDATE OrderTransactionFront SET SaleMode = 2; UPDATE OrderDetailFront SET SaleMode = 2 WHERE OrderDetailID <> 3;")
+            TestDatabase.LoadFrontSettings(conn, 1)
+            PrintedPdf.ClearQueues()
+
+            Assert.True(Submit(conn))
+
+            ' A slip a unit: two fried rice and a green curry.
+            Dim slips = PrintedPdf.Tickets("DELIVERY")
+            Assert.Equal(3, slips.Count)
+            Assert.Equal(2, slips.Where(Function(slip) slip.Contains("Fried Rice")).Count())
+            Assert.Contains("Green Curry", slips(2))
+            Assert.DoesNotContain(slips, Function(slip) slip.Contains("Iced Tea"))
+            Assert.Contains("Iced Tea", PrintedPdf.Tickets("BAR").Single())
+        End Using
+    End Sub
+
+End Class
