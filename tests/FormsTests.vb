@@ -5,11 +5,6 @@ Imports POSMySQL.POSControl
 ''' </summary>
 Public Class FormsTests
 
-    Private Function Submit(ByVal conn As MySql.Data.MySqlClient.MySqlConnection) As Boolean
-        Dim front As New POSPrintJobOrder.POSPrintJobOrder(New CDBUtil, conn)
-        Return front.SubmitAndPrintProduct(100, 1, 5, 7, "S07", "Somchai", "Jaidee", New Date(2026, 12, 15), 1, False, "")
-    End Function
-
     <Fact>
     Public Sub SubmitUnderTheHospitalFormPrintsTheMealForm()
         Using conn = TestDatabase.OpenShopWithOrders(0)
@@ -25,7 +20,7 @@ Public Class FormsTests
             TestDatabase.LoadFrontSettings(conn, 1)
             PrintedPdf.ClearQueues()
 
-            Assert.True(Submit(conn))
+            Assert.True(TestDatabase.SubmitAsFront(conn))
 
             Dim form = PrintedPdf.Tickets("KITCHEN1").Single()
             Assert.Contains("Ward A", form)
@@ -50,7 +45,7 @@ Public Class FormsTests
             TestDatabase.LoadFrontSettings(conn, 1)
             PrintedPdf.ClearQueues()
 
-            Assert.True(Submit(conn))
+            Assert.True(TestDatabase.SubmitAsFront(conn))
 
             ' A slip a unit: two fried rice and a green curry.
             Dim slips = PrintedPdf.Tickets("DELIVERY")

@@ -7,11 +7,6 @@ Imports POSMySQL.POSControl
 ''' </summary>
 Public Class SubmitSettingsTests
 
-    Private Function Submit(ByVal conn As MySql.Data.MySqlClient.MySqlConnection) As Boolean
-        Dim front As New POSPrintJobOrder.POSPrintJobOrder(New CDBUtil, conn)
-        Return front.SubmitAndPrintProduct(100, 1, 5, 7, "S07", "Somchai", "Jaidee", New Date(2026, 12, 15), 1, False, "")
-    End Function
-
     ''' <summary>
     ''' Answers the dialog of type TForm the way a user would, once it is open: a timer of the
     ''' dialog's own message loop finds it and runs answer on it.
@@ -37,7 +32,7 @@ Public Class SubmitSettingsTests
             PrintedPdf.ClearQueues()
 
             AnswerDialog(Of POSPrintJobOrder.frmInsertSubmitOrderDetail)(Sub(dialog) dialog.xcmdCancel.PerformClick())
-            Assert.False(Submit(conn))
+            Assert.False(TestDatabase.SubmitAsFront(conn))
             Assert.Equal(4L, TestDatabase.Scalar(conn, "SELECT COUNT(*) FROM OrderDetailFront WHERE OrderPrintStatus = 0"))
 
             AnswerDialog(Of POSPrintJobOrder.frmInsertSubmitOrderDetail)(Sub(dialog)
@@ -46,7 +41,7 @@ Public Class SubmitSettingsTests
                                                                             dialog.txtNumber.Text = "3"
                                                                             dialog.xcmdOk.PerformClick()
                                                                         End Sub)
-            Assert.True(Submit(conn))
+            Assert.True(TestDatabase.SubmitAsFront(conn))
 
             Dim kitchen = PrintedPdf.Tickets("KITCHEN1").Single()
             Assert.Contains("S08 Malee", kitchen)
@@ -70,7 +65,7 @@ Public Class SubmitSettingsTests
                                                                                   dialog.cmdOK.PerformClick()
                                                                                   AnswerDialog(Of POSPrintJobOrder.frmSelectPrinter)(Sub(printerDialog) printerDialog.cmdPrinterName2.PerformClick())
                                                                               End Sub)
-            Assert.True(Submit(conn))
+            Assert.True(TestDatabase.SubmitAsFront(conn))
 
             Dim bar = PrintedPdf.Tickets("BAR").Single()
             Assert.Contains("2 Fried Rice", bar)
@@ -89,7 +84,7 @@ Public Class SubmitSettingsTests
             TestDatabase.LoadFrontSettings(conn, 1)
             PrintedPdf.ClearQueues()
 
-            Assert.True(Submit(conn))
+            Assert.True(TestDatabase.SubmitAsFront(conn))
 
             Dim checker = PrintedPdf.Tickets("CHECKER").Single()
             Assert.Contains("Fried Rice", checker)
@@ -117,7 +112,7 @@ Public Class SubmitSettingsTests
             TestDatabase.LoadFrontSettings(conn, 1)
             PrintedPdf.ClearQueues()
 
-            Assert.True(Submit(conn))
+            Assert.True(TestDatabase.SubmitAsFront(conn))
 
             Assert.Equal(3D, CDec(TestDatabase.Scalar(conn, "SELECT CurrentStock FROM ProductStock WHERE ProductID = 1")))
             Assert.Equal(0D, CDec(TestDatabase.Scalar(conn, "SELECT CurrentStock FROM ProductStock WHERE ProductID = 3")))

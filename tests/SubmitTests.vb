@@ -3,18 +3,13 @@ Imports POSMySQL.POSControl
 
 Public Class SubmitTests
 
-    Private Function Submit(ByVal conn As MySql.Data.MySqlClient.MySqlConnection, ByRef resultText As String) As Boolean
-        Dim front As New POSPrintJobOrder.POSPrintJobOrder(New CDBUtil, conn)
-        Return front.SubmitAndPrintProduct(100, 1, 5, 7, "S07", "Somchai", "Jaidee", New Date(2026, 12, 15), 1, False, resultText)
-    End Function
-
     <Fact>
     Public Sub SubmitPrintsOneTicketPerPrinterAndMarksTheOrdersSent()
         Using conn = TestDatabase.OpenShopWithOrders(0)
             PrintedPdf.ClearQueues()
             Dim resultText As String = "not set"
 
-            Assert.True(Submit(conn, resultText))
+            Assert.True(TestDatabase.SubmitAsFront(conn, resultText))
 
             Dim kitchen = PrintedPdf.Tickets("KITCHEN1")
             Assert.Equal(1, kitchen.Count)
@@ -32,7 +27,7 @@ Public Class SubmitTests
             Assert.Equal(0L, TestDatabase.Scalar(conn, "SELECT COUNT(*) FROM PrinterDetailTemp"))
 
             PrintedPdf.ClearQueues()
-            Assert.True(Submit(conn, resultText))
+            Assert.True(TestDatabase.SubmitAsFront(conn, resultText))
             Assert.Empty(PrintedPdf.Tickets("KITCHEN1"))
             Assert.Empty(PrintedPdf.Tickets("BAR"))
         End Using
@@ -64,7 +59,7 @@ Public Class SubmitTests
             TestDatabase.Run(conn, "INSERT INTO OrderProcessDetailFront (TransactionID, ComputerID, OrderDetailID, ShopID, SaleDate, ProcessOrderNo) VALUES (99, 1, 1, 1, '2026-12-15', 41);")
             PrintedPdf.ClearQueues()
 
-            Assert.True(Submit(conn, ""))
+            Assert.True(TestDatabase.SubmitAsFront(conn))
 
             Dim numbers = (New CDBUtil).List("SELECT OrderDetailID, ProcessOrderNo FROM OrderProcessDetailFront WHERE TransactionID = 100 ORDER BY OrderDetailID", conn)
             Assert.Equal({1, 2, 3}, numbers.Rows.Cast(Of DataRow).Select(Function(row) CInt(row("OrderDetailID"))).ToArray())

@@ -56,6 +56,15 @@ Friend Module TestDatabase
         Return Path.Combine(folder, "POSConfig.xml")
     End Function
 
+    ''' <summary>
+    ''' What a front does when its user sends transaction 100's orders to the kitchen: staff 7 on
+    ''' table 5, from computer 1.
+    ''' </summary>
+    Friend Function SubmitAsFront(ByVal conn As MySqlConnection, Optional ByRef resultText As String = "") As Boolean
+        Dim front As New POSPrintJobOrder.POSPrintJobOrder(New POSMySQL.POSControl.CDBUtil, conn)
+        Return front.SubmitAndPrintProduct(100, 1, 5, 7, "S07", "Somchai", "Jaidee", New Date(2026, 12, 15), 1, False, resultText)
+    End Function
+
     Friend Function Scalar(ByVal conn As MySqlConnection, ByVal sql As String) As Object
         Return New MySqlCommand(sql, conn).ExecuteScalar()
     End Function
