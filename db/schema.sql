@@ -44,7 +44,8 @@ CREATE TABLE ComputerName (
   IsTouchScreen INT NOT NULL DEFAULT 0,
   ReceiptPaperWidth INT NOT NULL DEFAULT 76,
   ReceiptMarginLeft INT NOT NULL DEFAULT 2,
-  JobOrderToDBFeature INT NOT NULL DEFAULT 0
+  JobOrderToDBFeature INT NOT NULL DEFAULT 0,
+  IsMobileOriOrder TINYINT NOT NULL DEFAULT 0
 );
 
 -- Sale days of a shop: the open one (IsEndDay 0) is the current sale date.
@@ -225,4 +226,68 @@ CREATE TABLE DepositSaleModeConfig (
   ShopID INT NOT NULL PRIMARY KEY,
   PrinterIDForJobOrder VARCHAR(100) NOT NULL DEFAULT '',
   PrintDepositDetailInJobOrder INT NOT NULL DEFAULT 0
+);
+
+-- Job orders kept in the database (computer JobOrderToDBFeature): the lines of each saved ticket,
+-- PrintNo numbering the tickets of a transaction. PrintStatus 1 waits for the print manager or the
+-- web service; 3 had no valid printer, 99 failed to print.
+CREATE TABLE PrintJobOrderLineDetail (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  PrintNo INT NOT NULL,
+  LineNo INT NOT NULL,
+  LeftText VARCHAR(255) NOT NULL DEFAULT '',
+  CenterText VARCHAR(255) NOT NULL DEFAULT '',
+  RightText VARCHAR(255) NOT NULL DEFAULT '',
+  ExtraText VARCHAR(255) NOT NULL DEFAULT '',
+  JobOrderLineType INT NOT NULL DEFAULT 0,
+  UseFontType INT NOT NULL DEFAULT 0,
+  IsRedColor TINYINT NOT NULL DEFAULT 0,
+  IsPrintSummary INT NOT NULL DEFAULT 0,
+  PrinterID INT NOT NULL DEFAULT 0,
+  PrinterName VARCHAR(100) NOT NULL DEFAULT '',
+  PrinterProperty VARCHAR(255) NOT NULL DEFAULT '',
+  SaleDate DATE NOT NULL,
+  PrintStatus INT NOT NULL DEFAULT 1,
+  PRIMARY KEY (TransactionID, ComputerID, PrintNo, LineNo)
+);
+
+-- The orders each saved ticket (PrintNo) holds and the computer they were ordered from.
+CREATE TABLE PrintJobOrderDetail (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  OrderDetailID INT NOT NULL,
+  PrintNo INT NOT NULL,
+  IsPrintSummary INT NOT NULL DEFAULT 0,
+  InsertDateTime DATETIME NOT NULL,
+  SaleDate DATE NOT NULL,
+  OrderFromComputerID INT NOT NULL DEFAULT 0,
+  PrintStatus INT NOT NULL DEFAULT 1
+);
+
+-- Saved tickets' orders once handled (the print manager's or web service's "real table"): status
+-- 2 printed (3 removed), when printing started and ended and on which computer.
+CREATE TABLE PrintJobOrderDetailReal (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  OrderDetailID INT NOT NULL,
+  PrintNo INT NOT NULL,
+  IsPrintSummary INT NOT NULL DEFAULT 0,
+  InsertDateTime DATETIME NOT NULL,
+  SaleDate DATE NOT NULL,
+  OrderFromComputerID INT NOT NULL DEFAULT 0,
+  PrintStatus INT NOT NULL,
+  PrintDateTime DATETIME NULL,
+  FinishDateTime DATETIME NOT NULL,
+  PrintComputerID INT NOT NULL
+);
+
+-- Which saved tickets a print manager handled and when (program property 87 = "1").
+CREATE TABLE PrintJobOrderRecordLog (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  PrintNo INT NOT NULL,
+  PrintDateTime DATETIME NOT NULL,
+  PrintComputerID INT NOT NULL,
+  IsForKDS TINYINT NOT NULL DEFAULT 0
 );
