@@ -408,6 +408,7 @@ Partial Public Class POSPrintJobOrder
                     arrayPOSOrderToPrint.Clear()
                     printOnlySummaryOrder = printOnlySummaryOrder & currentPrintNo & ", "
                 End If
+                printedOrder = printedOrder & currentPrintNo & ", "
 
             End If
 
