@@ -226,3 +226,188 @@ CREATE TABLE DepositSaleModeConfig (
   PrinterIDForJobOrder VARCHAR(100) NOT NULL DEFAULT '',
   PrintDepositDetailInJobOrder INT NOT NULL DEFAULT 0
 );
+
+-- KDS (HasCheckerSystem 3) settings of each sale mode of a shop (clsUtilData.POSKDSSaleModeProperty).
+-- InsertKDSWhenAddOrder 1 feeds the KDS while orders are added; IsPrintToPrinter 1 lets the KDS
+-- print an order's ticket; IsPrintSummaryToPrinter prints a process's summary (1 from the KDS,
+-- 2 at submit and on hold) on SummaryPrinterID (a comma list of printer IDs); KDSPrintForm 1 is
+-- the compact ticket; IsPrintKDSOrderNo adds the KDS order number as a barcode;
+-- DisplayProcessIDInHeader adds the process ID after the table on a summary.
+CREATE TABLE KDSSaleModeProperty (
+  ShopID INT NOT NULL,
+  SaleMode INT NOT NULL,
+  InsertKDSWhenAddOrder INT NOT NULL DEFAULT 0,
+  IsPrintToPrinter INT NOT NULL DEFAULT 0,
+  IsPrintSummaryToPrinter INT NOT NULL DEFAULT 0,
+  SummaryPrinterID VARCHAR(100) NULL,
+  KDSPrintForm INT NOT NULL DEFAULT 0,
+  IsPrintKDSOrderNo INT NOT NULL DEFAULT 0,
+  DisplayProcessIDInHeader INT NOT NULL DEFAULT 0,
+  PRIMARY KEY (ShopID, SaleMode)
+);
+
+-- A KDS process: orders of one sale mode sent to the KDS together. ProcessID counts the
+-- processes of the sale, KDSOrderNo those of the shop's sale day. AddDetailStatus: 0 orders
+-- added later still join it and its summary is not printed yet, 1 they still join it and the
+-- summary is printed, 2 closed. It is finished (ProcessFinishTime) once all its orders are.
+CREATE TABLE KDS_OrderProcessFront (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  ProcessID INT NOT NULL,
+  ShopID INT NOT NULL,
+  SaleDate DATE NOT NULL,
+  SaleModeID INT NOT NULL,
+  TableID INT NOT NULL DEFAULT 0,
+  KDSOrderNo INT NOT NULL,
+  OrderFromComputerID INT NOT NULL DEFAULT 0,
+  AddDetailStatus INT NOT NULL DEFAULT 2,
+  ProcessStartTime DATETIME NOT NULL,
+  ProcessFinishTime DATETIME NULL,
+  ProcessFinishStaffID INT NOT NULL DEFAULT 0,
+  PRIMARY KEY (TransactionID, ComputerID, ProcessID)
+);
+
+-- The orders of a KDS process, one row a step: step 1 on the KDS screen standing for the order's
+-- kitchen printer (KDSID = that PrinterID), step 99 on the checker screen (KDSID 0), which shows
+-- the whole process and is what a summary prints. PrinterID is where the order's KDS ticket
+-- prints (a redirect changes it). KDSStatus 0 waits, 2 is finished; the KDS screens set the
+-- others (88, 89, 98 and 99 are never printed).
+CREATE TABLE KDS_OrderProcessDetailFront (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  OrderDetailID INT NOT NULL,
+  KDSStep INT NOT NULL,
+  ProcessID INT NOT NULL,
+  KDSID INT NOT NULL,
+  PrinterID INT NOT NULL,
+  KDSStatus INT NOT NULL DEFAULT 0,
+  SeatID INT NOT NULL DEFAULT 0,
+  OrderDateTime DATETIME NOT NULL,
+  SubmitOrderStaffID INT NOT NULL DEFAULT 0,
+  KDSStartTime DATETIME NULL,
+  KDSFinishTime DATETIME NULL,
+  FinishStaffID INT NOT NULL DEFAULT 0,
+  PRIMARY KEY (TransactionID, ComputerID, OrderDetailID, KDSStep)
+);
+
+-- Seats: an order's SeatNo names one (SeatName); KDS tickets print its SeatPrintName instead.
+CREATE TABLE TableSeat (
+  SeatID INT NOT NULL PRIMARY KEY,
+  SeatName VARCHAR(10) NOT NULL,
+  SeatPrintName VARCHAR(50) NULL
+);
+
+-- Requests to refresh the KDS screens of RefreshKDSIDList (RefreshType 0) or the queue display
+-- (RefreshType 1), sent from a computer.
+CREATE TABLE KDSRefreshData (
+  KDSRefreshID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  FromComputerID INT NOT NULL,
+  RefreshKDSIDList VARCHAR(255) NOT NULL DEFAULT '',
+  RefreshType INT NOT NULL,
+  RefreshDateTime DATETIME NOT NULL
+);
+
+-- A printer standing in for others for a while: IsForKDS 1 for the KDS screens (their tickets
+-- then print on ToPrinterID); ProductLevelID 0 and FromPrinterID 0 stand for all.
+CREATE TABLE PrinterTemperaryReDirectTo (
+  ShopID INT NOT NULL,
+  IsForKDS INT NOT NULL,
+  ProductLevelID INT NOT NULL DEFAULT 0,
+  FromPrinterID INT NOT NULL DEFAULT 0,
+  ToPrinterID INT NOT NULL,
+  StaffID INT NOT NULL DEFAULT 0,
+  UpdateDate DATETIME NOT NULL,
+  PRIMARY KEY (ShopID, IsForKDS, ProductLevelID, FromPrinterID)
+);
+
+-- Each redirect set (IsSetRedirect 1) or cleared (0), by whom and when.
+CREATE TABLE PrinterTemperaryReDirectToHistory (
+  HistoryID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  ShopID INT NOT NULL,
+  IsForKDS INT NOT NULL,
+  ProductLevelID INT NOT NULL DEFAULT 0,
+  ToPrinterID INT NOT NULL,
+  IsSetRedirect INT NOT NULL,
+  StaffID INT NOT NULL DEFAULT 0,
+  HistoryDateTime DATETIME NOT NULL
+);
+
+-- KDS tickets a front kept in the database for the print manager (POSJobOrderToDBFeature), one
+-- row an order line of print job PrintNo; PrintKDSType 0 ticket, 1 summary, 2 and 3 their
+-- reprints. PrintStatus 1 waits to be printed.
+CREATE TABLE KDS_PrintJobOrderDetailFront (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  PrintNo INT NOT NULL,
+  OrderDetailID INT NOT NULL,
+  ProcessID INT NOT NULL,
+  KDSStep INT NOT NULL,
+  KDSID INT NOT NULL,
+  PrintKDSType INT NOT NULL,
+  SaleMode INT NOT NULL,
+  SaleModeName VARCHAR(50) NOT NULL DEFAULT '',
+  ProductHeader VARCHAR(200) NOT NULL DEFAULT '',
+  ProductName VARCHAR(200) NOT NULL DEFAULT '',
+  ProductComment VARCHAR(500) NOT NULL DEFAULT '',
+  ProductSetType INT NOT NULL DEFAULT 0,
+  OrderLinkID INT NOT NULL DEFAULT 0,
+  Amount DECIMAL(12,3) NOT NULL DEFAULT 0,
+  KDSDate DATE NOT NULL,
+  KDSStartTime DATETIME NULL,
+  KDSFinishTime DATETIME NULL,
+  ProcessStartTime DATETIME NULL,
+  ProcessFinishTime DATETIME NULL,
+  ProcessMinute INT NOT NULL DEFAULT -1,
+  DisplayTableName VARCHAR(50) NOT NULL DEFAULT '',
+  SeatNo VARCHAR(50) NOT NULL DEFAULT '',
+  KDSOrderNo INT NOT NULL DEFAULT -1,
+  KDSStatus INT NOT NULL DEFAULT 0,
+  PrintStaffName VARCHAR(50) NOT NULL DEFAULT '',
+  InsertDateTime DATETIME NOT NULL,
+  PrinterID INT NOT NULL,
+  PrinterName VARCHAR(100) NOT NULL DEFAULT '',
+  PrinterProperty VARCHAR(255) NOT NULL DEFAULT '',
+  OrderFromComputerID INT NOT NULL DEFAULT 0,
+  PrintStatus INT NOT NULL DEFAULT 1
+);
+
+-- The KDS print jobs the print manager has dealt with, moved from KDS_PrintJobOrderDetailFront
+-- with their PrintStatus (2 printed), when printing began and ended, and the printing computer.
+CREATE TABLE KDS_PrintJobOrderDetail (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  PrintNo INT NOT NULL,
+  OrderDetailID INT NOT NULL,
+  ProcessID INT NOT NULL,
+  KDSStep INT NOT NULL,
+  KDSID INT NOT NULL,
+  PrintKDSType INT NOT NULL,
+  SaleMode INT NOT NULL,
+  SaleModeName VARCHAR(50) NOT NULL DEFAULT '',
+  ProductHeader VARCHAR(200) NOT NULL DEFAULT '',
+  ProductName VARCHAR(200) NOT NULL DEFAULT '',
+  ProductComment VARCHAR(500) NOT NULL DEFAULT '',
+  ProductSetType INT NOT NULL DEFAULT 0,
+  OrderLinkID INT NOT NULL DEFAULT 0,
+  Amount DECIMAL(12,3) NOT NULL DEFAULT 0,
+  KDSDate DATE NOT NULL,
+  KDSStartTime DATETIME NULL,
+  KDSFinishTime DATETIME NULL,
+  ProcessStartTime DATETIME NULL,
+  ProcessFinishTime DATETIME NULL,
+  ProcessMinute INT NOT NULL DEFAULT -1,
+  DisplayTableName VARCHAR(50) NOT NULL DEFAULT '',
+  SeatNo VARCHAR(50) NOT NULL DEFAULT '',
+  KDSOrderNo INT NOT NULL DEFAULT -1,
+  KDSStatus INT NOT NULL DEFAULT 0,
+  PrintStaffName VARCHAR(50) NOT NULL DEFAULT '',
+  InsertDateTime DATETIME NOT NULL,
+  PrinterID INT NOT NULL,
+  PrinterName VARCHAR(100) NOT NULL DEFAULT '',
+  PrinterProperty VARCHAR(255) NOT NULL DEFAULT '',
+  OrderFromComputerID INT NOT NULL DEFAULT 0,
+  PrintStatus INT NOT NULL,
+  PrintDateTime DATETIME NOT NULL,
+  FinishPrintDateTime DATETIME NOT NULL,
+  PrintComputerID INT NOT NULL
+);

@@ -148,6 +148,11 @@ Public Module JobOrderSQL
         ' of its own (or lets the front choose) goes to the printer saved with it. printerIDList,
         ' when given, replaces them all; secondIDList adds printers whose rows carry
         ' forPrintKDSType.
+        ' KDS prints pick their orders by process and step instead (JobOrderSQL.4.vb).
+        If isForKDS Then
+            InsertKDSOrderIntoPrinterDetailTemp(dbUtil, conn, transID, computerID, orderDetailIDList, printerIDList, processID, kdsStepList, kdsID)
+            Exit Sub
+        End If
         Dim parameterValues As New List(Of Object) From {transID, computerID, clsUtilData.POSComputerID}
         Dim orderFilter As String = " od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ")"
         Dim insertInto As String = "INSERT IGNORE INTO PrinterDetailTemp (TransactionID, ComputerID, OrderDetailID, PrinterID, ForPrintKDSType, PrintFromComputerID) "

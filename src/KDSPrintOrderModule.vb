@@ -107,13 +107,12 @@ Module KDSPrintOrderModule
             currentDateTime = POSDBSQLFront.POSUtilSQL.GetServerCurrentDateTime(clsVariable.POSDBUtil, clsVariable.POSConn)
             strLine = Format(currentDateTime, StringFormat_PrintReceiptTime)
             strLine = "Reprint Order " & strLine
-            PritUtilNET.PrintRight(e, POSJobOrderDetailFont, strLine, x2, x2 - x, y)
-            PritUtilNET.NextLine(e, POSJobOrderDetailFont, y)
+            PritUtilNET.PrintRight(e, POSJobOrderDetailFont, strLine, marginRight, marginRight - marginLeft, y)
+            y = PritUtilNET.NextLine(e, POSJobOrderDetailFont, y)
         End If
 
         ' A summary prints one shared header and lists every item under it.
         If kdsPrintOrderList(0).IsForPrintSummary Then
-            y = 0
             x = marginLeft
             x2 = marginRight
             kdsOrder = kdsPrintOrderList(0)
@@ -371,7 +370,7 @@ pggg123456:
             y = NextLine(e, POSJobOrderDetailFont, y)
         Else
             'Sale mode
-            y1 = 0
+            y1 = y
             ' Each row becomes its own block stacked below the last one; y1 carries the bottom of
             ' the previous block.
             For j = 0 To kdsPrintOrderList.Count - 1
@@ -588,14 +587,13 @@ pggg123456:
             currentDateTime = POSDBSQLFront.POSUtilSQL.GetServerCurrentDateTime(clsVariable.POSDBUtil, clsVariable.POSConn)
             strLine = Format(currentDateTime, StringFormat_PrintReceiptTime)
             strLine = "Reprint Order " & strLine
-            PritUtilNET.PrintRight(e, POSJobOrderDetailFont, strLine, x2, x2 - x, y)
-            PritUtilNET.NextLine(e, POSJobOrderDetailFont, y)
+            PritUtilNET.PrintRight(e, POSJobOrderDetailFont, strLine, marginRight, marginRight - marginLeft, y)
+            y = PritUtilNET.NextLine(e, POSJobOrderDetailFont, y)
         End If
 
 
         kdsOrder = kdsPrintOrderList(0)
 
-        y = 0
         x = marginLeft
         x2 = marginRight
 

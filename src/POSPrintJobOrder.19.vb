@@ -333,7 +333,7 @@ Partial Public Class POSPrintJobOrder
         Dim newInsertedKDSRefreshID As Integer
         Dim serverNowDateTimeStr As String = FormatDateTimeForMySQL(POSDBSQLFront.POSUtilSQL.GetServerCurrentDateTime(clsVariable.POSDBUtil, clsVariable.POSConn))
         ' The refresh row is inserted before the print manager and queue screens are notified.
-        JobOrderSQL.InsertKDSRefreshData(clsVariable.POSDBUtil, clsVariable.POSConn, insertFromComID, "", 1, serverNowDateTimeStr)
+        newInsertedKDSRefreshID = JobOrderSQL.InsertKDSRefreshData(clsVariable.POSDBUtil, clsVariable.POSConn, insertFromComID, "", 1, serverNowDateTimeStr)
 
         SendKDSDataToWebServiceViaPort(insertFromComID)
         SendKDSForDisplayQueueToWebServiceViaPort(insertFromComID)

@@ -230,6 +230,8 @@ Namespace FrontUtil
                 DepositSaleMode_ConfigSetting.PrinterIDForJobOrder = CStr(dtDeposit.Rows(0)("PrinterIDForJobOrder")).Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries)
                 DepositSaleMode_ConfigSetting.PrintDepositDetailInJobOrder = CInt(dtDeposit.Rows(0)("PrintDepositDetailInJobOrder"))
             End If
+            POSKDSSaleModeProperty = dbUtil.List("SELECT SaleMode, InsertKDSWhenAddOrder, IsPrintToPrinter, IsPrintSummaryToPrinter, SummaryPrinterID, KDSPrintForm, IsPrintKDSOrderNo," &
+                                                 " DisplayProcessIDInHeader FROM KDSSaleModeProperty WHERE ShopID = @p0 ORDER BY SaleMode", conn, shopID)
         End Sub
 
         Public Shared Sub SetShopPropertyAndOperateTimeVAT(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal computerID As Integer, ByVal programFor As clsUtilData.ProgramFor)

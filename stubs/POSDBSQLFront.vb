@@ -96,7 +96,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Sub UnLockAllTable(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection)
-            Throw New NotImplementedException("P-KDS")
+            dbUtil.Execute("UNLOCK TABLES", conn)
         End Sub
     End Class
 
