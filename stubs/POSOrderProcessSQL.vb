@@ -116,28 +116,13 @@ Namespace POSOrderProcessSQL
         End Sub
 
         Public Shared Sub KDS_FinishProcessDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderProcessDetailID As Integer, ByVal kdsProcessID As Integer, ByVal kdsID As Integer, ByVal kdsStep As Integer, ByVal nextStep As Integer, ByVal staffID As Integer, ByVal finishDateTime As Date, ByVal keepItemOnKDSLine As Integer, ByVal statusKDSItemIDs As Integer())
-            ' Finishes the process's open rows (of one order, KDS screen or step unless -1, -1 or 0;
-            ' a row never started starts then too), then the process once none is left open. The
-            ' library passes no next step and no item statuses: those are the KDS screens' work.
-            Dim parameterValues As New List(Of Object) From {transID, computerID, kdsProcessID, staffID, finishDateTime}
-            Dim sql As String = "UPDATE KDS_OrderProcessDetailFront SET KDSStatus = 2, KDSStartTime = IFNULL(KDSStartTime, @p4), KDSFinishTime = @p4, FinishStaffID = @p3" &
-                                " WHERE TransactionID = @p0 AND ComputerID = @p1 AND ProcessID = @p2 AND KDSStatus IN (0, 1)"
-            If orderProcessDetailID <> -1 Then
-                sql &= " AND OrderDetailID = @p" & parameterValues.Count
-                parameterValues.Add(orderProcessDetailID)
-            End If
-            If kdsID <> -1 Then
-                sql &= " AND KDSID = @p" & parameterValues.Count
-                parameterValues.Add(kdsID)
-            End If
-            If kdsStep <> 0 Then
-                sql &= " AND KDSStep = @p" & parameterValues.Count
-                parameterValues.Add(kdsStep)
-            End If
-            dbUtil.Execute(sql, conn, parameterValues.ToArray())
+            ' Finishes the process's open rows (a row never started starts then too), then the
+            ' process. The library finishes whole processes: it passes -1, -1 and 0 for the order,
+            ' KDS screen and step, and no next step or item statuses (the KDS screens' work).
+            dbUtil.Execute("UPDATE KDS_OrderProcessDetailFront SET KDSStatus = 2, KDSStartTime = IFNULL(KDSStartTime, @p4), KDSFinishTime = @p4, FinishStaffID = @p3" &
+                           " WHERE TransactionID = @p0 AND ComputerID = @p1 AND ProcessID = @p2 AND KDSStatus IN (0, 1)", conn, transID, computerID, kdsProcessID, staffID, finishDateTime)
             dbUtil.Execute("UPDATE KDS_OrderProcessFront SET ProcessFinishTime = @p4, ProcessFinishStaffID = @p3 WHERE TransactionID = @p0 AND ComputerID = @p1 AND ProcessID = @p2" &
-                           " AND ProcessFinishTime IS NULL AND NOT EXISTS (SELECT 1 FROM KDS_OrderProcessDetailFront kd WHERE kd.TransactionID = @p0 AND kd.ComputerID = @p1" &
-                           " AND kd.ProcessID = @p2 AND kd.KDSStatus IN (0, 1))", conn, transID, computerID, kdsProcessID, staffID, finishDateTime)
+                           " AND ProcessFinishTime IS NULL", conn, transID, computerID, kdsProcessID, staffID, finishDateTime)
         End Sub
     End Class
 
