@@ -12,8 +12,13 @@ Partial Public Module JobOrderSQL
     End Function
 
     Public Function GetPrintJobOrderPrintNo(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal saleDate As Date, ByVal isForKDS As Boolean) As Integer
-        If isForKDS Then Throw New NotImplementedException("P-KDS")
         ' The next number of the transaction, after those still waiting and those already moved.
+        If isForKDS Then
+            Return CInt(dbUtil.List("SELECT GREATEST(" &
+                                    " IFNULL((SELECT MAX(PrintNo) FROM KDS_PrintJobOrderDetailFront WHERE TransactionID = @p0 AND ComputerID = @p1), 0)," &
+                                    " IFNULL((SELECT MAX(PrintNo) FROM KDS_PrintJobOrderDetail WHERE TransactionID = @p0 AND ComputerID = @p1), 0)) + 1 AS PrintNo",
+                                    conn, transID, computerID).Rows(0)("PrintNo"))
+        End If
         Return CInt(dbUtil.List("SELECT GREATEST(" &
                                 " IFNULL((SELECT MAX(PrintNo) FROM PrintJobOrderLineDetail WHERE TransactionID = @p0 AND ComputerID = @p1), 0)," &
                                 " IFNULL((SELECT MAX(PrintNo) FROM PrintJobOrderDetail WHERE TransactionID = @p0 AND ComputerID = @p1), 0)," &
@@ -89,9 +94,12 @@ Partial Public Module JobOrderSQL
     End Sub
 
     Public Sub UpdatePrintJobOrderStatus(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNoList As String, ByVal printStatus As Integer, ByVal isFrontTable As Boolean, ByVal isForKDS As Boolean)
-        If isForKDS Then Throw New NotImplementedException("P-KDS")
         Dim parameterValues As New List(Of Object) From {transID, computerID, printStatus}
         Dim sqlSetAndWhere As String = " SET PrintStatus = @p2 WHERE TransactionID = @p0 AND ComputerID = @p1 AND PrintNo IN (" & InList(printNoList, parameterValues) & ")"
+        If isForKDS Then
+            dbUtil.ExecuteInTransaction("UPDATE KDS_PrintJobOrderDetailFront" & sqlSetAndWhere, conn, transaction, parameterValues.ToArray())
+            Exit Sub
+        End If
         dbUtil.ExecuteInTransaction("UPDATE PrintJobOrderLineDetail" & sqlSetAndWhere, conn, transaction, parameterValues.ToArray())
         dbUtil.ExecuteInTransaction("UPDATE PrintJobOrderDetail" & sqlSetAndWhere, conn, transaction, parameterValues.ToArray())
     End Sub
