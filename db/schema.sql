@@ -128,6 +128,7 @@ CREATE TABLE OrderTransactionFront (
   MemberCode VARCHAR(50) NULL,
   QueueName VARCHAR(50) NULL,
   NoCustomer INT NOT NULL DEFAULT 0,
+  NoPrintBillDetail INT NOT NULL DEFAULT 0, -- bills printed: orders moved after that move with their prices
   ServiceCharge DECIMAL(12,2) NOT NULL DEFAULT 0,
   ServiceChargeVAT DECIMAL(12,2) NOT NULL DEFAULT 0,
   TransactionExcludeVAT DECIMAL(12,2) NOT NULL DEFAULT 0,
@@ -160,6 +161,7 @@ CREATE TABLE OrderDetailFront (
   PrinterID INT NULL,
   PrintGroup INT NULL,
   OrderPrintStatus INT NOT NULL DEFAULT 0,
+  NoReprint INT NOT NULL DEFAULT 0, -- set by the reprints of front functions 14 and 15
   OrderStaffID INT NOT NULL DEFAULT 0,
   OrderComputerID INT NOT NULL DEFAULT 0,
   OrderTableID INT NOT NULL DEFAULT 0,
@@ -225,4 +227,48 @@ CREATE TABLE DepositSaleModeConfig (
   ShopID INT NOT NULL PRIMARY KEY,
   PrinterIDForJobOrder VARCHAR(100) NOT NULL DEFAULT '',
   PrintDepositDetailInJobOrder INT NOT NULL DEFAULT 0
+);
+
+-- The heading a front function prints on its reprints, by shop (function 15: the Pocket PC's
+-- reprint; 8, 10, 11 and 13: the move slips; 17: the void slip).
+CREATE TABLE ReprintHeaderText (
+  ShopID INT NOT NULL,
+  FrontFunctionID INT NOT NULL,
+  HeaderText VARCHAR(200) NOT NULL DEFAULT '',
+  PRIMARY KEY (ShopID, FrontFunctionID)
+);
+
+-- Receipt header and footer lines of a shop, by type (25/26 on move slips, 27/19 on void slips).
+CREATE TABLE ReceiptHeaderFooter (
+  ShopID INT NOT NULL,
+  HeaderFooterType INT NOT NULL,
+  LineNo INT NOT NULL,
+  TextInLine VARCHAR(200) NULL,
+  PRIMARY KEY (ShopID, HeaderFooterType, LineNo)
+);
+
+-- One row for each order row a reprint, move slip or edit slip printed.
+CREATE TABLE ReprintOrderHistory (
+  ReprintID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  OrderDetailID INT NOT NULL,
+  TableID INT NOT NULL DEFAULT 0,
+  ProductID INT NOT NULL,
+  ProductName VARCHAR(200) NOT NULL DEFAULT '',
+  Amount DECIMAL(12,3) NOT NULL DEFAULT 0,
+  ReprintComputerID INT NOT NULL,
+  StaffID INT NOT NULL,
+  ReprintDateTime DATETIME NOT NULL,
+  FrontFunctionID INT NOT NULL
+);
+
+-- Orders the front moved from one sale to another: the sale each one came from.
+CREATE TABLE MoveOrderDetailFront (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  OrderDetailID INT NOT NULL,
+  FromTransactionID INT NOT NULL,
+  FromComputerID INT NOT NULL,
+  PRIMARY KEY (TransactionID, ComputerID, OrderDetailID)
 );

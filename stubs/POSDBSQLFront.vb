@@ -5,7 +5,8 @@ Namespace POSDBSQLFront
 
     Public Class POSManageTransaction
         Public Shared Function GetTransactionDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean) As DataTable
-            Return dbUtil.List("SELECT ShopID, SaleDate, SaleMode, TableID, IsSplitTransaction, ServiceCharge, ServiceChargeVAT, TransactionExcludeVAT" &
+            Return dbUtil.List("SELECT ShopID, SaleDate, SaleMode, TableID, IsSplitTransaction, ServiceCharge, ServiceChargeVAT, TransactionExcludeVAT," &
+                               " NoCustomer, TransactionName, NoPrintBillDetail" &
                                " FROM OrderTransactionFront WHERE TransactionID = @p0 AND ComputerID = @p1", conn, transID, computerID)
         End Function
 
@@ -16,7 +17,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetTransactionSaleDate(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As Date
-            Throw New NotImplementedException("P-REPRINT")
+            Return CDate(GetTransactionDetail(dbUtil, conn, transID, computerID, True).Rows(0)("SaleDate"))
         End Function
 
         Public Shared Function GetTableName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal tableID As Integer) As String
@@ -92,7 +93,7 @@ Namespace POSDBSQLFront
         End Function
 
         Public Shared Function GetReceiptHeaderOrFooter(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal headerFooterType As Integer) As DataTable
-            Throw New NotImplementedException("P-REPRINT")
+            Return dbUtil.List("SELECT TextInLine FROM ReceiptHeaderFooter WHERE ShopID = @p0 AND HeaderFooterType = @p1 ORDER BY LineNo", conn, shopID, headerFooterType)
         End Function
 
         Public Shared Sub UnLockAllTable(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection)

@@ -58,16 +58,20 @@ Namespace POSTypeClass
         Check = 1
     End Enum
 
+    ' An order's print status (OrderDetailFront.OrderPrintStatus).
     Public Enum POSOrderStatus
         WaitPrintToKitchen = 0
         FinishPrintToKitchen = 1
     End Enum
 
+    ' Move-table slips, as the front function IDs the reprint compares: 10 and 13 (the move of
+    ' orders and of a table, EnumFrontEndBackEndFunctionID) print the moved orders and their
+    ' price summaries, 8 and 11 only a heading for each printer.
     Public Enum POSTransactionType
-        MoveAllTableWithPrice = 1
-        MovePartialTableWithPrice = 2
-        MoveAllTableNoPrice = 3
-        MovePartialTableNoPrice = 4
+        MoveAllTableWithPrice = 13
+        MovePartialTableWithPrice = 10
+        MoveAllTableNoPrice = 11
+        MovePartialTableNoPrice = 8
     End Enum
 
     ''' <summary>
