@@ -237,7 +237,8 @@ Namespace FrontUtil
         End Sub
 
         Public Shared Function RetrieveReceiptHeaderOrFooterString(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal textInLine As String, ByVal computerProperty As DataRow) As String
-            Throw New NotImplementedException("P-SUBMIT")
+            ' A header or footer line prints as it is stored.
+            Return textInLine
         End Function
 
         ''' <summary>
