@@ -113,8 +113,11 @@ Public Class ReprintTests
     <Fact>
     Public Sub EditSlipShowsTheChangeOfAmountAndTheNote()
         Using conn = OpenShopWithSentOrders()
-            TestDatabase.Run(conn, "UPDATE OrderTransactionFront SET QueueName = 'Q12';" &
+            ' A fast-food counter's queue, and job-order format 2 printing the ordering computer.
+            TestDatabase.Run(conn, "UPDATE ShopProperty SET ShopType = 2; UPDATE OrderTransactionFront SET QueueName = 'Q12';" &
+                                   "INSERT INTO ProgramProperty (PropertyID, PropertyValue, PropertyTextValue) VALUES (2, 0, '0|0|0|0|1');" &
                                    "INSERT INTO ReprintHeaderText (ShopID, FrontFunctionID, HeaderText) VALUES (1, 12, 'EDITED');")
+            TestDatabase.LoadFrontSettings(conn, 1)
             Dim front As New POSPrintJobOrder.POSPrintJobOrder(New CDBUtil, conn)
 
             front.PrintEditOrder("1", 100, 1, 0, "", 7, "Somchai", 2, "", 3, "less salt", False, 1, 12, False)
@@ -123,6 +126,7 @@ Public Class ReprintTests
             Assert.Equal(1, kitchen.Count)
             Assert.Contains("EDITED", kitchen(0))
             Assert.Contains("Q12", kitchen(0))
+            Assert.Contains("FRONT-1", kitchen(0))
             Assert.Contains("Fried Rice", kitchen(0))
             Assert.Contains("จาก2เป็น3", kitchen(0).Replace(" ", ""))
             Assert.Contains("***less salt", kitchen(0))
