@@ -143,6 +143,7 @@ CREATE TABLE OrderTransactionFront (
   QueueName VARCHAR(50) NULL,
   NoCustomer INT NOT NULL DEFAULT 0,
   MemberDiscountID INT NOT NULL DEFAULT 0,
+  NoPrintBillDetail INT NOT NULL DEFAULT 0, -- bills printed: orders moved after that move with their prices
   ServiceCharge DECIMAL(12,2) NOT NULL DEFAULT 0,
   ServiceChargeVAT DECIMAL(12,2) NOT NULL DEFAULT 0,
   TransactionExcludeVAT DECIMAL(12,2) NOT NULL DEFAULT 0,
@@ -182,6 +183,7 @@ CREATE TABLE OrderDetailFront (
   OrderComputerID INT NOT NULL DEFAULT 0,
   OrderTableID INT NOT NULL DEFAULT 0,
   SubmitOrderDateTime DATETIME NULL,
+  NoReprint INT NOT NULL DEFAULT 0, -- set by the reprints of front functions 14 and 15
   PRIMARY KEY (OrderDetailID, TransactionID, ComputerID)
 );
 CREATE TABLE OrderGroupFront (
@@ -264,7 +266,8 @@ CREATE TABLE StaffWorkingSession (
   PRIMARY KEY (ShopID, SaleDate, StaffID)
 );
 
--- Lines of a shop's printed headers and footers by type (7: foot of the summary-price slips).
+-- Lines of a shop's printed headers and footers by type (7: foot of the summary-price slips;
+-- 25/26 on move slips, 27/19 on void slips).
 CREATE TABLE ReceiptHeaderFooter (
   ShopID INT NOT NULL,
   HeaderFooterType INT NOT NULL,
@@ -585,4 +588,40 @@ CREATE TABLE KDS_PrintJobOrderDetail (
   PrintDateTime DATETIME NOT NULL,
   FinishPrintDateTime DATETIME NOT NULL,
   PrintComputerID INT NOT NULL
+);
+
+
+-- The heading a front function prints on its reprints, by shop (function 15: the Pocket PC's
+-- reprint; 8, 10, 11 and 13: the move slips; 17: the void slip).
+CREATE TABLE ReprintHeaderText (
+  ShopID INT NOT NULL,
+  FrontFunctionID INT NOT NULL,
+  HeaderText VARCHAR(200) NOT NULL DEFAULT '',
+  PRIMARY KEY (ShopID, FrontFunctionID)
+);
+
+-- One row for each order row a reprint, move slip or edit slip printed.
+CREATE TABLE ReprintOrderHistory (
+  ReprintID INT NOT NULL AUTO_INCREMENT PRIMARY KEY,
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  OrderDetailID INT NOT NULL,
+  TableID INT NOT NULL DEFAULT 0,
+  ProductID INT NOT NULL,
+  ProductName VARCHAR(200) NOT NULL DEFAULT '',
+  Amount DECIMAL(12,3) NOT NULL DEFAULT 0,
+  ReprintComputerID INT NOT NULL,
+  StaffID INT NOT NULL,
+  ReprintDateTime DATETIME NOT NULL,
+  FrontFunctionID INT NOT NULL
+);
+
+-- Orders the front moved from one sale to another: the sale each one came from.
+CREATE TABLE MoveOrderDetailFront (
+  TransactionID INT NOT NULL,
+  ComputerID INT NOT NULL,
+  OrderDetailID INT NOT NULL,
+  FromTransactionID INT NOT NULL,
+  FromComputerID INT NOT NULL,
+  PRIMARY KEY (TransactionID, ComputerID, OrderDetailID)
 );
