@@ -148,4 +148,22 @@ Public Class ReprintTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub SummaryPriceReprintPrintsTheCheckerAndCustomerSlips()
+        Using conn = OpenShopWithSentOrders()
+            TestDatabase.Run(conn, "INSERT INTO ProgramProperty (PropertyID, PropertyValue, PropertyTextValue) VALUES (44, 2, 'CHECKER'), (59, 1, 'KITCHEN2');")
+            TestDatabase.LoadFrontSettings(conn, 1)
+            Dim front As New POSPrintJobOrder.POSPrintJobOrder(New CDBUtil, conn)
+
+            Assert.True(front.RePrintOrderSummaryPrice(100, 1, "1, 2, 3", 5, "T5", 2, "", 7, "S07", "Somchai", "Jaidee", New Date(2026, 12, 15), 1, 0, False, 1, ""))
+
+            Dim checker = PrintedPdf.Tickets("CHECKER").Single()
+            Assert.Contains("Green Curry", checker)
+            Assert.DoesNotContain("80.00", checker)
+            Dim customer = PrintedPdf.Tickets("KITCHEN2").Single()
+            Assert.Contains("O Iced Tea", customer)
+            Assert.Contains("275.00", customer)
+        End Using
+    End Sub
+
 End Class
