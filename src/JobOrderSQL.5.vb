@@ -46,11 +46,18 @@ Partial Public Module JobOrderSQL
     End Function
 
     Public Function GetPrintJobOrderDetailForPrintHospitalForm(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean, ByVal printDateTime As Date, ByVal flag As Boolean, ByVal groupOfPrintNo As String) As DataTable
-        Throw New NotImplementedException("P-FORMS")
+        ' The orders of the transaction's waiting tickets (of the given group of print numbers, when
+        ' one is given), a ticket after the other.
+        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Dim sql As String = "SELECT OrderDetailID, PrintNo FROM PrintJobOrderDetail WHERE TransactionID = @p0 AND ComputerID = @p1 AND PrintStatus = 1"
+        If groupOfPrintNo <> "" Then sql &= " AND PrintNo IN (" & InList(groupOfPrintNo, parameterValues) & ")"
+        Return dbUtil.List(sql & " ORDER BY PrintNo, OrderDetailID", conn, parameterValues.ToArray())
     End Function
 
     Public Function GetPrintJobOrderLineDetailForPrintHospitalForm(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNo As String, ByVal isFrontTable As Boolean) As DataTable
-        Throw New NotImplementedException("P-FORMS")
+        ' The lines saved with the ticket (its reprint heading).
+        Return dbUtil.List("SELECT LeftText FROM PrintJobOrderLineDetail WHERE TransactionID = @p0 AND ComputerID = @p1 AND PrintNo = @p2 ORDER BY LineNo",
+                           conn, transID, computerID, CInt(printNo))
     End Function
 
 End Module

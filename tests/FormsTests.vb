@@ -5,33 +5,58 @@ Imports POSMySQL.POSControl
 ''' </summary>
 Public Class FormsTests
 
+    ' A hospital's meal: a patient on bed T5 of Ward A with a lunch of two menu items.
+    Private Function OpenHospitalWithMealOrders() As MySql.Data.MySqlClient.MySqlConnection
+        Dim conn = TestDatabase.OpenShopWithOrders(0)
+        TestDatabase.Run(conn, "INSERT INTO ProgramProperty (PropertyID, PropertyValue, PropertyTextValue) VALUES (140, 1, '1|0');" &
+                               "INSERT INTO Zone (ZoneID, ZoneName) VALUES (3, 'Ward A'); UPDATE TableNo SET ZoneID = 3;" &
+                               "INSERT INTO Members (MemberID, MemberCode, MemberFirstName, MemberLastName, MemberBirthDay, Religion) VALUES (500, 'HN0001', 'Somsri', 'Dee', '1980-05-01', 'Buddhist');" &
+                               "UPDATE OrderTransactionFront SET MemberDiscountID = 500;" &
+                               "INSERT INTO Products (ProductID, ProductName, ProductSetType, ProductDesp, ProductDeptName, Calorie) VALUES" &
+                               " (60, 'Lunch', 1, NULL, '', 0), (61, 'Diet Menu A', 7, 'Soft diet', 'Nutrition', 0), (62, 'Rice Porridge', -6, NULL, '', 250), (63, 'Steamed Fish', -6, NULL, '', 180);" &
+                               "INSERT INTO ProductSetItem (SetProductID, ProductID) VALUES (60, 61); INSERT INTO ProductPrinter (ProductID, PrinterID) VALUES (61, 10), (62, 10), (63, 10);" &
+                               "DELETE FROM OrderDetailFront; INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, Amount, OrderLinkID) VALUES" &
+                               " (11, 100, 1, 61, 1, 0), (12, 100, 1, 62, 1, 11), (13, 100, 1, 63, 2, 11);")
+        TestDatabase.LoadFrontSettings(conn, 1)
+        PrintedPdf.ClearQueues()
+        Return conn
+    End Function
+
+    Private Sub AssertMealForm(ByVal form As String)
+        Assert.Contains("Ward A", form)
+        Assert.Contains("T5", form)
+        Assert.Contains("HN0001", form)
+        Assert.Contains("Somsri", form)
+        Assert.Contains("Buddhist", form)
+        Assert.Contains("Lunch", form)
+        Assert.Contains("Rice Porridge", form)
+        Assert.Contains("Steamed Fish", form)
+        Assert.Contains("610", form)
+    End Sub
+
     <Fact>
     Public Sub SubmitUnderTheHospitalFormPrintsTheMealForm()
-        Using conn = TestDatabase.OpenShopWithOrders(0)
-            TestDatabase.Run(conn, "INSERT INTO ProgramProperty (PropertyID, PropertyValue, PropertyTextValue) VALUES (140, 1, '1|0');" &
-                                   "INSERT INTO Zone (ZoneID, ZoneName) VALUES (3, 'Ward A'); UPDATE TableNo SET ZoneID = 3;" &
-                                   "INSERT INTO Members (MemberID, MemberCode, MemberFirstName, MemberLastName, MemberBirthDay, Religion) VALUES (500, 'HN0001', 'Somsri', 'Dee', '1980-05-01', 'Buddhist');" &
-                                   "UPDATE OrderTransactionFront SET MemberDiscountID = 500;" &
-                                   "INSERT INTO Products (ProductID, ProductName, ProductSetType, ProductDesp, ProductDeptName, Calorie) VALUES" &
-                                   " (60, 'Lunch', 1, NULL, '', 0), (61, 'Diet Menu A', 7, 'Soft diet', 'Nutrition', 0), (62, 'Rice Porridge', -6, NULL, '', 250), (63, 'Steamed Fish', -6, NULL, '', 180);" &
-                                   "INSERT INTO ProductSetItem (SetProductID, ProductID) VALUES (60, 61); INSERT INTO ProductPrinter (ProductID, PrinterID) VALUES (61, 10), (62, 10), (63, 10);" &
-                                   "DELETE FROM OrderDetailFront; INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, Amount, OrderLinkID) VALUES" &
-                                   " (11, 100, 1, 61, 1, 0), (12, 100, 1, 62, 1, 11), (13, 100, 1, 63, 2, 11);")
-            TestDatabase.LoadFrontSettings(conn, 1)
-            PrintedPdf.ClearQueues()
-
+        Using conn = OpenHospitalWithMealOrders()
             Assert.True(TestDatabase.SubmitAsFront(conn))
 
-            Dim form = PrintedPdf.Tickets("KITCHEN1").Single()
-            Assert.Contains("Ward A", form)
-            Assert.Contains("T5", form)
-            Assert.Contains("HN0001", form)
-            Assert.Contains("Somsri", form)
-            Assert.Contains("Buddhist", form)
-            Assert.Contains("Lunch", form)
-            Assert.Contains("Rice Porridge", form)
-            Assert.Contains("Steamed Fish", form)
-            Assert.Contains("610", form)
+            AssertMealForm(PrintedPdf.Tickets("KITCHEN1").Single())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PrintManagerPrintsTheMealFormAFrontKeptInTheDatabase()
+        Using conn = OpenHospitalWithMealOrders()
+            TestDatabase.Run(conn, "UPDATE ComputerName SET JobOrderToDBFeature = 1 WHERE ComputerID = 1;")
+            TestDatabase.LoadFrontSettings(conn, 1)
+            Assert.True(TestDatabase.SubmitAsFront(conn))
+            Assert.Empty(PrintedPdf.Tickets("KITCHEN1"))
+
+            TestDatabase.LoadFrontSettings(conn, 9)
+            Dim printManager As New POSPrintJobOrder.POSPrintJobOrder(New CDBUtil, conn, TestDatabase.CopyOfExampleConfig(), 9, 1)
+            Assert.True(printManager.PrintJobOrderFromDBToPrinter(100, 1, ""))
+
+            AssertMealForm(PrintedPdf.Tickets("KITCHEN1").Single())
+            Assert.Equal(0L, TestDatabase.Scalar(conn, "SELECT COUNT(*) FROM PrintJobOrderDetail"))
         End Using
     End Sub
 
