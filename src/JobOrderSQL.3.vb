@@ -132,10 +132,10 @@ Partial Public Module JobOrderSQL
     End Sub
 
     ' The Generate* functions give a row as text that the caller joins with ", " and hands to an
-    ' AddData* sub; each value is Base64 (no commas, spaces or brackets) so that the sub can
-    ' split the rows and put their values in as parameters.
+    ' AddData* sub; each value is Base64 (no commas, spaces or brackets; "-" for Nothing) so that
+    ' the sub can split the rows and put their values in as parameters.
     Private Function ValuesFragment(ParamArray values() As Object) As String
-        Return "(" & String.Join(" ", values.Select(Function(value) Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(CStr(value))))) & ")"
+        Return "(" & String.Join(" ", values.Select(Function(value) If(value Is Nothing, "-", Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(Convert.ToString(value, Globalization.CultureInfo.InvariantCulture)))))) & ")"
     End Function
 
     Private Sub InsertValuesFragments(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal insertInto As String, ByVal valuesSQL As String)
@@ -145,10 +145,11 @@ Partial Public Module JobOrderSQL
             Dim parameterNames As New List(Of String)
             For Each encodedValue As String In fragment.Trim("("c, ")"c).Split(" "c)
                 parameterNames.Add("@p" & parameterValues.Count)
-                parameterValues.Add(Text.Encoding.UTF8.GetString(Convert.FromBase64String(encodedValue)))
+                parameterValues.Add(If(encodedValue = "-", Nothing, Text.Encoding.UTF8.GetString(Convert.FromBase64String(encodedValue))))
             Next
             rowList.Add("(" & String.Join(", ", parameterNames) & ")")
         Next
+        If rowList.Count = 0 Then Exit Sub
         dbUtil.Execute(insertInto & String.Join(", ", rowList), conn, parameterValues.ToArray())
     End Sub
 

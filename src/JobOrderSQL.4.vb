@@ -188,47 +188,25 @@ Partial Public Module JobOrderSQL
 
     ''' <summary>
     ''' One row of values for AddDataIntoKDSPrintJobDetail: a value for each column of the table
-    ''' (KDSPrintJobColumnNames) in the table's order, each as Base64 text ("-" for NULL, as are the
-    ''' times given as "NULL") and separated by ";", so that rows joined with ", " part again and
-    ''' their values go into the INSERT as parameters.
+    ''' (KDSPrintJobColumnNames) in the table's order, the times given as "NULL" left empty.
     ''' </summary>
     Public Function GenerateStringForAddKDSPrintJobOrder(ByVal dtKDSPrintJobOrderField As DataTable, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailID As Integer, ByVal kdsProcessID As Integer, ByVal kdsStep As Integer, ByVal kdsID As Integer, ByVal printNo As Integer, ByVal printKDSType As Integer, ByVal saleMode As Integer, ByVal saleModeName As String, ByVal productHeader As String, ByVal productName As String, ByVal productComment As String, ByVal productSetType As Integer, ByVal orderLinkID As Integer, ByVal amount As Decimal, ByVal kdsDate As String, ByVal kdsStartTime As String, ByVal kdsFinishTime As String, ByVal processStartTime As String, ByVal processFinishTime As String, ByVal processMinute As Integer, ByVal displayTableName As String, ByVal seatNo As String, ByVal kdsOrderNo As Integer, ByVal kdsStatus As Integer, ByVal printStaffName As String, ByVal insertDateTime As String, ByVal printerID As Integer, ByVal printerName As String, ByVal printerProperty As String, ByVal orderFromComID As Integer, ByVal printStatus As Integer) As String
         Dim values As Object() = {transID, computerID, orderDetailID, kdsProcessID, kdsStep, kdsID, printNo, printKDSType, saleMode, saleModeName, productHeader, productName,
             productComment, productSetType, orderLinkID, amount, kdsDate, kdsStartTime, kdsFinishTime, processStartTime, processFinishTime, processMinute, displayTableName,
             seatNo, kdsOrderNo, kdsStatus, printStaffName, insertDateTime, printerID, printerName, printerProperty, orderFromComID, printStatus}
-        Dim encodedValues As New List(Of String)
+        Dim rowValues As New List(Of Object)
         For Each column As String In KDSPrintJobColumns(dtKDSPrintJobOrderField)
             Dim value As Object = values(Array.IndexOf(KDSPrintJobColumnNames, column))
-            If value Is Nothing OrElse (column.EndsWith("Time") AndAlso CStr(value) = "NULL") Then
-                encodedValues.Add("-")
-            Else
-                encodedValues.Add(Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(Convert.ToString(value, Globalization.CultureInfo.InvariantCulture))))
-            End If
+            rowValues.Add(If(column.EndsWith("Time") AndAlso CStr(value) = "NULL", Nothing, value))
         Next
-        Return String.Join(";", encodedValues)
+        Return ValuesFragment(rowValues.ToArray())
     End Function
 
     ''' <summary>
     ''' Adds the rows of GenerateStringForAddKDSPrintJobOrder, joined with ", ".
     ''' </summary>
     Public Sub AddDataIntoKDSPrintJobDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal dtKDSPrintJobOrderField As DataTable, ByVal valuesSQL As String)
-        Dim parameterValues As New List(Of Object)
-        Dim rowsSQL As New List(Of String)
-        For Each row As String In valuesSQL.Split(New String() {", "}, StringSplitOptions.RemoveEmptyEntries)
-            Dim parameterNames As New List(Of String)
-            For Each encodedValue As String In row.Split(";"c)
-                parameterNames.Add("@p" & parameterValues.Count)
-                If encodedValue = "-" Then
-                    parameterValues.Add(Nothing)
-                Else
-                    parameterValues.Add(Text.Encoding.UTF8.GetString(Convert.FromBase64String(encodedValue)))
-                End If
-            Next
-            rowsSQL.Add("(" & String.Join(", ", parameterNames) & ")")
-        Next
-        If rowsSQL.Count = 0 Then Exit Sub
-        dbUtil.Execute("INSERT INTO KDS_PrintJobOrderDetailFront (" & String.Join(", ", KDSPrintJobColumns(dtKDSPrintJobOrderField)) & ") VALUES " & String.Join(", ", rowsSQL),
-                       conn, parameterValues.ToArray())
+        InsertValuesFragments(dbUtil, conn, "INSERT INTO KDS_PrintJobOrderDetailFront (" & String.Join(", ", KDSPrintJobColumns(dtKDSPrintJobOrderField)) & ") VALUES ", valuesSQL)
     End Sub
 
     ' The columns of KDSPrintJobColumnNames the table has, in the table's order.
