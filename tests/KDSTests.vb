@@ -285,4 +285,23 @@ Public Class KDSTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub FrontKeepsItsKDSSummaryInTheDatabaseForThePrintManager()
+        Using conn = OpenKDSShop("0, 0, 2, '20', 0", 1, "UPDATE ComputerName SET JobOrderToDBFeature = 1;")
+            PrintedPdf.ClearQueues()
+
+            Dim messages = SentMessages.MessagesWhile(9301, Sub() Assert.True(TestDatabase.SubmitAsFront(conn)))
+
+            Assert.Contains(messages, Function(message) message.EndsWith("Note=SubmitAndPrintProduct : Print KDS Summary"))
+            Assert.Equal(3L, TestDatabase.Scalar(conn, "SELECT COUNT(*) FROM KDS_PrintJobOrderDetailFront"))
+            Assert.Empty(PrintedPdf.Tickets("BAR"))
+            TestDatabase.LoadFrontSettings(conn, 9)
+            Assert.True(PrintManager(conn).KDS_PrintJobOrderFromDBToPrinter(100, 1, ""))
+            Dim summary = PrintedPdf.Tickets("BAR").Single()
+            Assert.Contains("### Summary ###", summary)
+            Assert.Contains("2 Fried Rice", summary)
+            Assert.Contains("3 Iced Tea", summary)
+        End Using
+    End Sub
+
 End Class
