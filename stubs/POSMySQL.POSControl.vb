@@ -19,12 +19,8 @@ Namespace POSMySQL.POSControl
         End Function
 
         Public Function List(ByVal sql As String, ByVal conn As MySqlConnection, ParamArray parameterValues() As Object) As DataTable
-            Return ListInTransaction(sql, conn, Nothing, parameterValues)
-        End Function
-
-        Public Function ListInTransaction(ByVal sql As String, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ParamArray parameterValues() As Object) As DataTable
             Dim result As New DataTable
-            Using command As MySqlCommand = NewCommand(sql, conn, transaction, parameterValues)
+            Using command As MySqlCommand = NewCommand(sql, conn, Nothing, parameterValues)
                 Using adapter As New MySqlDataAdapter(command)
                     adapter.Fill(result)
                 End Using
