@@ -19,7 +19,7 @@ Public Class DBModeTests
 
     Private Function PrintManager(ByVal conn As MySqlConnection) As POSPrintJobOrder.POSPrintJobOrder
         TestDatabase.LoadFrontSettings(conn, 9)
-        Return New POSPrintJobOrder.POSPrintJobOrder(New CDBUtil, conn, TestDatabase.CopyOfExampleConfig(), 9, 1)
+        Return TestDatabase.PrintManager(conn)
     End Function
 
     ' Each saved ticket: "PrintNo PrinterName: its left texts", runs of spaces made one as in the

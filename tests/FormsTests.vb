@@ -52,7 +52,7 @@ Public Class FormsTests
             Assert.Empty(PrintedPdf.Tickets("KITCHEN1"))
 
             TestDatabase.LoadFrontSettings(conn, 9)
-            Dim printManager As New POSPrintJobOrder.POSPrintJobOrder(New CDBUtil, conn, TestDatabase.CopyOfExampleConfig(), 9, 1)
+            Dim printManager = TestDatabase.PrintManager(conn)
             Assert.True(printManager.PrintJobOrderFromDBToPrinter(100, 1, ""))
 
             AssertMealForm(PrintedPdf.Tickets("KITCHEN1").Single())

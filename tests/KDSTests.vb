@@ -17,10 +17,6 @@ Public Class KDSTests
         Return conn
     End Function
 
-    Private Function PrintManager(ByVal conn As MySqlConnection) As POSPrintJobOrder.POSPrintJobOrder
-        Return New POSPrintJobOrder.POSPrintJobOrder(New CDBUtil, conn, TestDatabase.CopyOfExampleConfig(), 9, 1)
-    End Function
-
     ' What a front does when orders are added to sale 100 (all those not on the KDS yet for "").
     Private Sub AddOrders(ByVal front As POSPrintJobOrder.POSPrintJobOrder, ByVal orderIDs As String)
         Assert.True(front.SubmitOrderToKDSProcessAfterAddNewOrder(100, 1, orderIDs, 1, 5, 7, "S07", "Somchai", "Jaidee", New Date(2026, 12, 15), 1, False, ""))
@@ -33,7 +29,7 @@ Public Class KDSTests
     <Fact>
     Public Sub SubmitMakesAKDSProcessPrintsItsSummaryAndRefreshesTheScreens()
         Using conn = OpenKDSShop("0, 0, 2, '20', 0", 9)
-            Dim submitter = PrintManager(conn)
+            Dim submitter = TestDatabase.PrintManager(conn)
             PrintedPdf.ClearQueues()
 
             Dim messages = SentMessages.MessagesWhile(9301, Sub() Assert.True(submitter.SubmitAndPrintProduct(100, 1, 5, 7, New Date(2026, 12, 15), 1, "")))
@@ -76,7 +72,7 @@ Public Class KDSTests
 
             TestDatabase.LoadFrontSettings(conn, 9)
             PrintedPdf.ClearQueues()
-            Assert.True(PrintManager(conn).SubmitAndPrintProduct(100, 1, 5, 7, New Date(2026, 12, 15), 1, ""))
+            Assert.True(TestDatabase.PrintManager(conn).SubmitAndPrintProduct(100, 1, 5, 7, New Date(2026, 12, 15), 1, ""))
 
             Assert.Empty(PrintedPdf.Tickets("KITCHEN1"))
             Assert.Empty(PrintedPdf.Tickets("BAR"))
@@ -240,7 +236,7 @@ Public Class KDSTests
     <Fact>
     Public Sub SubmitWhileRedirectedFinishesTheNewProcessOnTheRedirectPrinter()
         Using conn = OpenKDSShop("0, 1, 1, NULL, 0", 9)
-            Dim submitter = PrintManager(conn)
+            Dim submitter = TestDatabase.PrintManager(conn)
             Assert.True(submitter.KDS_SetKDSRedirectToPrinter(7, 20, ""))
             PrintedPdf.ClearQueues()
 
@@ -259,7 +255,7 @@ Public Class KDSTests
     Public Sub PrintManagerPrintsTheKDSTicketsKeptInTheDatabase()
         Using conn = OpenKDSShop("0, 1, 0, NULL, 0", 9)
             Dim dbUtil As New CDBUtil
-            Dim printer = PrintManager(conn)
+            Dim printer = TestDatabase.PrintManager(conn)
             ' Two lines of print job 1 as a front keeps them (KDS_SaveKDSPrintJobOrderIntoDB).
             Dim fields As DataTable = POSDBSQLFront.POSUtilSQL.GetTableInfo(dbUtil, conn, "KDS_PrintJobOrderDetailFront")
             Dim keptAt As String = Date.Now.AddMinutes(-1).ToString("yyyy-MM-dd HH:mm:ss")
@@ -296,7 +292,7 @@ Public Class KDSTests
             Assert.Equal(3L, TestDatabase.Scalar(conn, "SELECT COUNT(*) FROM KDS_PrintJobOrderDetailFront"))
             Assert.Empty(PrintedPdf.Tickets("BAR"))
             TestDatabase.LoadFrontSettings(conn, 9)
-            Assert.True(PrintManager(conn).KDS_PrintJobOrderFromDBToPrinter(100, 1, ""))
+            Assert.True(TestDatabase.PrintManager(conn).KDS_PrintJobOrderFromDBToPrinter(100, 1, ""))
             Dim summary = PrintedPdf.Tickets("BAR").Single()
             Assert.Contains("### Summary ###", summary)
             Assert.Contains("2 Fried Rice", summary)

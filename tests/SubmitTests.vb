@@ -38,7 +38,7 @@ Public Class SubmitTests
         Using conn = TestDatabase.OpenShopWithOrders(0)
             TestDatabase.Run(conn, "UPDATE Printers SET PrinterStatus = 0 WHERE PrinterID = 20; UPDATE OrderDetailFront SET SaleMode = 0 WHERE OrderDetailID = 2;")
             TestDatabase.LoadFrontSettings(conn, 9)
-            Dim printManager As New POSPrintJobOrder.POSPrintJobOrder(New CDBUtil, conn, TestDatabase.CopyOfExampleConfig(), 9, 1)
+            Dim printManager = TestDatabase.PrintManager(conn)
             PrintedPdf.ClearQueues()
 
             Assert.True(printManager.SubmitAndPrintProduct(100, 1, 5, 7, New Date(2026, 12, 15), 1, ""))

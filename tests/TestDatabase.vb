@@ -65,6 +65,13 @@ Friend Module TestDatabase
         Return front.SubmitAndPrintProduct(100, 1, 5, 7, "S07", "Somchai", "Jaidee", New Date(2026, 12, 15), 1, False, resultText)
     End Function
 
+    ''' <summary>
+    ''' The print manager of the shop, on computer 9.
+    ''' </summary>
+    Friend Function PrintManager(ByVal conn As MySqlConnection) As POSPrintJobOrder.POSPrintJobOrder
+        Return New POSPrintJobOrder.POSPrintJobOrder(New POSMySQL.POSControl.CDBUtil, conn, CopyOfExampleConfig(), 9, 1)
+    End Function
+
     Friend Function Scalar(ByVal conn As MySqlConnection, ByVal sql As String) As Object
         Return New MySqlCommand(sql, conn).ExecuteScalar()
     End Function
