@@ -188,6 +188,7 @@ Partial Public Class POSPrintJobOrder
                     arrayPOSKDSToPrint.Clear()
                     strUpdateReadyPrintData = strUpdateReadyPrintData & curPrintNo & ", "
                 End If
+                strMovePrintData = strMovePrintData & curPrintNo & ", "
 
             End If
 
