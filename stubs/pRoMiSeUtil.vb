@@ -39,12 +39,12 @@ Namespace pRoMiSeUtil
         End Function
 
         ''' <summary>
-        ''' Doubles quotes and backslashes so the text can stand inside '...' in SQL or a
-        ''' DataTable filter.
+        ''' Doubles quotes so the text can stand inside '...' in a DataTable filter, where a
+        ''' backslash is a plain character.
         ''' </summary>
         Public Shared Function ReplaceSuitableStringForSQL(ByVal text As String) As String
             If text Is Nothing Then Return ""
-            Return text.Replace("\", "\\").Replace("'", "''")
+            Return text.Replace("'", "''")
         End Function
 
         Public Shared Sub CalculateAgeFromBirthDay(ByVal atDate As Date, ByVal birthDay As Date, ByRef years As Integer, ByRef months As Integer, ByRef days As Integer)
