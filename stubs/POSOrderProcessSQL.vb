@@ -27,14 +27,15 @@ Namespace POSOrderProcessSQL
             Next
         End Sub
 
-        Public Shared Sub KDS_InsertPrintOrderIntoOrderKDSProcessDetailFront(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal assignSeatWhenOrder As Boolean, ByVal orderStaffID As Integer, ByVal orderDateTime As Date, ByVal tableID As Integer, ByVal saleDate As Date, ByVal shopID As Integer, ByVal orderFromComID As Integer, ByVal startGroupNoOrCommandType As Integer, ByVal isAutoSend As Boolean, ByRef kdsHeaderIDs As Integer(), ByRef refreshKDSIDList As String, orderIDListOrKDSProcessID As String, ByRef kdsHeaderSaleMode As Integer)
+        Public Shared Sub KDS_InsertPrintOrderIntoOrderKDSProcessDetailFront(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal assignSeatWhenOrder As Boolean, ByVal orderStaffID As Integer, ByVal orderDateTime As Date, ByVal tableID As Integer, ByVal saleDate As Date, ByVal shopID As Integer, ByVal orderFromComID As Integer, ByVal startGroupNoOrCommandType As Integer, ByVal isAutoSend As Boolean, ByRef kdsHeaderIDs As Integer(), ByRef refreshKDSIDList As String, ByRef kdsOrderIDList As String, ByRef kdsHeaderSaleMode As Integer)
             ' Each order of the list not on the KDS yet (not its comments), when it has a kitchen
             ' printer, goes to the KDS screen of that printer (step 1) and to the checker screen
             ' (step 99, KDSID 0), in a process of its sale mode: a new one, or with isAutoSend the
             ' sale's process still open for orders. Out: the processes, the KDS screens to
-            ' refresh and the sale mode of the last process.
+            ' refresh, the orders put on the KDS less their free items ("1, 2") and the sale mode
+            ' of the last process.
             Dim orderDetailIDs As New List(Of Integer)(Array.ConvertAll(orderDetailIDList.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries), Function(id) CInt(id.Trim())))
-            Dim dtOrder As DataTable = dbUtil.List("SELECT od.OrderDetailID, od.SaleMode, IFNULL(od.PrinterID, (SELECT MIN(pp.PrinterID) FROM ProductPrinter pp WHERE pp.ProductID = od.ProductID)) AS PrinterID," &
+            Dim dtOrder As DataTable = dbUtil.List("SELECT od.OrderDetailID, od.SaleMode, p.ProductSetType, IFNULL(od.PrinterID, (SELECT MIN(pp.PrinterID) FROM ProductPrinter pp WHERE pp.ProductID = od.ProductID)) AS PrinterID," &
                                                    " IFNULL(s.SeatID, 0) AS SeatID FROM OrderDetailFront od INNER JOIN Products p ON p.ProductID = od.ProductID" &
                                                    " LEFT JOIN TableSeat s ON s.SeatName = od.SeatNo AND od.SeatNo <> ''" &
                                                    " WHERE od.TransactionID = @p0 AND od.ComputerID = @p1 AND p.ProductSetType NOT IN (14, 15)" &
@@ -42,6 +43,7 @@ Namespace POSOrderProcessSQL
                                                    " ORDER BY od.SaleMode, od.OrderDetailID", conn, transID, computerID)
             Dim processIDs As New List(Of Integer)
             Dim kdsIDs As New List(Of Integer)
+            Dim kdsOrderIDs As New List(Of Integer)
             Dim processID As Integer
             kdsHeaderSaleMode = 0
             For Each orderRow As DataRow In dtOrder.Rows
@@ -57,9 +59,11 @@ Namespace POSOrderProcessSQL
                                    processID, kdsID, orderRow("PrinterID"), orderRow("SeatID"), orderDateTime, orderStaffID)
                     If Not kdsIDs.Contains(kdsID) Then kdsIDs.Add(kdsID)
                 Next
+                If CInt(orderRow("ProductSetType")) <> POSTypeClass.ProductSetType.SingleProductInSelectProductForFree Then kdsOrderIDs.Add(CInt(orderRow("OrderDetailID")))
             Next
             kdsHeaderIDs = processIDs.ToArray()
             refreshKDSIDList = String.Join(", ", kdsIDs)
+            kdsOrderIDList = String.Join(", ", kdsOrderIDs)
         End Sub
 
         ' The process the orders of a sale mode join: with isAutoSend the sale's latest one still
