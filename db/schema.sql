@@ -119,6 +119,15 @@ CREATE TABLE TableNo (
   ZoneID INT NOT NULL DEFAULT 0
 );
 
+-- Printers by table zone (program property 10): orders of PrinterID on a table of ZoneID print
+-- on ZonePrinterID.
+CREATE TABLE PrinterZone (
+  PrinterID INT NOT NULL,
+  ZoneID INT NOT NULL,
+  ZonePrinterID INT NOT NULL,
+  PRIMARY KEY (PrinterID, ZoneID)
+);
+
 CREATE TABLE Staffs (
   StaffID INT NOT NULL PRIMARY KEY,
   StaffCode VARCHAR(20) NOT NULL DEFAULT '',
@@ -184,6 +193,8 @@ CREATE TABLE OrderDetailFront (
   OrderTableID INT NOT NULL DEFAULT 0,
   SubmitOrderDateTime DATETIME NULL,
   NoReprint INT NOT NULL DEFAULT 0, -- set by the reprints of front functions 14 and 15
+  RoomID INT NULL, -- a timed (spa) order's room, and which of its places
+  SubRoomNumber INT NOT NULL DEFAULT 0,
   PRIMARY KEY (OrderDetailID, TransactionID, ComputerID)
 );
 CREATE TABLE OrderGroupFront (
@@ -192,6 +203,13 @@ CREATE TABLE OrderGroupFront (
   OrderGroupID INT NOT NULL,
   GroupNoPrintName VARCHAR(50) NOT NULL DEFAULT '',
   PRIMARY KEY (TransactionID, ComputerID, OrderGroupID)
+);
+
+-- Rooms of timed (spa) orders: RoomCapacity guests at a time.
+CREATE TABLE Room (
+  RoomID INT NOT NULL PRIMARY KEY,
+  RoomName VARCHAR(50) NOT NULL,
+  RoomCapacity INT NOT NULL DEFAULT 1
 );
 
 -- Checker numbers (HasCheckerSystem 1 and 2): a running number of the shop's sale day for each
@@ -208,6 +226,12 @@ CREATE TABLE OrderProcessDetailFront (
   OrderFromComputerID INT NOT NULL DEFAULT 0,
   PRIMARY KEY (TransactionID, ComputerID, OrderDetailID)
 );
+
+-- A paid sale's tables, read by a reprint that is not from the front's tables.
+CREATE TABLE OrderTransaction LIKE OrderTransactionFront;
+CREATE TABLE OrderDetail LIKE OrderDetailFront;
+CREATE TABLE OrderGroup LIKE OrderGroupFront;
+CREATE TABLE OrderProcessDetail LIKE OrderProcessDetailFront;
 
 -- Which order prints on which printer, while one computer submits or reprints.
 CREATE TABLE PrinterDetailTemp (

@@ -129,7 +129,7 @@ Public Enum PrintJobOrderSpaceBetweenOrderEnum
 End Enum
 
 Public Enum PrintJobOrder_EnumForPrintType
-    OnlyKitchen = 0
+    OnlyKitchen = 2
 End Enum
 
 Public Enum PrintPricePortionEnum

@@ -13,7 +13,7 @@ Partial Public Module JobOrderSQL
     End Function
 
     Public Function GetTransactionQueueNo(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFromTempTable As Boolean) As String
-        Dim dtTransaction As DataTable = dbUtil.List("SELECT QueueName FROM OrderTransactionFront WHERE TransactionID = @p0 AND ComputerID = @p1", conn, transID, computerID)
+        Dim dtTransaction As DataTable = dbUtil.List("SELECT QueueName FROM " & SaleTable("OrderTransaction", isFromTempTable) & " WHERE TransactionID = @p0 AND ComputerID = @p1", conn, transID, computerID)
         If dtTransaction.Rows.Count = 0 OrElse IsDBNull(dtTransaction.Rows(0)("QueueName")) Then Return ""
         Return CStr(dtTransaction.Rows(0)("QueueName"))
     End Function
@@ -40,7 +40,7 @@ Partial Public Module JobOrderSQL
         ' The orders linked to those of the list (comments, the items of a set) that the list lacks.
         Dim parameterValues As New List(Of Object) From {transID, computerID}
         Dim idList As String = InList(orderDetailIDList, parameterValues)
-        Return dbUtil.List("SELECT OrderDetailID FROM OrderDetailFront WHERE TransactionID = @p0 AND ComputerID = @p1" &
+        Return dbUtil.List("SELECT OrderDetailID FROM " & SaleTable("OrderDetail", isFromFrontTable) & " WHERE TransactionID = @p0 AND ComputerID = @p1" &
                            " AND OrderLinkID IN (" & idList & ") AND OrderDetailID NOT IN (" & idList & ") ORDER BY OrderDetailID", conn, parameterValues.ToArray())
     End Function
 
@@ -52,7 +52,7 @@ Partial Public Module JobOrderSQL
 
     Public Sub UpdateNoReprintOrder(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal noReprint As Integer, ByVal isFromTempTable As Boolean, ByVal isEditWithPromotionCard As Boolean)
         Dim parameterValues As New List(Of Object) From {transID, computerID, noReprint}
-        dbUtil.Execute("UPDATE OrderDetailFront SET NoReprint = @p2 WHERE TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ")",
+        dbUtil.Execute("UPDATE " & SaleTable("OrderDetail", isFromTempTable) & " SET NoReprint = @p2 WHERE TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ")",
                        conn, parameterValues.ToArray())
     End Sub
 

@@ -25,7 +25,7 @@ Partial Public Module JobOrderSQL
 
     Public Sub CheckAndRemoveNotPrintMelnevexDeliveryInPrinterDetailTemp(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFromTempTable As Boolean, ByVal shopID As Integer)
         ' Orders of a sale mode the delivery config doesn't print leave the delivery printers.
-        dbUtil.Execute("DELETE t FROM PrinterDetailTemp t INNER JOIN OrderDetailFront od ON od.TransactionID = t.TransactionID AND od.ComputerID = t.ComputerID AND od.OrderDetailID = t.OrderDetailID," &
+        dbUtil.Execute("DELETE t FROM PrinterDetailTemp t INNER JOIN " & SaleTable("OrderDetail", isFromTempTable) & " od ON od.TransactionID = t.TransactionID AND od.ComputerID = t.ComputerID AND od.OrderDetailID = t.OrderDetailID," &
                        " DeliveryConfig c WHERE t.TransactionID = @p0 AND t.ComputerID = @p1 AND t.ForPrintKDSType = 2" &
                        " AND NOT ((od.SaleMode = 1 AND c.PrintSaleMode1 = 1) OR (od.SaleMode = 2 AND c.PrintSaleMode2 = 1) OR (od.SaleMode = 3 AND c.PrintSaleMode3 = 1)" &
                        " OR (od.SaleMode = 4 AND c.PrintSaleMode4 = 1) OR (od.SaleMode = 5 AND c.PrintSaleMode5 = 1))", conn, transID, computerID)

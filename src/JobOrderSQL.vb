@@ -59,8 +59,14 @@ Public Module JobOrderSQL
     End Function
 
     Public Function ListGroupOfPrinterDeviceName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal printerIDList As String, ByVal hasPrinterFromPrintByTableZone As Boolean, ByVal tableID As Integer) As DataTable
+        ' With hasPrinterFromPrintByTableZone a printer set by PrinterZone for the zone of the table
+        ' gives its device name instead.
         Dim parameterValues As New List(Of Object)
-        Return dbUtil.List("SELECT PrinterID, PrinterDeviceName FROM Printers WHERE PrinterID IN (" & InList(printerIDList, parameterValues) & ")", conn, parameterValues.ToArray())
+        parameterValues.Add(hasPrinterFromPrintByTableZone)
+        parameterValues.Add(tableID)
+        Return dbUtil.List("SELECT p.PrinterID, IFNULL(zp.PrinterDeviceName, p.PrinterDeviceName) AS PrinterDeviceName FROM Printers p" &
+                           " LEFT JOIN TableNo tn ON tn.TableID = @p1 LEFT JOIN PrinterZone pz ON @p0 AND pz.PrinterID = p.PrinterID AND pz.ZoneID = tn.ZoneID" &
+                           " LEFT JOIN Printers zp ON zp.PrinterID = pz.ZonePrinterID WHERE p.PrinterID IN (" & InList(printerIDList, parameterValues) & ")", conn, parameterValues.ToArray())
     End Function
 
     Public Function ListPrinterSummaryByComputer(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal computerID As Integer, ByVal summaryType As Integer) As DataTable
@@ -108,7 +114,7 @@ Public Module JobOrderSQL
         ' TotalPrice before and SalePrice after the orders' discounts, of the given orders or, with
         ' an empty list, of the whole transaction.
         Dim parameterValues As New List(Of Object) From {transID, computerID}
-        Dim sql As String = "SELECT SUM(Price * Amount) AS TotalPrice, SUM(Price * Amount - Discount) AS SalePrice FROM OrderDetailFront" &
+        Dim sql As String = "SELECT SUM(Price * Amount) AS TotalPrice, SUM(Price * Amount - Discount) AS SalePrice FROM " & SaleTable("OrderDetail", isFromTempTable) &
                             " WHERE TransactionID = @p0 AND ComputerID = @p1 AND OrderStatusID NOT IN (3, 4)"
         If orderIDList <> "" Then sql &= " AND OrderDetailID IN (" & InList(orderIDList, parameterValues) & ")"
         Return dbUtil.List(sql, conn, parameterValues.ToArray())
@@ -152,7 +158,7 @@ Public Module JobOrderSQL
     Public Function GetSelectComponentForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailID As Integer, ByVal productID As Integer, ByVal saleMode As Integer, ByVal saleDate As Date, ByVal flag As Boolean, ByVal isFromTempTable As Boolean) As DataTable
         ' What the ordered amount of the product takes of each of its components.
         Return dbUtil.List("SELECT pc.MaterialName, pc.MaterialAmount * od.Amount AS MaterialAmount, pc.UnitSmallName" &
-                           " FROM ProductComponent pc INNER JOIN OrderDetailFront od ON od.ProductID = pc.ProductID" &
+                           " FROM ProductComponent pc INNER JOIN " & SaleTable("OrderDetail", isFromTempTable) & " od ON od.ProductID = pc.ProductID" &
                            " WHERE od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID = @p2 AND pc.ProductID = @p3 ORDER BY pc.MaterialName",
                            conn, transID, computerID, orderDetailID, productID)
     End Function
@@ -178,22 +184,23 @@ Public Module JobOrderSQL
             InsertKDSOrderIntoPrinterDetailTemp(dbUtil, conn, transID, computerID, orderDetailIDList, printerIDList, processID, kdsStepList, kdsID)
             Exit Sub
         End If
+        Dim orderDetail As String = SaleTable("OrderDetail", isFromTempTable)
         Dim parameterValues As New List(Of Object) From {transID, computerID, clsUtilData.POSComputerID}
         Dim orderFilter As String = " od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ")"
         Dim insertInto As String = "INSERT IGNORE INTO PrinterDetailTemp (TransactionID, ComputerID, OrderDetailID, PrinterID, ForPrintKDSType, PrintFromComputerID) "
         If printerIDList.Length > 0 Then
-            dbUtil.Execute(insertInto & "SELECT od.TransactionID, od.ComputerID, od.OrderDetailID, pr.PrinterID, 0, @p2 FROM OrderDetailFront od, Printers pr" &
+            dbUtil.Execute(insertInto & "SELECT od.TransactionID, od.ComputerID, od.OrderDetailID, pr.PrinterID, 0, @p2 FROM " & orderDetail & " od, Printers pr" &
                            " WHERE" & orderFilter & " AND pr.PrinterID IN (" & InList(String.Join(",", printerIDList), parameterValues) & ")", conn, parameterValues.ToArray())
         Else
-            dbUtil.Execute(insertInto & "SELECT od.TransactionID, od.ComputerID, od.OrderDetailID, pp.PrinterID, 0, @p2 FROM OrderDetailFront od" &
+            dbUtil.Execute(insertInto & "SELECT od.TransactionID, od.ComputerID, od.OrderDetailID, pp.PrinterID, 0, @p2 FROM " & orderDetail & " od" &
                            " INNER JOIN ProductPrinter pp ON pp.ProductID = od.ProductID AND pp.PrinterID >= 0 WHERE" & orderFilter &
-                           " UNION SELECT od.TransactionID, od.ComputerID, od.OrderDetailID, od.PrinterID, 0, @p2 FROM OrderDetailFront od WHERE" & orderFilter &
+                           " UNION SELECT od.TransactionID, od.ComputerID, od.OrderDetailID, od.PrinterID, 0, @p2 FROM " & orderDetail & " od WHERE" & orderFilter &
                            " AND od.PrinterID >= 0 AND NOT EXISTS (SELECT 1 FROM ProductPrinter pp WHERE pp.ProductID = od.ProductID AND pp.PrinterID >= 0)", conn, parameterValues.ToArray())
         End If
         If secondIDList.Length > 0 Then
             parameterValues.Add(forPrintKDSType)
             Dim kdsTypeParameter As String = "@p" & (parameterValues.Count - 1)
-            dbUtil.Execute(insertInto & "SELECT od.TransactionID, od.ComputerID, od.OrderDetailID, pr.PrinterID, " & kdsTypeParameter & ", @p2 FROM OrderDetailFront od, Printers pr" &
+            dbUtil.Execute(insertInto & "SELECT od.TransactionID, od.ComputerID, od.OrderDetailID, pr.PrinterID, " & kdsTypeParameter & ", @p2 FROM " & orderDetail & " od, Printers pr" &
                            " WHERE" & orderFilter & " AND pr.PrinterID IN (" & InList(String.Join(",", secondIDList), parameterValues) & ")", conn, parameterValues.ToArray())
         End If
     End Sub
@@ -212,34 +219,49 @@ Public Module JobOrderSQL
 
     Public Function GetOrderForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal recordInOrderBook As Integer, ByVal hasCheckerSystem As Integer, ByVal displayPriceAtProductSetParent As Boolean, ByVal assignSeatWhenOrder As Boolean, ByVal assignGroupNoWhenOrder As Boolean, ByVal orderFromComID As Integer, ByRef dtOrderHeader As DataTable, ByRef dtOrderCommentOrKDS As DataTable, ByVal isSplitTransaction As Boolean, ByVal hasPrinterFromPrintByTableZone As Boolean, ByVal groupNoOrPropertyValue As Integer, ByVal isFromTempTable As Boolean, ByVal includeSummary As Boolean, ByVal printToKitchen As Integer, ByVal flag As Boolean, ByVal dtOrderDetailField As DataTable) As DataTable
         ' One row for each order and printer it goes to (PrinterDetailTemp); comments come back in
-        ' dtOrderCommentOrKDS and the staff of timed (spa) orders in dtOrderHeader.
-        Dim parameterValues As New List(Of Object) From {transID, computerID, clsUtilData.POSComputerID}
+        ' dtOrderCommentOrKDS, once for each kind of printer row of their order (ForPrintKDSType),
+        ' and the staff of timed (spa) orders in dtOrderHeader. With hasPrinterFromPrintByTableZone
+        ' an order prints on the printer PrinterZone sets for its printer and the zone of the
+        ' sale's table, where one is set. isFromTempTable False reads a paid sale's tables.
+        Dim orderDetail As String = SaleTable("OrderDetail", isFromTempTable)
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
+        parameterValues.Add(clsUtilData.POSComputerID)
+        parameterValues.Add(hasPrinterFromPrintByTableZone)
         Dim orderFilter As String = " od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ")"
+        Dim printerID As String = "IFNULL(pz.ZonePrinterID, t.PrinterID)"
         Dim dtOrder As DataTable = dbUtil.List("SELECT od.OrderDetailID, od.ProductID, p.ProductName, IFNULL(sm.PrefixTextPrinting, '') AS PrefixTextPrinting, p.ProductSetType," &
-                " p.PrintFlexibleProductFromItsOwnPrinter, t.PrinterID, IFNULL(pr.PrinterDeviceName, '') AS PrinterName, IFNULL(pr.PrinterStatus, 0) AS PrinterStatus," &
+                " p.PrintFlexibleProductFromItsOwnPrinter, " & printerID & " AS PrinterID, IFNULL(pr.PrinterDeviceName, '') AS PrinterName, IFNULL(pr.PrinterStatus, 0) AS PrinterStatus," &
                 " IFNULL(pr.PrinterProperty, '') AS PrinterProperty, IFNULL(od.PrintGroup, p.PrintGroup) AS PrintGroup, od.SplitNo, od.OrderLinkID, od.OrderGroupID," &
                 " IFNULL(og.GroupNoPrintName, '') AS GroupNoPrintName, p.PrintOrdering, t.ForPrintKDSType, IFNULL(c.ComputerName, '') AS OrderComputerName," &
                 " IFNULL(op.ProcessOrderNo, -1) AS ProcessOrderNo, IFNULL(ob.OrderBookNo, '') AS OrderBookNo, IFNULL(ob.OrderNumber, 0) AS OrderNumber," &
                 " IFNULL((SELECT MAX(pn.PrintNo) FROM OrderPrintNoRecord pn WHERE pn.TransactionID = od.TransactionID AND pn.ComputerID = od.ComputerID AND pn.OrderDetailID = od.OrderDetailID), -1) AS PrintRecordNo," &
-                " p.DurationTime, od.SaleMode, od.Amount, od.Price, od.SeatNo, '' AS SeatPrintName, od.Comment," &
-                " (SELECT SUM(a.Amount) FROM OrderDetailFront a WHERE a.TransactionID = od.TransactionID AND a.ComputerID = od.ComputerID AND a.ProductID = od.ProductID) AS TotalAmount," &
-                " IFNULL(lp.ProductName, '') AS ProductLinkName, '' AS RoomName, 0 AS RoomCapacity, 0 AS SubRoomNumber, od.SubmitOrderDateTime AS StartTime" &
-                " FROM OrderDetailFront od INNER JOIN Products p ON p.ProductID = od.ProductID" &
+                " p.DurationTime, od.SaleMode, od.Amount, od.Price, od.SeatNo, IFNULL(ts.SeatPrintName, '') AS SeatPrintName, od.Comment," &
+                " (SELECT SUM(a.Amount) FROM " & orderDetail & " a WHERE a.TransactionID = od.TransactionID AND a.ComputerID = od.ComputerID AND a.ProductID = od.ProductID) AS TotalAmount," &
+                " IFNULL(lp.ProductName, '') AS ProductLinkName, rm.RoomName, rm.RoomCapacity, od.SubRoomNumber, od.SubmitOrderDateTime AS StartTime" &
+                " FROM " & orderDetail & " od INNER JOIN Products p ON p.ProductID = od.ProductID" &
                 " INNER JOIN PrinterDetailTemp t ON t.TransactionID = od.TransactionID AND t.ComputerID = od.ComputerID AND t.OrderDetailID = od.OrderDetailID AND t.PrintFromComputerID = @p2" &
-                " LEFT JOIN Printers pr ON pr.PrinterID = t.PrinterID" &
+                " LEFT JOIN " & SaleTable("OrderTransaction", isFromTempTable) & " ot ON ot.TransactionID = od.TransactionID AND ot.ComputerID = od.ComputerID" &
+                " LEFT JOIN TableNo tn ON tn.TableID = ot.TableID" &
+                " LEFT JOIN PrinterZone pz ON @p3 AND pz.PrinterID = t.PrinterID AND pz.ZoneID = tn.ZoneID" &
+                " LEFT JOIN Printers pr ON pr.PrinterID = " & printerID &
                 " LEFT JOIN SaleMode sm ON sm.SaleModeID = od.SaleMode" &
-                " LEFT JOIN OrderGroupFront og ON og.TransactionID = od.TransactionID AND og.ComputerID = od.ComputerID AND og.OrderGroupID = od.OrderGroupID" &
+                " LEFT JOIN " & SaleTable("OrderGroup", isFromTempTable) & " og ON og.TransactionID = od.TransactionID AND og.ComputerID = od.ComputerID AND og.OrderGroupID = od.OrderGroupID" &
                 " LEFT JOIN ComputerName c ON c.ComputerID = od.OrderComputerID" &
-                " LEFT JOIN OrderProcessDetailFront op ON op.TransactionID = od.TransactionID AND op.ComputerID = od.ComputerID AND op.OrderDetailID = od.OrderDetailID" &
+                " LEFT JOIN " & SaleTable("OrderProcessDetail", isFromTempTable) & " op ON op.TransactionID = od.TransactionID AND op.ComputerID = od.ComputerID AND op.OrderDetailID = od.OrderDetailID" &
                 " LEFT JOIN OrderBookRecord ob ON ob.TransactionID = od.TransactionID AND ob.ComputerID = od.ComputerID AND ob.OrderDetailID = od.OrderDetailID" &
-                " LEFT JOIN OrderDetailFront lo ON lo.TransactionID = od.TransactionID AND lo.ComputerID = od.ComputerID AND lo.OrderDetailID = od.OrderLinkID" &
+                " LEFT JOIN " & orderDetail & " lo ON lo.TransactionID = od.TransactionID AND lo.ComputerID = od.ComputerID AND lo.OrderDetailID = od.OrderLinkID" &
                 " LEFT JOIN Products lp ON lp.ProductID = lo.ProductID" &
-                " WHERE" & orderFilter & " AND p.ProductSetType NOT IN (14, 15) ORDER BY t.PrinterID, od.OrderDetailID", conn, parameterValues.ToArray())
-        dtOrderCommentOrKDS = dbUtil.List("SELECT od.OrderDetailID, od.OrderLinkID AS CommentForOrderID, p.ProductName AS Comment, od.Amount, od.Price, p.ProductSetType," &
-                " IFNULL(sm.PrefixTextPrinting, '') AS PrefixTextPrinting, 0 AS ForPrintKDSType" &
-                " FROM OrderDetailFront od INNER JOIN Products p ON p.ProductID = od.ProductID LEFT JOIN SaleMode sm ON sm.SaleModeID = od.SaleMode" &
+                " LEFT JOIN TableSeat ts ON ts.SeatName = od.SeatNo AND od.SeatNo <> ''" &
+                " LEFT JOIN Room rm ON rm.RoomID = od.RoomID" &
+                " WHERE" & orderFilter & " AND p.ProductSetType NOT IN (14, 15) ORDER BY " & printerID & ", od.OrderDetailID", conn, parameterValues.ToArray())
+        dtOrderCommentOrKDS = dbUtil.List("SELECT DISTINCT od.OrderDetailID, od.OrderLinkID AS CommentForOrderID, p.ProductName AS Comment, od.Amount, od.Price, p.ProductSetType," &
+                " IFNULL(sm.PrefixTextPrinting, '') AS PrefixTextPrinting, t.ForPrintKDSType" &
+                " FROM " & orderDetail & " od INNER JOIN Products p ON p.ProductID = od.ProductID LEFT JOIN SaleMode sm ON sm.SaleModeID = od.SaleMode" &
+                " INNER JOIN PrinterDetailTemp t ON t.TransactionID = od.TransactionID AND t.ComputerID = od.ComputerID AND t.OrderDetailID = od.OrderLinkID AND t.PrintFromComputerID = @p2" &
                 " WHERE" & orderFilter & " AND p.ProductSetType IN (14, 15) ORDER BY od.OrderDetailID", conn, parameterValues.ToArray())
-        dtOrderHeader = dbUtil.List("SELECT od.OrderDetailID, s.StaffFirstName FROM OrderDetailFront od INNER JOIN Products p ON p.ProductID = od.ProductID" &
+        dtOrderHeader = dbUtil.List("SELECT od.OrderDetailID, s.StaffFirstName FROM " & orderDetail & " od INNER JOIN Products p ON p.ProductID = od.ProductID" &
                 " INNER JOIN Staffs s ON s.StaffID = od.OrderStaffID WHERE" & orderFilter & " AND p.DurationTime > 0", conn, parameterValues.ToArray())
         Return dtOrder
     End Function
@@ -256,8 +278,8 @@ Public Module JobOrderSQL
         If includeComment = 0 Then orderFilter &= " AND p.ProductSetType NOT IN (14, 15)"
         Dim columns As String = "od.OrderLinkID, od.OrderGroupID, IFNULL(og.GroupNoPrintName, '') AS GroupNoPrintName, p.ProductName, p.ProductSetType, p.DurationTime," &
                                 " od.Price, IFNULL(sm.PrefixTextPrinting, '') AS PrefixTextPrinting"
-        Dim fromOrders As String = " FROM OrderDetailFront od INNER JOIN Products p ON p.ProductID = od.ProductID LEFT JOIN SaleMode sm ON sm.SaleModeID = od.SaleMode" &
-                                   " LEFT JOIN OrderGroupFront og ON og.TransactionID = od.TransactionID AND og.ComputerID = od.ComputerID AND og.OrderGroupID = od.OrderGroupID WHERE" & orderFilter
+        Dim fromOrders As String = " FROM " & SaleTable("OrderDetail", isFromTempTable) & " od INNER JOIN Products p ON p.ProductID = od.ProductID LEFT JOIN SaleMode sm ON sm.SaleModeID = od.SaleMode" &
+                                   " LEFT JOIN " & SaleTable("OrderGroup", isFromTempTable) & " og ON og.TransactionID = od.TransactionID AND og.ComputerID = od.ComputerID AND og.OrderGroupID = od.OrderGroupID WHERE" & orderFilter
         If isCombineProduct Then
             Return dbUtil.List("SELECT MIN(od.OrderDetailID) AS OrderDetailID, SUM(od.Amount) AS Amount, MAX(od.SubmitOrderDateTime) AS SubmitOrderDateTime, " & columns & fromOrders &
                                " GROUP BY od.ProductID, od.Price, od.SaleMode, od.OrderLinkID, od.OrderGroupID, og.GroupNoPrintName, p.ProductName, p.ProductSetType, p.DurationTime, sm.PrefixTextPrinting" &
@@ -314,6 +336,15 @@ Public Module JobOrderSQL
     Private Function PrintsOnPrinterOf(ByVal printerIDList As String, ByVal parameterValues As List(Of Object)) As String
         Return "(EXISTS (SELECT 1 FROM ProductPrinter pp WHERE pp.ProductID = od.ProductID AND pp.PrinterID IN (" & InList(printerIDList, parameterValues) & "))" &
                " OR IFNULL(od.PrinterID, -1) IN (" & InList(printerIDList, parameterValues) & "))"
+    End Function
+
+    ' A sale's table by its name: the front's while the sale is open ("OrderDetailFront"), the
+    ' name without "Front" once it is paid ("OrderDetail").
+    Private Function SaleTable(ByVal tableName As String, ByVal isFrontTable As Boolean) As String
+        If isFrontTable Then
+            Return tableName & "Front"
+        End If
+        Return tableName
     End Function
 
     ' Puts the IDs of a comma list ("11, 12") in parameterValues and gives their parameters

@@ -5,9 +5,12 @@ Namespace POSDBSQLFront
 
     Public Class POSManageTransaction
         Public Shared Function GetTransactionDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean) As DataTable
+            ' isFrontTable False reads a paid sale's table.
+            Dim transactionTable As String = "OrderTransaction"
+            If isFrontTable Then transactionTable = "OrderTransactionFront"
             Return dbUtil.List("SELECT ShopID, SaleDate, SaleMode, TableID, IsSplitTransaction, ServiceCharge, ServiceChargeVAT, TransactionExcludeVAT," &
                                " NoCustomer, TransactionName, NoPrintBillDetail, MemberDiscountID" &
-                               " FROM OrderTransactionFront WHERE TransactionID = @p0 AND ComputerID = @p1", conn, transID, computerID)
+                               " FROM " & transactionTable & " WHERE TransactionID = @p0 AND ComputerID = @p1", conn, transID, computerID)
         End Function
 
         Public Shared Function GetTransactionSaleMode(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean) As Integer

@@ -82,4 +82,34 @@ Public Class FormsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub DeliverySlipsPrintCommentsWithoutPrefixAndAGroupedSetOnce()
+        Using conn = TestDatabase.OpenShopWithOrders(0)
+            ' A take-away sale: fried rice with its comment, and a set printed as a group whose two
+            ' items are chosen (flexible).
+            TestDatabase.Run(conn, "INSERT INTO ProgramProperty (PropertyID, PropertyValue) VALUES (140, 2);" &
+                                   "INSERT INTO Printers (PrinterID, PrinterName, PrinterDeviceName, PrinterStatus) VALUES (30, 'Delivery', 'DELIVERY', 1);" &
+                                   "INSERT INTO DeliveryConfig (PrinterIDForJobOrder, PrintSaleMode2, PrintSaleMode3) VALUES ('30', 1, 0);" &
+                                   "INSERT INTO Products (ProductID, ProductName, ProductSetType, PrintGroup) VALUES (70, 'Rice Set', 1, 1), (71, 'Basil Pork', 7, 1), (72, 'Fried Egg', 7, 1);" &
+                                   "INSERT INTO ProductPrinter (ProductID, PrinterID) VALUES (70, 10), (71, 10), (72, 10);" &
+                                   "DELETE FROM OrderDetailFront WHERE OrderDetailID IN (2, 3);" &
+                                   "INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, OrderLinkID) VALUES (5, 100, 1, 70, 0), (6, 100, 1, 71, 5), (7, 100, 1, 72, 5);" &
+                                   "UPDATE OrderTransactionFront SET SaleMode = 2; UPDATE OrderDetailFront SET SaleMode = 2, Amount = 1;")
+            TestDatabase.LoadFrontSettings(conn, 1)
+            PrintedPdf.ClearQueues()
+
+            Assert.True(TestDatabase.SubmitAsFront(conn))
+
+            ' The set's own slip, and one slip under its name for both items.
+            Dim slips = PrintedPdf.Tickets("DELIVERY")
+            Assert.Equal(3, slips.Count)
+            Assert.Matches("Fried Rice\s+No Chili", slips(0))
+            Assert.Equal(2, slips.Where(Function(slip) slip.Contains("Rice Set")).Count())
+            Assert.DoesNotContain(slips, Function(slip) slip.Contains("Basil Pork"))
+            Dim kitchen = PrintedPdf.Tickets("KITCHEN1").Single()
+            Assert.Single(Text.RegularExpressions.Regex.Matches(kitchen, "TA No Chili"))
+            Assert.Contains("Basil Pork", kitchen)
+        End Using
+    End Sub
+
 End Class

@@ -28,7 +28,9 @@ Public Class KDSTests
 
     <Fact>
     Public Sub SubmitMakesAKDSProcessPrintsItsSummaryAndRefreshesTheScreens()
-        Using conn = OpenKDSShop("0, 0, 2, '20', 0", 9)
+        ' A free drink comes with the fried rice.
+        Using conn = OpenKDSShop("0, 0, 2, '20', 0", 9, "INSERT INTO Products (ProductID, ProductName, ProductSetType) VALUES (4, 'Free Water', 10); INSERT INTO ProductPrinter (ProductID, PrinterID) VALUES (4, 20);" &
+                                                      "INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, OrderLinkID) VALUES (5, 100, 1, 4, 1);")
             Dim submitter = TestDatabase.PrintManager(conn)
             PrintedPdf.ClearQueues()
 
@@ -38,13 +40,16 @@ Public Class KDSTests
             ' One closed dine-in process on table 5 holds the orders (not the comment), each on the
             ' screen of its kitchen printer (step 1) and on the checker screen (step 99).
             Assert.Equal("1 1 5 2 1", Text(conn, "SELECT CONCAT_WS(' ', ProcessID, SaleModeID, TableID, AddDetailStatus, KDSOrderNo) FROM KDS_OrderProcessFront"))
-            Assert.Equal("1:1:10 1:99:0 2:1:10 2:99:0 3:1:20 3:99:0",
+            Assert.Equal("1:1:10 1:99:0 2:1:10 2:99:0 3:1:20 3:99:0 5:1:20 5:99:0",
                          Text(conn, "SELECT GROUP_CONCAT(CONCAT_WS(':', OrderDetailID, KDSStep, KDSID) ORDER BY OrderDetailID, KDSStep SEPARATOR ' ') FROM KDS_OrderProcessDetailFront"))
             Assert.Equal("1|10, 0, 20|0", Text(conn, "SELECT CONCAT_WS('|', FromComputerID, RefreshKDSIDList, RefreshType) FROM KDSRefreshData"))
-            ' Kitchen tickets still print; the summary (IsPrintSummaryToPrinter 2) follows on its printer.
-            Assert.Single(PrintedPdf.Tickets("KITCHEN1"))
+            ' The orders on the KDS print no kitchen ticket, but the free drink does; the summary
+            ' (IsPrintSummaryToPrinter 2) follows on its printer.
+            Assert.Empty(PrintedPdf.Tickets("KITCHEN1"))
             Dim bar = PrintedPdf.Tickets("BAR")
             Assert.Equal(2, bar.Count)
+            Assert.Contains("Free Water", bar(0))
+            Assert.DoesNotContain("Iced Tea", bar(0))
             Assert.Contains("### Summary ###", bar(1))
             Assert.Contains("Dine In", bar(1))
             Assert.Contains("T5", bar(1))
@@ -242,7 +247,7 @@ Public Class KDSTests
 
             Assert.True(submitter.SubmitAndPrintProduct(100, 1, 5, 7, New Date(2026, 12, 15), 1, ""))
 
-            Assert.Single(PrintedPdf.Tickets("KITCHEN1"))
+            Assert.Empty(PrintedPdf.Tickets("KITCHEN1"))
             Dim kdsTickets = PrintedPdf.Tickets("BAR").Where(Function(ticket) ticket.Contains("Dine In")).ToList()
             Assert.Equal(4, kdsTickets.Count)
             Assert.Contains("2 Fried Rice", kdsTickets(0))
@@ -297,6 +302,18 @@ Public Class KDSTests
             Assert.Contains("### Summary ###", summary)
             Assert.Contains("2 Fried Rice", summary)
             Assert.Contains("3 Iced Tea", summary)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PrintManagerLogsTheKDSJobsItPrintsWhenProperty87IsOne()
+        Using conn = OpenKDSShop("0, 0, 2, '20', 0", 1, "UPDATE ComputerName SET JobOrderToDBFeature = 1; INSERT INTO ProgramProperty (PropertyID, PropertyValue, PropertyTextValue) VALUES (87, 1, '1');")
+            Assert.True(TestDatabase.SubmitAsFront(conn))
+            TestDatabase.LoadFrontSettings(conn, 9)
+
+            Assert.True(TestDatabase.PrintManager(conn).KDS_PrintJobOrderFromDBToPrinter(100, 1, ""))
+
+            Assert.Equal("1:9", Text(conn, "SELECT GROUP_CONCAT(PrintNo, ':', PrintComputerID ORDER BY PrintNo) FROM PrintJobOrderRecordLog WHERE TransactionID = 100 AND ComputerID = 1 AND IsForKDS = 1"))
         End Using
     End Sub
 

@@ -47,6 +47,23 @@ Public Class ReprintTests
     End Sub
 
     <Fact>
+    Public Sub ReprintOfAPaidSaleReadsItsOrdersFromThePaidTables()
+        Using conn = OpenShopWithSentOrders()
+            TestDatabase.Run(conn, "INSERT INTO OrderTransaction SELECT * FROM OrderTransactionFront; INSERT INTO OrderDetail SELECT * FROM OrderDetailFront;" &
+                                   "DELETE FROM OrderTransactionFront; DELETE FROM OrderDetailFront;")
+            Dim front As New POSPrintJobOrder.POSPrintJobOrder(New CDBUtil, conn)
+
+            Assert.True(front.RePrintJobOrderFromFront(100, 1, "1", 1, 5, "T5", 2, "", False, 7, "S07", "Somchai", "Jaidee", New Date(2026, 12, 15), 1, 14,
+                                                       "** REPRINT **", "", False, False, ""))
+
+            Dim kitchen = PrintedPdf.Tickets("KITCHEN1").Single()
+            Assert.Contains("2 Fried Rice", kitchen)
+            Assert.Contains("No Chili", kitchen)
+            Assert.Equal("1,4", TestDatabase.Scalar(conn, "SELECT GROUP_CONCAT(OrderDetailID ORDER BY OrderDetailID) FROM OrderDetail WHERE NoReprint = 1"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PocketPCReprintReadsTheSaleAndStaffAndPrintsTheShopsHeading()
         Using conn = OpenShopWithSentOrders()
             TestDatabase.Run(conn, "INSERT INTO ReprintHeaderText (ShopID, FrontFunctionID, HeaderText) VALUES (1, 15, 'POCKET REPRINT');")

@@ -6,6 +6,11 @@ Public Class SubmitTests
     <Fact>
     Public Sub SubmitPrintsOneTicketPerPrinterAndMarksTheOrdersSent()
         Using conn = TestDatabase.OpenShopWithOrders(0)
+            ' The curry goes to seat 2, and a timed (spa) order to place 2 of a room for two.
+            TestDatabase.Run(conn, "INSERT INTO TableSeat (SeatID, SeatName, SeatPrintName) VALUES (1, '2', 'Window'); UPDATE OrderDetailFront SET SeatNo = '2' WHERE OrderDetailID = 2;" &
+                                   "INSERT INTO Room (RoomID, RoomName, RoomCapacity) VALUES (1, 'Lotus', 2); INSERT INTO Products (ProductID, ProductName, DurationTime) VALUES (4, 'Foot Massage', 60);" &
+                                   "INSERT INTO ProductPrinter (ProductID, PrinterID) VALUES (4, 10);" &
+                                   "INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, RoomID, SubRoomNumber) VALUES (5, 100, 1, 4, 1, 2);")
             PrintedPdf.ClearQueues()
             Dim resultText As String = "not set"
 
@@ -16,8 +21,10 @@ Public Class SubmitTests
             Assert.Contains("T5", kitchen(0))
             Assert.Contains("S07 Somchai", kitchen(0))
             Assert.Contains("2 Fried Rice", kitchen(0))
-            Assert.Contains("1 Green Curry", kitchen(0))
+            Assert.Contains("1 Green Curry(Window)", kitchen(0))
             Assert.Contains("No Chili", kitchen(0))
+            Assert.Contains("Foot Massage", kitchen(0))
+            Assert.Contains("Lotus-2", kitchen(0))
             Assert.DoesNotContain("Iced Tea", kitchen(0))
             Dim bar = PrintedPdf.Tickets("BAR")
             Assert.Equal(1, bar.Count)
@@ -50,6 +57,27 @@ Public Class SubmitTests
             Assert.Empty(PrintedPdf.Tickets("BAR"))
             ' The print manager's submit turns sale mode 0 into dine in on the transaction's own computer.
             Assert.Equal(1, CInt(TestDatabase.Scalar(conn, "SELECT SaleMode FROM OrderDetailFront WHERE OrderDetailID = 2")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UnderProperty10OrdersAndSummaryPrintOnThePrinterOfTheTablesZone()
+        Using conn = TestDatabase.OpenShopWithOrders(0)
+            TestDatabase.Run(conn, "INSERT INTO ProgramProperty (PropertyID, PropertyValue, PropertyTextValue) VALUES (10, 1, NULL), (44, 2, '10');" &
+                                   "INSERT INTO Printers (PrinterID, PrinterName, PrinterDeviceName) VALUES (15, 'Kitchen 2', 'KITCHEN2');" &
+                                   "UPDATE TableNo SET ZoneID = 3; INSERT INTO PrinterZone (PrinterID, ZoneID, ZonePrinterID) VALUES (10, 3, 15), (20, 4, 15);")
+            TestDatabase.LoadFrontSettings(conn, 1)
+            PrintedPdf.ClearQueues()
+
+            Assert.True(TestDatabase.SubmitAsFront(conn))
+
+            Assert.Empty(PrintedPdf.Tickets("KITCHEN1"))
+            Dim kitchen2 = PrintedPdf.Tickets("KITCHEN2")
+            Assert.Equal(2, kitchen2.Count)
+            Assert.Contains("Order No. 1", kitchen2(0))
+            Assert.Contains("2 Fried Rice", kitchen2(1))
+            Assert.DoesNotContain("Iced Tea", kitchen2(1))
+            Assert.Contains("3 Iced Tea", PrintedPdf.Tickets("BAR").Single())
         End Using
     End Sub
 
