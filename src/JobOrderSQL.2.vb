@@ -20,7 +20,9 @@ Partial Public Module JobOrderSQL
 
     Public Function GetMoveTableFromTransactionDetailFromMoveToTransaction(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal moveToTransID As Integer, ByVal moveToComputerID As Integer, ByVal moveOrderIDList As String, ByVal isFromTempTable As Boolean) As DataTable
         ' The sale the moved orders came from.
-        Dim parameterValues As New List(Of Object) From {moveToTransID, moveToComputerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(moveToTransID)
+        parameterValues.Add(moveToComputerID)
         Return dbUtil.List("SELECT DISTINCT t.TransactionID, t.ComputerID, t.TableID, t.NoCustomer, t.TransactionName, t.ServiceCharge, t.ServiceChargeVAT, t.TransactionExcludeVAT" &
                            " FROM MoveOrderDetailFront m INNER JOIN OrderTransactionFront t ON t.TransactionID = m.FromTransactionID AND t.ComputerID = m.FromComputerID" &
                            " WHERE m.TransactionID = @p0 AND m.ComputerID = @p1 AND m.OrderDetailID IN (" & InList(moveOrderIDList, parameterValues) & ")", conn, parameterValues.ToArray())
@@ -29,16 +31,20 @@ Partial Public Module JobOrderSQL
     Public Function GetListOfOrderDetailID(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal statusList As String) As String
         ' The orders of the list (all the sale's orders when it is empty) whose print status is in
         ' statusList, as a comma list like the one given.
-        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
         Dim sql As String = "SELECT OrderDetailID FROM OrderDetailFront WHERE TransactionID = @p0 AND ComputerID = @p1 AND OrderPrintStatus IN (" & InList(statusList, parameterValues) & ")"
         If orderDetailIDList <> "" Then sql &= " AND OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ")"
         Dim dtOrder As DataTable = dbUtil.List(sql & " ORDER BY OrderDetailID", conn, parameterValues.ToArray())
-        Return String.Join(", ", dtOrder.Rows.Cast(Of DataRow).Select(Function(row) CStr(row("OrderDetailID"))))
+        Return JoinOrderDetailIDs(dtOrder)
     End Function
 
     Public Function GetOrderDetailIDFromOrderLink(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal isFromFrontTable As Boolean) As DataTable
         ' The orders linked to those of the list (comments, the items of a set) that the list lacks.
-        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
         Dim idList As String = InList(orderDetailIDList, parameterValues)
         Return dbUtil.List("SELECT OrderDetailID FROM " & SaleTable("OrderDetail", isFromFrontTable) & " WHERE TransactionID = @p0 AND ComputerID = @p1" &
                            " AND OrderLinkID IN (" & idList & ") AND OrderDetailID NOT IN (" & idList & ") ORDER BY OrderDetailID", conn, parameterValues.ToArray())
@@ -51,7 +57,10 @@ Partial Public Module JobOrderSQL
     End Function
 
     Public Sub UpdateNoReprintOrder(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal noReprint As Integer, ByVal isFromTempTable As Boolean, ByVal isEditWithPromotionCard As Boolean)
-        Dim parameterValues As New List(Of Object) From {transID, computerID, noReprint}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
+        parameterValues.Add(noReprint)
         dbUtil.Execute("UPDATE " & SaleTable("OrderDetail", isFromTempTable) & " SET NoReprint = @p2 WHERE TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ")",
                        conn, parameterValues.ToArray())
     End Sub
@@ -63,7 +72,9 @@ Partial Public Module JobOrderSQL
     End Sub
 
     Public Function GetPrintNoRecordForPrintOrder(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal isTempTable As Boolean) As DataTable
-        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
         Return dbUtil.List("SELECT OrderDetailID, PrintNo FROM OrderPrintNoRecord WHERE TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ")",
                            conn, parameterValues.ToArray())
     End Function

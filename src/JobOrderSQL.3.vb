@@ -45,14 +45,16 @@ Partial Public Module JobOrderSQL
     End Sub
 
     Public Function GetAllTransactionPrintNoInJobOrderDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal computerIDList As String, ByVal saleDate As Date) As DataTable
-        Dim parameterValues As New List(Of Object) From {saleDate.Date}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(saleDate.Date)
         Return dbUtil.List("SELECT DISTINCT TransactionID, ComputerID, PrintNo FROM PrintJobOrderDetail WHERE SaleDate = @p0 AND PrintStatus = 1" &
                            " AND OrderFromComputerID IN (" & InList(computerIDList, parameterValues) & ")", conn, parameterValues.ToArray())
     End Function
 
     Public Function GetAllTransactionPrintJobOrderDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal computerIDList As String, ByVal saleDate As Date) As DataTable
         ' Oldest waiting job first.
-        Dim parameterValues As New List(Of Object) From {saleDate.Date}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(saleDate.Date)
         Return dbUtil.List("SELECT TransactionID, ComputerID FROM PrintJobOrderDetail WHERE SaleDate = @p0 AND PrintStatus = 1" &
                            " AND OrderFromComputerID IN (" & InList(computerIDList, parameterValues) & ")" &
                            " GROUP BY TransactionID, ComputerID ORDER BY MIN(InsertDateTime), TransactionID, ComputerID", conn, parameterValues.ToArray())
@@ -61,7 +63,9 @@ Partial Public Module JobOrderSQL
     Public Function GetPrintJobOrderLineDetailForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean, ByVal printerID As Integer, ByVal printDateTime As Date, ByVal flag As Boolean, ByVal groupOfPrintNo As String) As DataTable
         ' The waiting lines of the transaction, a ticket's lines together and in order; printer
         ' -99 is every printer, an empty group every print number.
-        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
         Dim sql As String = "SELECT PrintNo, PrinterName, PrinterProperty, TransactionID, ComputerID, IsPrintSummary, IsRedColor, LeftText, CenterText, RightText," &
                             " JobOrderLineType, UseFontType FROM PrintJobOrderLineDetail WHERE TransactionID = @p0 AND ComputerID = @p1 AND PrintStatus = 1"
         If printerID <> -99 Then
@@ -73,7 +77,10 @@ Partial Public Module JobOrderSQL
     End Function
 
     Public Sub UpdatePrinterNameInPrintJobOrderLineDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean, ByVal groupOfPrintNo As String, ByVal printerName As String)
-        Dim parameterValues As New List(Of Object) From {transID, computerID, printerName}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
+        parameterValues.Add(printerName)
         dbUtil.Execute("UPDATE PrintJobOrderLineDetail SET PrinterName = @p2 WHERE TransactionID = @p0 AND ComputerID = @p1" &
                        " AND PrintNo IN (" & InList(groupOfPrintNo, parameterValues) & ")", conn, parameterValues.ToArray())
     End Sub
@@ -81,20 +88,27 @@ Partial Public Module JobOrderSQL
     Public Sub MovePrintJobOrderDetailToRealTable(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal dtPrintJobOrderField As DataTable, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNoList As String, ByVal printDateTime As String, ByVal serverDateTime As String, ByVal printComputerID As Integer, ByVal printStatus As Integer)
         ' The order rows go to the real table with the status and when and where they were
         ' printed (no print time: NULL); the tickets' lines are no longer needed.
-        Dim parameterValues As New List(Of Object) From {transID, computerID, If(printDateTime = "", Nothing, printDateTime), serverDateTime, printComputerID, printStatus}
-        Dim printNoFilter As String = " WHERE TransactionID = @p0 AND ComputerID = @p1 AND PrintNo IN (" & InList(printNoList, parameterValues) & ")"
-        Dim fieldList As String = ""
-        For Each fieldRow As DataRow In dtPrintJobOrderField.Rows
-            If CStr(fieldRow("Field")) <> "PrintStatus" Then fieldList &= "`" & CStr(fieldRow("Field")) & "`, "
-        Next
-        dbUtil.ExecuteInTransaction("INSERT INTO PrintJobOrderDetailReal (" & fieldList & "PrintStatus, PrintDateTime, FinishDateTime, PrintComputerID)" &
-                                    " SELECT " & fieldList & "@p5, @p2, @p3, @p4 FROM PrintJobOrderDetail" & printNoFilter, conn, transaction, parameterValues.ToArray())
-        dbUtil.ExecuteInTransaction("DELETE FROM PrintJobOrderDetail" & printNoFilter, conn, transaction, parameterValues.ToArray())
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
+        If printDateTime = "" Then
+            parameterValues.Add(Nothing)
+        Else
+            parameterValues.Add(printDateTime)
+        End If
+        parameterValues.Add(serverDateTime)
+        parameterValues.Add(printComputerID)
+        parameterValues.Add(printStatus)
+        Dim printNoFilter As String = MovePrintJobsToRealTable(dbUtil, conn, transaction, dtPrintJobOrderField, "PrintJobOrderDetail", "PrintJobOrderDetailReal",
+                                                               "PrintStatus, PrintDateTime, FinishDateTime, PrintComputerID", "@p5, @p2, @p3, @p4", printNoList, parameterValues)
         dbUtil.ExecuteInTransaction("DELETE FROM PrintJobOrderLineDetail" & printNoFilter, conn, transaction, parameterValues.ToArray())
     End Sub
 
     Public Sub UpdatePrintJobOrderStatus(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNoList As String, ByVal printStatus As Integer, ByVal isFrontTable As Boolean, ByVal isForKDS As Boolean)
-        Dim parameterValues As New List(Of Object) From {transID, computerID, printStatus}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
+        parameterValues.Add(printStatus)
         Dim sqlSetAndWhere As String = " SET PrintStatus = @p2 WHERE TransactionID = @p0 AND ComputerID = @p1 AND PrintNo IN (" & InList(printNoList, parameterValues) & ")"
         If isForKDS Then
             dbUtil.ExecuteInTransaction("UPDATE KDS_PrintJobOrderDetailFront" & sqlSetAndWhere, conn, transaction, parameterValues.ToArray())
@@ -106,7 +120,16 @@ Partial Public Module JobOrderSQL
 
     Public Sub InsertPrintJobOrderRecordLog(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNoList As String, ByVal printDateTime As String, ByVal printComputerID As Integer, ByVal isForKDS As Boolean)
         ' One row for each print number handled.
-        Dim parameterValues As New List(Of Object) From {transID, computerID, printDateTime, printComputerID, If(isForKDS, 1, 0)}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
+        parameterValues.Add(printDateTime)
+        parameterValues.Add(printComputerID)
+        If isForKDS Then
+            parameterValues.Add(1)
+        Else
+            parameterValues.Add(0)
+        End If
         Dim valuesList As New List(Of String)
         For Each printNoParameter As String In InList(printNoList, parameterValues).Split(","c)
             valuesList.Add("(@p0, @p1, " & printNoParameter.Trim() & ", @p2, @p3, @p4)")
@@ -134,8 +157,31 @@ Partial Public Module JobOrderSQL
     ' The Generate* functions give a row as text that the caller joins with ", " and hands to an
     ' AddData* sub; each value is Base64 (no commas, spaces or brackets; "-" for Nothing) so that
     ' the sub can split the rows and put their values in as parameters.
-    Private Function ValuesFragment(ParamArray values() As Object) As String
-        Return "(" & String.Join(" ", values.Select(Function(value) If(value Is Nothing, "-", Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(Convert.ToString(value, Globalization.CultureInfo.InvariantCulture)))))) & ")"
+    Private Function ValuesFragment(ByVal ParamArray values() As Object) As String
+        Dim encodedValues As New List(Of String)
+        For Each value As Object In values
+            If value Is Nothing Then
+                encodedValues.Add("-")
+            Else
+                encodedValues.Add(Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(Convert.ToString(value, Globalization.CultureInfo.InvariantCulture))))
+            End If
+        Next
+        Return "(" & String.Join(" ", encodedValues) & ")"
+    End Function
+
+    ' Copies the print jobs of printNoList (parameterValues starts with the transaction and the
+    ' computer) from fromTable to toTable: every column of dtField but PrintStatus, then
+    ' extraColumns with extraValues. Deletes them from fromTable and gives their WHERE clause.
+    Private Function MovePrintJobsToRealTable(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal dtField As DataTable, ByVal fromTable As String, ByVal toTable As String, ByVal extraColumns As String, ByVal extraValues As String, ByVal printNoList As String, ByVal parameterValues As List(Of Object)) As String
+        Dim printNoFilter As String = " WHERE TransactionID = @p0 AND ComputerID = @p1 AND PrintNo IN (" & InList(printNoList, parameterValues) & ")"
+        Dim fieldList As String = ""
+        For Each fieldRow As DataRow In dtField.Rows
+            If CStr(fieldRow("Field")) <> "PrintStatus" Then fieldList &= "`" & CStr(fieldRow("Field")) & "`, "
+        Next
+        dbUtil.ExecuteInTransaction("INSERT INTO " & toTable & " (" & fieldList & extraColumns & ") SELECT " & fieldList & extraValues & " FROM " & fromTable & printNoFilter,
+                                    conn, transaction, parameterValues.ToArray())
+        dbUtil.ExecuteInTransaction("DELETE FROM " & fromTable & printNoFilter, conn, transaction, parameterValues.ToArray())
+        Return printNoFilter
     End Function
 
     Private Sub InsertValuesFragments(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal insertInto As String, ByVal valuesSQL As String)
@@ -145,7 +191,11 @@ Partial Public Module JobOrderSQL
             Dim parameterNames As New List(Of String)
             For Each encodedValue As String In fragment.Trim("("c, ")"c).Split(" "c)
                 parameterNames.Add("@p" & parameterValues.Count)
-                parameterValues.Add(If(encodedValue = "-", Nothing, Text.Encoding.UTF8.GetString(Convert.FromBase64String(encodedValue))))
+                If encodedValue = "-" Then
+                    parameterValues.Add(Nothing)
+                Else
+                    parameterValues.Add(Text.Encoding.UTF8.GetString(Convert.FromBase64String(encodedValue)))
+                End If
             Next
             rowList.Add("(" & String.Join(", ", parameterNames) & ")")
         Next

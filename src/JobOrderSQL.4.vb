@@ -68,7 +68,9 @@ Partial Public Module JobOrderSQL
     ''' already hold some of the given orders.
     ''' </summary>
     Public Function GetOrderIDNotAlreadyInKDSOrderProcessDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByRef kdsProcessIDs As Integer()) As String
-        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
         Dim orderFilter As String = ""
         If orderDetailIDList <> "" Then orderFilter = " AND od.OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ")"
         Dim dtOrder As DataTable = dbUtil.List("SELECT od.OrderDetailID, (SELECT MIN(kd.ProcessID) FROM KDS_OrderProcessDetailFront kd WHERE kd.TransactionID = od.TransactionID" &
@@ -92,7 +94,7 @@ Partial Public Module JobOrderSQL
     Public Function GetAllOrderIDInKDSOrderProcessDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer) As String
         Dim dtOrder As DataTable = dbUtil.List("SELECT DISTINCT OrderDetailID FROM KDS_OrderProcessDetailFront WHERE TransactionID = @p0 AND ComputerID = @p1 ORDER BY OrderDetailID",
                                                conn, transID, computerID)
-        Return String.Join(", ", dtOrder.Rows.Cast(Of DataRow).Select(Function(orderRow) CStr(orderRow("OrderDetailID"))))
+        Return JoinOrderDetailIDs(dtOrder)
     End Function
 
     ''' <summary>
@@ -109,20 +111,28 @@ Partial Public Module JobOrderSQL
     ''' order's rows next to each other.
     ''' </summary>
     Public Function GetKDSOrderProcessForAutoPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderProcessDetailIDList As String) As DataTable
-        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
         Return dbUtil.List("SELECT TransactionID, ComputerID, OrderDetailID, ProcessID, KDSID, KDSStep FROM KDS_OrderProcessDetailFront" &
                            " WHERE TransactionID = @p0 AND ComputerID = @p1 AND ProcessID IN (" & InList(orderProcessDetailIDList, parameterValues) & ")" &
                            " AND KDSStep < 99 AND KDSStatus IN (0, 1) ORDER BY OrderDetailID, KDSStep", conn, parameterValues.ToArray())
     End Function
 
     Public Sub UpdatePrinterIDInKDSOrderProcessDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderProcessDetailIDList As String, ByVal kdsStep As Integer, ByVal toPrinterID As Integer)
-        Dim parameterValues As New List(Of Object) From {transID, computerID, kdsStep, toPrinterID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
+        parameterValues.Add(kdsStep)
+        parameterValues.Add(toPrinterID)
         dbUtil.Execute("UPDATE KDS_OrderProcessDetailFront SET PrinterID = @p3 WHERE TransactionID = @p0 AND ComputerID = @p1 AND KDSStep = @p2" &
                        " AND OrderDetailID IN (" & InList(orderProcessDetailIDList, parameterValues) & ")", conn, parameterValues.ToArray())
     End Sub
 
     Public Function GetKDSProcessHeader(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal processIDList As String, ByVal isFromTempTable As Boolean) As DataTable
-        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
         Return dbUtil.List("SELECT ProcessID, SaleModeID FROM KDS_OrderProcessFront WHERE TransactionID = @p0 AND ComputerID = @p1" &
                            " AND ProcessID IN (" & InList(processIDList, parameterValues) & ") ORDER BY ProcessID", conn, parameterValues.ToArray())
     End Function
@@ -133,7 +143,10 @@ Partial Public Module JobOrderSQL
     ''' a printer next to each other. An order's comments come in ProductComment, split by "|".
     ''' </summary>
     Public Function GetKDSOrderForPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal processIDList As String, ByVal kdsStepList As String, ByVal kdsID As Integer, ByVal orderDetailIDList As String, ByVal isFromTempTable As Boolean, ByVal printFromComputerID As Integer) As DataTable
-        Dim parameterValues As New List(Of Object) From {transID, computerID, clsUtilData.POSComputerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
+        parameterValues.Add(clsUtilData.POSComputerID)
         Return dbUtil.List("SELECT kd.TransactionID, kd.ComputerID, kd.OrderDetailID, kd.ProcessID, h.SaleModeID, IFNULL(sm.SaleModeName, '') AS SaleModeName," &
                 " IFNULL(lp.ProductName, '') AS ProductHeaderName, p.ProductName, CONCAT_WS('|', NULLIF(od.Comment, ''), (SELECT GROUP_CONCAT(cp.ProductName ORDER BY c.OrderDetailID SEPARATOR '|')" &
                 " FROM OrderDetailFront c INNER JOIN Products cp ON cp.ProductID = c.ProductID WHERE c.TransactionID = od.TransactionID AND c.ComputerID = od.ComputerID" &
@@ -172,16 +185,21 @@ Partial Public Module JobOrderSQL
     ''' ended and the printing computer.
     ''' </summary>
     Public Sub MovePrintKDSJobOrderDetailToRealTable(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal dtKDSPrintJobOrderField As DataTable, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNoList As String, ByVal printDateTime As String, ByVal serverDateTime As String, ByVal printComputerID As Integer, ByVal printStatus As Integer)
-        Dim parameterValues As New List(Of Object) From {transID, computerID, printStatus, printDateTime, serverDateTime, printComputerID}
-        Dim columns As String = String.Join(", ", dtKDSPrintJobOrderField.Rows.Cast(Of DataRow).Select(Function(field) CStr(field("Field"))).Where(Function(name) name <> "PrintStatus").Select(Function(name) "`" & name & "`"))
-        Dim jobFilter As String = " WHERE TransactionID = @p0 AND ComputerID = @p1 AND PrintNo IN (" & InList(printNoList, parameterValues) & ")"
-        dbUtil.ExecuteInTransaction("INSERT INTO KDS_PrintJobOrderDetail (" & columns & ", PrintStatus, PrintDateTime, FinishPrintDateTime, PrintComputerID)" &
-                                    " SELECT " & columns & ", @p2, @p3, @p4, @p5 FROM KDS_PrintJobOrderDetailFront" & jobFilter, conn, transaction, parameterValues.ToArray())
-        dbUtil.ExecuteInTransaction("DELETE FROM KDS_PrintJobOrderDetailFront" & jobFilter, conn, transaction, parameterValues.ToArray())
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
+        parameterValues.Add(printStatus)
+        parameterValues.Add(printDateTime)
+        parameterValues.Add(serverDateTime)
+        parameterValues.Add(printComputerID)
+        MovePrintJobsToRealTable(dbUtil, conn, transaction, dtKDSPrintJobOrderField, "KDS_PrintJobOrderDetailFront", "KDS_PrintJobOrderDetail",
+                                 "PrintStatus, PrintDateTime, FinishPrintDateTime, PrintComputerID", "@p2, @p3, @p4, @p5", printNoList, parameterValues)
     End Sub
 
     Public Sub DeleteFinishPrintKDSJobOrderDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal printNoList As String)
-        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
         dbUtil.Execute("DELETE FROM KDS_PrintJobOrderDetailFront WHERE TransactionID = @p0 AND ComputerID = @p1 AND PrintNo IN (" & InList(printNoList, parameterValues) & ")",
                        conn, parameterValues.ToArray())
     End Sub
@@ -197,7 +215,11 @@ Partial Public Module JobOrderSQL
         Dim rowValues As New List(Of Object)
         For Each column As String In KDSPrintJobColumns(dtKDSPrintJobOrderField)
             Dim value As Object = values(Array.IndexOf(KDSPrintJobColumnNames, column))
-            rowValues.Add(If(column.EndsWith("Time") AndAlso CStr(value) = "NULL", Nothing, value))
+            If column.EndsWith("Time") AndAlso CStr(value) = "NULL" Then
+                rowValues.Add(Nothing)
+            Else
+                rowValues.Add(value)
+            End If
         Next
         Return ValuesFragment(rowValues.ToArray())
     End Function
@@ -211,7 +233,11 @@ Partial Public Module JobOrderSQL
 
     ' The columns of KDSPrintJobColumnNames the table has, in the table's order.
     Private Function KDSPrintJobColumns(ByVal dtKDSPrintJobOrderField As DataTable) As List(Of String)
-        Return dtKDSPrintJobOrderField.Rows.Cast(Of DataRow).Select(Function(field) CStr(field("Field"))).Where(Function(name) KDSPrintJobColumnNames.Contains(name)).ToList()
+        Dim columns As New List(Of String)
+        For Each fieldRow As DataRow In dtKDSPrintJobOrderField.Rows
+            If Array.IndexOf(KDSPrintJobColumnNames, CStr(fieldRow("Field"))) >= 0 Then columns.Add(CStr(fieldRow("Field")))
+        Next
+        Return columns
     End Function
 
     ''' <summary>
@@ -221,7 +247,10 @@ Partial Public Module JobOrderSQL
     ''' printer of their KDS row.
     ''' </summary>
     Private Sub InsertKDSOrderIntoPrinterDetailTemp(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal printerIDList As String(), ByVal processID As String, ByVal kdsStepList As String, ByVal kdsID As Integer)
-        Dim parameterValues As New List(Of Object) From {transID, computerID, clsUtilData.POSComputerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
+        parameterValues.Add(clsUtilData.POSComputerID)
         Dim kdsFilter As String = KDSOrderFilter(processID, kdsStepList, kdsID, orderDetailIDList, parameterValues)
         Dim insertInto As String = "INSERT IGNORE INTO PrinterDetailTemp (TransactionID, ComputerID, OrderDetailID, PrinterID, ForPrintKDSType, PrintFromComputerID) "
         If printerIDList.Length > 0 Then

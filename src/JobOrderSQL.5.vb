@@ -34,7 +34,9 @@ Partial Public Module JobOrderSQL
     Public Function GetOrderForPrintToHospital(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal isFrontTable As Boolean, ByRef dtComponent As DataTable, ByRef dtUdOption As DataTable) As DataTable
         ' The orders with their product's first printer; dtComponent links each menu item to its
         ' meal (OrderLinkID), dtUdOption gives the calories of the items that count them.
-        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
         Dim orderFilter As String = " od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ")"
         dtComponent = dbUtil.List("SELECT od.TransactionID, od.ComputerID, od.OrderDetailID, od.OrderLinkID FROM OrderDetailFront od WHERE" & orderFilter & " AND od.OrderLinkID <> 0", conn, parameterValues.ToArray())
         dtUdOption = dbUtil.List("SELECT od.TransactionID, od.ComputerID, od.OrderDetailID, p.Calorie * od.Amount AS TotalCalorie FROM OrderDetailFront od" &
@@ -48,7 +50,9 @@ Partial Public Module JobOrderSQL
     Public Function GetPrintJobOrderDetailForPrintHospitalForm(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal isFrontTable As Boolean, ByVal printDateTime As Date, ByVal flag As Boolean, ByVal groupOfPrintNo As String) As DataTable
         ' The orders of the transaction's waiting tickets (of the given group of print numbers, when
         ' one is given), a ticket after the other.
-        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
         Dim sql As String = "SELECT OrderDetailID, PrintNo FROM PrintJobOrderDetail WHERE TransactionID = @p0 AND ComputerID = @p1 AND PrintStatus = 1"
         If groupOfPrintNo <> "" Then sql &= " AND PrintNo IN (" & InList(groupOfPrintNo, parameterValues) & ")"
         Return dbUtil.List(sql & " ORDER BY PrintNo, OrderDetailID", conn, parameterValues.ToArray())

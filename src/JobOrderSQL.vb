@@ -46,7 +46,8 @@ Public Module JobOrderSQL
         Dim parameterValues As New List(Of Object)
         Dim nameList As String = ""
         For Each name As String In printerName
-            nameList &= If(nameList = "", "", ", ") & "@p" & parameterValues.Count
+            If nameList <> "" Then nameList &= ", "
+            nameList &= "@p" & parameterValues.Count
             parameterValues.Add(Trim(name))
         Next
         If nameList = "" Then nameList = "NULL"
@@ -113,7 +114,9 @@ Public Module JobOrderSQL
     Public Function GetTransactionTotalPriceAndDiscountDetail(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderIDList As String, ByVal isFromTempTable As Boolean, ByVal dataFromDepositOrder As Boolean) As DataTable
         ' TotalPrice before and SalePrice after the orders' discounts, of the given orders or, with
         ' an empty list, of the whole transaction.
-        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
         Dim sql As String = "SELECT SUM(Price * Amount) AS TotalPrice, SUM(Price * Amount - Discount) AS SalePrice FROM " & SaleTable("OrderDetail", isFromTempTable) &
                             " WHERE TransactionID = @p0 AND ComputerID = @p1 AND OrderStatusID NOT IN (3, 4)"
         If orderIDList <> "" Then sql &= " AND OrderDetailID IN (" & InList(orderIDList, parameterValues) & ")"
@@ -149,7 +152,9 @@ Public Module JobOrderSQL
     Public Function GetProductForUpdateOutOfStockProduct(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal whereProductID As String) As DataTable
         ' The products of the given orders with the amount ordered of each (whereProductID holds
         ' order detail IDs).
-        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
         Return dbUtil.List("SELECT od.ProductID, p.ProductSetType, od.SaleMode, SUM(od.Amount) AS TotalAmount FROM OrderDetailFront od INNER JOIN Products p ON p.ProductID = od.ProductID" &
                            " WHERE od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID IN (" & InList(whereProductID, parameterValues) & ")" &
                            " GROUP BY od.ProductID, p.ProductSetType, od.SaleMode", conn, parameterValues.ToArray())
@@ -174,7 +179,7 @@ Public Module JobOrderSQL
                            " WHERE od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderPrintStatus = 0 ORDER BY od.OrderDetailID", conn, transID, computerID)
     End Function
 
-    Public Sub InsertAllTransactionDataIntoPrinterDetailTemp(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal printerIDList As String(), isFromTempTable As Boolean, processID As String, kdsStepList As String, kdsID As Integer, isForKDS As Boolean, option2 As Boolean, orderFromComID As Integer, secondIDList As String(), forPrintKDSType As Integer)
+    Public Sub InsertAllTransactionDataIntoPrinterDetailTemp(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal printerIDList As String(), ByVal isFromTempTable As Boolean, ByVal processID As String, ByVal kdsStepList As String, ByVal kdsID As Integer, ByVal isForKDS As Boolean, ByVal option2 As Boolean, ByVal orderFromComID As Integer, ByVal secondIDList As String(), ByVal forPrintKDSType As Integer)
         ' Each order goes to every printer of its product; an order whose product has no printer
         ' of its own (or lets the front choose) goes to the printer saved with it. printerIDList,
         ' when given, replaces them all; secondIDList adds printers whose rows carry
@@ -185,7 +190,10 @@ Public Module JobOrderSQL
             Exit Sub
         End If
         Dim orderDetail As String = SaleTable("OrderDetail", isFromTempTable)
-        Dim parameterValues As New List(Of Object) From {transID, computerID, clsUtilData.POSComputerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
+        parameterValues.Add(clsUtilData.POSComputerID)
         Dim orderFilter As String = " od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ")"
         Dim insertInto As String = "INSERT IGNORE INTO PrinterDetailTemp (TransactionID, ComputerID, OrderDetailID, PrinterID, ForPrintKDSType, PrintFromComputerID) "
         If printerIDList.Length > 0 Then
@@ -206,14 +214,18 @@ Public Module JobOrderSQL
     End Sub
 
     Public Sub DeleteDataInPrinterDetailTemp(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal printFromComputerID As Integer)
-        Dim parameterValues As New List(Of Object) From {transID, computerID, printFromComputerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
+        parameterValues.Add(printFromComputerID)
         Dim sql As String = "DELETE FROM PrinterDetailTemp WHERE TransactionID = @p0 AND ComputerID = @p1 AND PrintFromComputerID = @p2"
         If orderDetailIDList <> "" Then sql &= " AND OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ")"
         dbUtil.Execute(sql, conn, parameterValues.ToArray())
     End Sub
 
     Public Sub DropTablePrintOrderDetailTemp(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal orderFromComID As Integer)
-        ' The summary slips build it on this connection as a temporary table.
+        ' Drops the temporary table PrintOrderDetailTemp of this connection when there is one;
+        ' nothing in this library creates it, so the call usually finds none.
         dbUtil.Execute("DROP TEMPORARY TABLE IF EXISTS PrintOrderDetailTemp", conn)
     End Sub
 
@@ -271,7 +283,9 @@ Public Module JobOrderSQL
         ' notIncludeOrderForPrinterID are left out; with summaryAmountForPrinterID only orders
         ' printed there count. isCombineProduct adds up the rows of one product and price;
         ' includeComment 0 leaves the comments out.
-        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
         Dim orderFilter As String = " od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID IN (" & InList(orderIDList, parameterValues) & ")"
         If notIncludeOrderForPrinterID <> "" Then orderFilter &= " AND NOT " & PrintsOnPrinterOf(notIncludeOrderForPrinterID, parameterValues)
         If summaryAmountForPrinterID <> "" Then orderFilter &= " AND " & PrintsOnPrinterOf(summaryAmountForPrinterID, parameterValues)
@@ -289,25 +303,38 @@ Public Module JobOrderSQL
     End Function
 
     Public Function GetOrderForDisplayInSelectOwnPrinter(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String) As DataTable
-        Dim parameterValues As New List(Of Object) From {transID, computerID}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
         Return dbUtil.List("SELECT od.OrderDetailID, p.ProductName, od.Amount AS ProductAmount FROM OrderDetailFront od INNER JOIN Products p ON p.ProductID = od.ProductID" &
                            " WHERE od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ") ORDER BY od.OrderDetailID",
                            conn, parameterValues.ToArray())
     End Function
 
     Public Function GetSummaryPriceHeaderFooter(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal shopID As Integer, ByVal headerFooterType As Integer) As DataTable
-        Return dbUtil.List("SELECT TextInLine FROM ReceiptHeaderFooter WHERE ShopID = @p0 AND HeaderFooterType = @p1 ORDER BY LineNo", conn, shopID, headerFooterType)
+        Return POSUtilSQL.GetReceiptHeaderOrFooter(dbUtil, conn, shopID, headerFooterType)
     End Function
 
-    Public Sub UpdateOrderStaffComIDAndOrderPrintStatusAndSubmitTime(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal orderDetailIDs As Integer(), transID As Integer, computerID As Integer, orderStaffID As Integer, orderFromComID As Integer, orderFromTableID As Integer, orderPrintStatus As Integer, submitOrderTime As String, skipPrintOrder As Boolean, calculateAllStepProcess As Boolean, printToKitchen As Integer, updateDataInDepositOrderTable As Boolean)
-        Dim parameterValues As New List(Of Object) From {transID, computerID, orderStaffID, orderFromComID, orderFromTableID, orderPrintStatus, submitOrderTime}
+    Public Sub UpdateOrderStaffComIDAndOrderPrintStatusAndSubmitTime(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal orderDetailIDs As Integer(), ByVal transID As Integer, ByVal computerID As Integer, ByVal orderStaffID As Integer, ByVal orderFromComID As Integer, ByVal orderFromTableID As Integer, ByVal orderPrintStatus As Integer, ByVal submitOrderTime As String, ByVal skipPrintOrder As Boolean, ByVal calculateAllStepProcess As Boolean, ByVal printToKitchen As Integer, ByVal updateDataInDepositOrderTable As Boolean)
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
+        parameterValues.Add(orderStaffID)
+        parameterValues.Add(orderFromComID)
+        parameterValues.Add(orderFromTableID)
+        parameterValues.Add(orderPrintStatus)
+        parameterValues.Add(submitOrderTime)
         dbUtil.ExecuteInTransaction("UPDATE OrderDetailFront SET OrderStaffID = @p2, OrderComputerID = @p3, OrderTableID = @p4, OrderPrintStatus = @p5, SubmitOrderDateTime = @p6" &
                                     " WHERE TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID IN (" & InList(String.Join(",", orderDetailIDs), parameterValues) & ")",
                                     conn, transaction, parameterValues.ToArray())
     End Sub
 
     Public Sub UpdatePrinterIDForPrintOrder(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal printerIDList As String, ByVal printGroup As Integer, ByVal updateDataInDepositOrderTable As Boolean)
-        Dim parameterValues As New List(Of Object) From {transID, computerID, CInt(printerIDList), printGroup}
+        Dim parameterValues As New List(Of Object)
+        parameterValues.Add(transID)
+        parameterValues.Add(computerID)
+        parameterValues.Add(CInt(printerIDList))
+        parameterValues.Add(printGroup)
         dbUtil.ExecuteInTransaction("UPDATE OrderDetailFront SET PrinterID = @p2, PrintGroup = @p3" &
                                     " WHERE TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ")",
                                     conn, transaction, parameterValues.ToArray())
@@ -345,6 +372,15 @@ Public Module JobOrderSQL
             Return tableName & "Front"
         End If
         Return tableName
+    End Function
+
+    ' The OrderDetailID column of the rows as a comma list ("11, 12"; "" for none).
+    Private Function JoinOrderDetailIDs(ByVal dtOrder As DataTable) As String
+        Dim orderDetailIDs As New List(Of String)
+        For Each orderRow As DataRow In dtOrder.Rows
+            orderDetailIDs.Add(CStr(orderRow("OrderDetailID")))
+        Next
+        Return String.Join(", ", orderDetailIDs)
     End Function
 
     ' Puts the IDs of a comma list ("11, 12") in parameterValues and gives their parameters

@@ -40,13 +40,13 @@ Namespace pRoMiSeProgramProperty
         ''' Element index of a split settings string as a number: the default when the element
         ''' is missing, empty or not a number.
         ''' </summary>
-        Public Shared Function GetPropertyValueFromArray(ByVal propertyValues As String(), index As Integer, defaultValue As Integer) As Integer
+        Public Shared Function GetPropertyValueFromArray(ByVal propertyValues As String(), ByVal index As Integer, ByVal defaultValue As Integer) As Integer
             Dim value As Integer
             If Integer.TryParse(GetPropertyTextValueFromArray(propertyValues, index, ""), value) Then Return value
             Return defaultValue
         End Function
 
-        Public Shared Function GetPropertyTextValueFromArray(ByVal propertyValues As String(), index As Integer, defaultValue As String) As String
+        Public Shared Function GetPropertyTextValueFromArray(ByVal propertyValues As String(), ByVal index As Integer, ByVal defaultValue As String) As String
             If propertyValues Is Nothing OrElse index < 0 OrElse index >= propertyValues.Length Then Return defaultValue
             If propertyValues(index) Is Nothing OrElse propertyValues(index).Trim() = "" Then Return defaultValue
             Return propertyValues(index).Trim()
