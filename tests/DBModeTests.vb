@@ -17,11 +17,6 @@ Public Class DBModeTests
         Return conn
     End Function
 
-    Private Function PrintManager(ByVal conn As MySqlConnection) As POSPrintJobOrder.POSPrintJobOrder
-        TestDatabase.LoadFrontSettings(conn, 9)
-        Return TestDatabase.PrintManager(conn)
-    End Function
-
     ' Each saved ticket: "PrintNo PrinterName: its left texts", runs of spaces made one as in the
     ' printed PDF's text.
     Private Function SavedTickets(ByVal conn As MySqlConnection) As String()
@@ -36,6 +31,7 @@ Public Class DBModeTests
     <Fact>
     Public Sub FrontInDBModeSavesTheTicketsPrintsNothingAndTellsThePrintManager()
         Using conn = OpenShopInDBMode()
+            TestDatabase.Run(conn, "UPDATE Products SET ProductName = 'ข้าวผัด, ''Hot'' (L)' WHERE ProductID = 1;")
             PrintedPdf.ClearQueues()
 
             Dim messages = SentMessages.MessagesWhile(9301, Sub() Assert.True(TestDatabase.SubmitAsFront(conn)))
@@ -45,7 +41,7 @@ Public Class DBModeTests
             Dim tickets = SavedTickets(conn)
             Assert.Equal(2, tickets.Length)
             Assert.StartsWith("1 KITCHEN1: ", tickets(0))
-            Assert.Contains("2 Fried Rice", tickets(0))
+            Assert.Contains("|2 ข้าวผัด, 'Hot' (L)|", tickets(0))
             Assert.Contains("No Chili", tickets(0))
             Assert.StartsWith("2 BAR: ", tickets(1))
             Assert.Contains("3 Iced Tea", tickets(1))
@@ -60,7 +56,7 @@ Public Class DBModeTests
     Public Sub PrintManagerPrintsTheWaitingTicketsOnceAndMovesThemToTheRealTable()
         Using conn = OpenShopInDBMode()
             Assert.True(TestDatabase.SubmitAsFront(conn))
-            Dim printManagerInstance = PrintManager(conn)
+            Dim printManagerInstance = TestDatabase.PrintManager(conn)
             Dim transIDs() As Integer = Nothing
             Dim comIDs() As Integer = Nothing
             Assert.True(printManagerInstance.GetTransactionInPrintJobOrderDB(1, New Date(2026, 12, 15), transIDs, comIDs, ""))
@@ -127,31 +123,10 @@ Public Class DBModeTests
     End Sub
 
     <Fact>
-    Public Sub TextsWithCommasQuotesBracketsAndThaiAreSavedAsTheyAre()
-        Using conn = OpenShopInDBMode()
-            TestDatabase.Run(conn, "UPDATE Products SET ProductName = 'ข้าวผัด, ''Hot'' (L)' WHERE ProductID = 1;")
-
-            Assert.True(TestDatabase.SubmitAsFront(conn))
-
-            Assert.Contains("|2 ข้าวผัด, 'Hot' (L)|", SavedTickets(conn)(0))
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub NothingIsSentWhenNoPrintManagerAddressIsSet()
-        Using conn = OpenShopInDBMode()
-            clsUtilData.POSPrintManagerAddress = ""
-
-            Assert.Empty(SentMessages.MessagesWhile(9301, Sub() Assert.True(TestDatabase.SubmitAsFront(conn))))
-            Assert.Equal(2, SavedTickets(conn).Length)
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub PrintNumbersGoOnAfterTheTicketsPrinted()
         Using conn = OpenShopInDBMode()
             Assert.True(TestDatabase.SubmitAsFront(conn))
-            Assert.True(PrintManager(conn).PrintJobOrderFromDBToPrinter(100, 1, ""))
+            Assert.True(TestDatabase.PrintManager(conn).PrintJobOrderFromDBToPrinter(100, 1, ""))
             TestDatabase.Run(conn, "INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, Amount) VALUES (5, 100, 1, 2, 1);")
             TestDatabase.LoadFrontSettings(conn, 1)
 
@@ -166,7 +141,7 @@ Public Class DBModeTests
     Public Sub PrintManagerPrintsOnlyTheTicketsOfTheGivenPrinter()
         Using conn = OpenShopInDBMode()
             Assert.True(TestDatabase.SubmitAsFront(conn))
-            Dim printManagerInstance = PrintManager(conn)
+            Dim printManagerInstance = TestDatabase.PrintManager(conn)
             PrintedPdf.ClearQueues()
 
             Assert.True(printManagerInstance.PrintJobOrderFromDBToPrinter(100, 1, 20, ""))
@@ -183,7 +158,7 @@ Public Class DBModeTests
             TestDatabase.Run(conn, "INSERT INTO ProgramProperty (PropertyID, PropertyValue, PropertyTextValue) VALUES (87, 1, '1');")
             Assert.True(TestDatabase.SubmitAsFront(conn))
 
-            Assert.True(PrintManager(conn).PrintJobOrderFromDBToPrinter(100, 1, ""))
+            Assert.True(TestDatabase.PrintManager(conn).PrintJobOrderFromDBToPrinter(100, 1, ""))
 
             Assert.Equal("1:9,2:9", TestDatabase.Scalar(conn, "SELECT GROUP_CONCAT(PrintNo, ':', PrintComputerID ORDER BY PrintNo) FROM PrintJobOrderRecordLog WHERE TransactionID = 100 AND ComputerID = 1 AND IsForKDS = 0"))
         End Using

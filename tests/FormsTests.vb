@@ -51,7 +51,6 @@ Public Class FormsTests
             Assert.True(TestDatabase.SubmitAsFront(conn))
             Assert.Empty(PrintedPdf.Tickets("KITCHEN1"))
 
-            TestDatabase.LoadFrontSettings(conn, 9)
             Dim printManager = TestDatabase.PrintManager(conn)
             Assert.True(printManager.PrintJobOrderFromDBToPrinter(100, 1, ""))
 
@@ -60,16 +59,22 @@ Public Class FormsTests
         End Using
     End Sub
 
+    ' The seeded shop under the delivery form, printing slips of take-away sales (sale mode 2) on
+    ' printer 30, with a take-away sale 100 whose orders extraSql changes, as its front loads it.
+    Private Function OpenDeliveryShop(ByVal extraSql As String) As MySql.Data.MySqlClient.MySqlConnection
+        Dim conn = TestDatabase.OpenShopWithOrders(0)
+        TestDatabase.Run(conn, "INSERT INTO ProgramProperty (PropertyID, PropertyValue) VALUES (140, 2);" &
+                               "INSERT INTO Printers (PrinterID, PrinterName, PrinterDeviceName, PrinterStatus) VALUES (30, 'Delivery', 'DELIVERY', 1);" &
+                               "INSERT INTO DeliveryConfig (PrinterIDForJobOrder, NewLineChar, PrintIncludePrice, PrintSaleMode2, PrintSaleMode3) VALUES ('30', '|', 1, 1, 0);" &
+                               "UPDATE OrderTransactionFront SET SaleMode = 2;" & extraSql)
+        TestDatabase.LoadFrontSettings(conn, 1)
+        PrintedPdf.ClearQueues()
+        Return conn
+    End Function
+
     <Fact>
     Public Sub SubmitUnderTheDeliveryFormSendsOnlyDeliverySaleModeOrdersToTheDeliveryPrinter()
-        Using conn = TestDatabase.OpenShopWithOrders(0)
-            TestDatabase.Run(conn, "INSERT INTO ProgramProperty (PropertyID, PropertyValue) VALUES (140, 2);" &
-                                   "INSERT INTO Printers (PrinterID, PrinterName, PrinterDeviceName, PrinterStatus) VALUES (30, 'Delivery', 'DELIVERY', 1);" &
-                                   "INSERT INTO DeliveryConfig (PrinterIDForJobOrder, NewLineChar, PrintIncludePrice, PrintSaleMode2, PrintSaleMode3) VALUES ('30', '|', 1, 1, 0);" &
-                                   "UPDATE OrderTransactionFront SET SaleMode = 2; UPDATE OrderDetailFront SET SaleMode = 2 WHERE OrderDetailID <> 3;")
-            TestDatabase.LoadFrontSettings(conn, 1)
-            PrintedPdf.ClearQueues()
-
+        Using conn = OpenDeliveryShop("UPDATE OrderDetailFront SET SaleMode = 2 WHERE OrderDetailID <> 3;")
             Assert.True(TestDatabase.SubmitAsFront(conn))
 
             ' A slip a unit: two fried rice and a green curry.
@@ -84,26 +89,20 @@ Public Class FormsTests
 
     <Fact>
     Public Sub DeliverySlipsPrintCommentsWithoutPrefixAndAGroupedSetOnce()
-        Using conn = TestDatabase.OpenShopWithOrders(0)
-            ' A take-away sale: fried rice with its comment, and a set printed as a group whose two
-            ' items are chosen (flexible).
-            TestDatabase.Run(conn, "INSERT INTO ProgramProperty (PropertyID, PropertyValue) VALUES (140, 2);" &
-                                   "INSERT INTO Printers (PrinterID, PrinterName, PrinterDeviceName, PrinterStatus) VALUES (30, 'Delivery', 'DELIVERY', 1);" &
-                                   "INSERT INTO DeliveryConfig (PrinterIDForJobOrder, PrintSaleMode2, PrintSaleMode3) VALUES ('30', 1, 0);" &
-                                   "INSERT INTO Products (ProductID, ProductName, ProductSetType, PrintGroup) VALUES (70, 'Rice Set', 1, 1), (71, 'Basil Pork', 7, 1), (72, 'Fried Egg', 7, 1);" &
-                                   "INSERT INTO ProductPrinter (ProductID, PrinterID) VALUES (70, 10), (71, 10), (72, 10);" &
-                                   "DELETE FROM OrderDetailFront WHERE OrderDetailID IN (2, 3);" &
-                                   "INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, OrderLinkID) VALUES (5, 100, 1, 70, 0), (6, 100, 1, 71, 5), (7, 100, 1, 72, 5);" &
-                                   "UPDATE OrderTransactionFront SET SaleMode = 2; UPDATE OrderDetailFront SET SaleMode = 2, Amount = 1;")
-            TestDatabase.LoadFrontSettings(conn, 1)
-            PrintedPdf.ClearQueues()
-
+        ' Fried rice with its comment, and a set printed as a group whose two items are chosen
+        ' (flexible).
+        Using conn = OpenDeliveryShop("INSERT INTO Products (ProductID, ProductName, ProductSetType, PrintGroup) VALUES (70, 'Rice Set', 1, 1), (71, 'Basil Pork', 7, 1), (72, 'Fried Egg', 7, 1);" &
+                                      "INSERT INTO ProductPrinter (ProductID, PrinterID) VALUES (70, 10), (71, 10), (72, 10); DELETE FROM OrderDetailFront WHERE OrderDetailID IN (2, 3);" &
+                                      "INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, OrderLinkID) VALUES (5, 100, 1, 70, 0), (6, 100, 1, 71, 5), (7, 100, 1, 72, 5);" &
+                                      "UPDATE OrderDetailFront SET SaleMode = 2, Amount = 1;")
             Assert.True(TestDatabase.SubmitAsFront(conn))
 
             ' The set's own slip, and one slip under its name for both items.
             Dim slips = PrintedPdf.Tickets("DELIVERY")
             Assert.Equal(3, slips.Count)
-            Assert.Matches("Fried Rice\s+No Chili", slips(0))
+            Assert.Contains("Fried Rice", slips(0))
+            Assert.Contains("No Chili", slips(0))
+            Assert.DoesNotContain("TA ", slips(0))
             Assert.Equal(2, slips.Where(Function(slip) slip.Contains("Rice Set")).Count())
             Assert.DoesNotContain(slips, Function(slip) slip.Contains("Basil Pork"))
             Dim kitchen = PrintedPdf.Tickets("KITCHEN1").Single()

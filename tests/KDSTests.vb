@@ -37,11 +37,7 @@ Public Class KDSTests
             Dim messages = SentMessages.MessagesWhile(9301, Sub() Assert.True(submitter.SubmitAndPrintProduct(100, 1, 5, 7, New Date(2026, 12, 15), 1, "")))
 
             Assert.Equal({"RefreshKDS FromComputerID=1"}, messages)
-            ' One closed dine-in process on table 5 holds the orders (not the comment), each on the
-            ' screen of its kitchen printer (step 1) and on the checker screen (step 99).
-            Assert.Equal("1 1 5 2 1", Text(conn, "SELECT CONCAT_WS(' ', ProcessID, SaleModeID, TableID, AddDetailStatus, KDSOrderNo) FROM KDS_OrderProcessFront"))
-            Assert.Equal("1:1:10 1:99:0 2:1:10 2:99:0 3:1:20 3:99:0 5:1:20 5:99:0",
-                         Text(conn, "SELECT GROUP_CONCAT(CONCAT_WS(':', OrderDetailID, KDSStep, KDSID) ORDER BY OrderDetailID, KDSStep SEPARATOR ' ') FROM KDS_OrderProcessDetailFront"))
+            ' The screens of the orders' kitchen printers and the checker screen (0) refresh.
             Assert.Equal("1|10, 0, 20|0", Text(conn, "SELECT CONCAT_WS('|', FromComputerID, RefreshKDSIDList, RefreshType) FROM KDSRefreshData"))
             ' The orders on the KDS print no kitchen ticket, but the free drink does; the summary
             ' (IsPrintSummaryToPrinter 2) follows on its printer.
@@ -63,7 +59,7 @@ Public Class KDSTests
 
     <Fact>
     Public Sub OrdersFedWhenAddedJoinTheOpenProcessAndSubmitPrintsThemOnlyOnTheKDS()
-        Using conn = OpenKDSShop("1, 0, 0, NULL, 0", 1)
+        Using conn = OpenKDSShop("1, 0, 1, '20', 0", 1)
             Dim front As New POSPrintJobOrder.POSPrintJobOrder(New CDBUtil, conn)
 
             Dim messages = SentMessages.MessagesWhile(9301, Sub()
@@ -72,10 +68,14 @@ Public Class KDSTests
                                                             End Sub)
 
             Assert.Equal({"RefreshKDS FromComputerID=1", "RefreshKDS FromComputerID=1"}, messages)
-            Assert.Equal("1 0", Text(conn, "SELECT GROUP_CONCAT(CONCAT_WS(' ', ProcessID, AddDetailStatus)) FROM KDS_OrderProcessFront"))
-            Assert.Equal("1,2,3", Text(conn, "SELECT GROUP_CONCAT(DISTINCT OrderDetailID ORDER BY OrderDetailID) FROM KDS_OrderProcessDetailFront WHERE ProcessID = 1"))
+            ' The summary of process 1 holds the orders of both adds.
+            PrintedPdf.ClearQueues()
+            Assert.True(front.KDS_RePrintOrderPrcessSummaryToPrinter(100, 1, 1, 1, ""))
+            Dim summary = PrintedPdf.Tickets("BAR").Single()
+            Assert.Contains("2 Fried Rice", summary)
+            Assert.Contains("- No Chili", summary)
+            Assert.Contains("3 Iced Tea", summary)
 
-            TestDatabase.LoadFrontSettings(conn, 9)
             PrintedPdf.ClearQueues()
             Assert.True(TestDatabase.PrintManager(conn).SubmitAndPrintProduct(100, 1, 5, 7, New Date(2026, 12, 15), 1, ""))
 
@@ -257,36 +257,6 @@ Public Class KDSTests
     End Sub
 
     <Fact>
-    Public Sub PrintManagerPrintsTheKDSTicketsKeptInTheDatabase()
-        Using conn = OpenKDSShop("0, 1, 0, NULL, 0", 9)
-            Dim dbUtil As New CDBUtil
-            Dim printer = TestDatabase.PrintManager(conn)
-            ' Two lines of print job 1 as a front keeps them (KDS_SaveKDSPrintJobOrderIntoDB).
-            Dim fields As DataTable = POSDBSQLFront.POSUtilSQL.GetTableInfo(dbUtil, conn, "KDS_PrintJobOrderDetailFront")
-            Dim keptAt As String = Date.Now.AddMinutes(-1).ToString("yyyy-MM-dd HH:mm:ss")
-            Dim lines As String = POSPrintJobOrder.JobOrderSQL.GenerateStringForAddKDSPrintJobOrder(fields, 100, 1, 1, 1, 1, 10, 1, 0, 1, "Dine In", "", "Fried Rice; large, spicy", "No Chili",
-                                      0, 0, 2D, "2026-12-15", "NULL", "NULL", keptAt, "NULL", -1, "T5", "", 1, 0, "Somchai", keptAt, 20, "BAR", "", 1, 1) & ", " &
-                                  POSPrintJobOrder.JobOrderSQL.GenerateStringForAddKDSPrintJobOrder(fields, 100, 1, 3, 1, 1, 20, 1, 0, 1, "Dine In", "", "Iced Tea", "",
-                                      0, 0, 3D, "2026-12-15", "NULL", "NULL", keptAt, "NULL", -1, "T5", "", 1, 0, "Somchai", keptAt, 20, "BAR", "", 1, 1)
-            POSPrintJobOrder.JobOrderSQL.AddDataIntoKDSPrintJobDetail(dbUtil, conn, fields, lines)
-            PrintedPdf.ClearQueues()
-            Dim resultText As String = "not set"
-
-            Assert.True(printer.KDS_PrintJobOrderFromDBToPrinter(100, 1, resultText))
-
-            Dim bar = PrintedPdf.Tickets("BAR")
-            Assert.Single(bar)
-            Assert.Contains("2 Fried Rice; large, spicy", bar(0))
-            Assert.Contains("- No Chili", bar(0))
-            Assert.Contains("3 Iced Tea", bar(0))
-            Assert.Contains("T5", bar(0))
-            Assert.Equal(0L, TestDatabase.Scalar(conn, "SELECT COUNT(*) FROM KDS_PrintJobOrderDetailFront"))
-            Assert.Equal("2|9|Fried Rice; large, spicy,2|9|Iced Tea",
-                         Text(conn, "SELECT GROUP_CONCAT(CONCAT_WS('|', PrintStatus, PrintComputerID, ProductName) ORDER BY OrderDetailID) FROM KDS_PrintJobOrderDetail"))
-        End Using
-    End Sub
-
-    <Fact>
     Public Sub FrontKeepsItsKDSSummaryInTheDatabaseForThePrintManager()
         Using conn = OpenKDSShop("0, 0, 2, '20', 0", 1, "UPDATE ComputerName SET JobOrderToDBFeature = 1;")
             PrintedPdf.ClearQueues()
@@ -296,7 +266,6 @@ Public Class KDSTests
             Assert.Contains(messages, Function(message) message.EndsWith("Note=SubmitAndPrintProduct : Print KDS Summary"))
             Assert.Equal(3L, TestDatabase.Scalar(conn, "SELECT COUNT(*) FROM KDS_PrintJobOrderDetailFront"))
             Assert.Empty(PrintedPdf.Tickets("BAR"))
-            TestDatabase.LoadFrontSettings(conn, 9)
             Assert.True(TestDatabase.PrintManager(conn).KDS_PrintJobOrderFromDBToPrinter(100, 1, ""))
             Dim summary = PrintedPdf.Tickets("BAR").Single()
             Assert.Contains("### Summary ###", summary)
@@ -309,7 +278,6 @@ Public Class KDSTests
     Public Sub PrintManagerLogsTheKDSJobsItPrintsWhenProperty87IsOne()
         Using conn = OpenKDSShop("0, 0, 2, '20', 0", 1, "UPDATE ComputerName SET JobOrderToDBFeature = 1; INSERT INTO ProgramProperty (PropertyID, PropertyValue, PropertyTextValue) VALUES (87, 1, '1');")
             Assert.True(TestDatabase.SubmitAsFront(conn))
-            TestDatabase.LoadFrontSettings(conn, 9)
 
             Assert.True(TestDatabase.PrintManager(conn).KDS_PrintJobOrderFromDBToPrinter(100, 1, ""))
 

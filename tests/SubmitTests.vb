@@ -44,7 +44,6 @@ Public Class SubmitTests
     Public Sub PrintManagerLeavesOffOrdersOfAPrinterNotInUse()
         Using conn = TestDatabase.OpenShopWithOrders(0)
             TestDatabase.Run(conn, "UPDATE Printers SET PrinterStatus = 0 WHERE PrinterID = 20; UPDATE OrderDetailFront SET SaleMode = 0 WHERE OrderDetailID = 2;")
-            TestDatabase.LoadFrontSettings(conn, 9)
             Dim printManager = TestDatabase.PrintManager(conn)
             PrintedPdf.ClearQueues()
 
@@ -82,6 +81,26 @@ Public Class SubmitTests
     End Sub
 
     <Fact>
+    Public Sub PrintManagerMadeFromItsConfigFilePrintsTheCopyOnItsOwnPrinterWhenTheShopSaysZero()
+        Using conn = TestDatabase.OpenShopWithOrders(0)
+            TestDatabase.Run(conn, "UPDATE ShopProperty SET PrinterForPrintToKitchenCopy = 0; UPDATE ComputerName SET PrinterName = 'COPY' WHERE ComputerID = 9;")
+            ' A print manager's own process, where no shop's settings are loaded yet.
+            clsUtilData.POSShopID = 0
+            Dim printManager As New POSPrintJobOrder.POSPrintJobOrder(New CDBUtil, conn, TestDatabase.CopyOfExampleConfig(), 9, 1)
+            PrintedPdf.ClearQueues()
+
+            Assert.True(printManager.SubmitAndPrintProduct(100, 1, 5, 7, New Date(2026, 12, 15), 1, ""))
+
+            Assert.Contains("2 Fried Rice", PrintedPdf.Tickets("KITCHEN1").Single())
+            Dim copies = PrintedPdf.Tickets("COPY")
+            Assert.Equal(2, copies.Count)
+            Assert.Contains("<COPY>", copies(0))
+            Assert.Contains("2 Fried Rice", copies(0))
+            Assert.Contains("3 Iced Tea", copies(1))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CheckerSystemNumbersTheOrdersSent()
         Using conn = TestDatabase.OpenShopWithOrders(1)
             TestDatabase.Run(conn, "INSERT INTO OrderProcessDetailFront (TransactionID, ComputerID, OrderDetailID, ShopID, SaleDate, ProcessOrderNo) VALUES (99, 1, 1, 1, '2026-12-15', 41);")
@@ -89,10 +108,10 @@ Public Class SubmitTests
 
             Assert.True(TestDatabase.SubmitAsFront(conn))
 
-            Dim numbers = (New CDBUtil).List("SELECT OrderDetailID, ProcessOrderNo FROM OrderProcessDetailFront WHERE TransactionID = 100 ORDER BY OrderDetailID", conn)
-            Assert.Equal({1, 2, 3}, numbers.Rows.Cast(Of DataRow).Select(Function(row) CInt(row("OrderDetailID"))).ToArray())
-            Assert.Equal({42, 43, 44}, numbers.Rows.Cast(Of DataRow).Select(Function(row) CInt(row("ProcessOrderNo"))).ToArray())
-            Assert.Contains("# 44", PrintedPdf.Tickets("BAR")(0))
+            Dim kitchen = PrintedPdf.Tickets("KITCHEN1").Single()
+            Assert.Matches("# 42\s+2 Fried Rice", kitchen)
+            Assert.Matches("# 43\s+1 Green Curry", kitchen)
+            Assert.Matches("# 44\s+3 Iced Tea", PrintedPdf.Tickets("BAR").Single())
         End Using
     End Sub
 

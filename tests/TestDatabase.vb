@@ -1,6 +1,8 @@
 Imports System.IO
 Imports MySql.Data.MySqlClient
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The MariaDB database of the tests: its connection comes from POSPRINTJOBORDER_DB, and each
 ''' test starts from db/schema.sql with the rows it inserts itself.
@@ -66,9 +68,10 @@ Friend Module TestDatabase
     End Function
 
     ''' <summary>
-    ''' The print manager of the shop, on computer 9.
+    ''' The print manager of the shop, on computer 9, with that computer's settings loaded.
     ''' </summary>
     Friend Function PrintManager(ByVal conn As MySqlConnection) As POSPrintJobOrder.POSPrintJobOrder
+        LoadFrontSettings(conn, 9)
         Return New POSPrintJobOrder.POSPrintJobOrder(New POSMySQL.POSControl.CDBUtil, conn, CopyOfExampleConfig(), 9, 1)
     End Function
 
