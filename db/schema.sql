@@ -575,44 +575,9 @@ CREATE TABLE KDS_PrintJobOrderDetailFront (
 
 -- The KDS print jobs the print manager has dealt with, moved from KDS_PrintJobOrderDetailFront
 -- with their PrintStatus (2 printed), when printing began and ended, and the printing computer.
-CREATE TABLE KDS_PrintJobOrderDetail (
-  TransactionID INT NOT NULL,
-  ComputerID INT NOT NULL,
-  PrintNo INT NOT NULL,
-  OrderDetailID INT NOT NULL,
-  ProcessID INT NOT NULL,
-  KDSStep INT NOT NULL,
-  KDSID INT NOT NULL,
-  PrintKDSType INT NOT NULL,
-  SaleMode INT NOT NULL,
-  SaleModeName VARCHAR(50) NOT NULL DEFAULT '',
-  ProductHeader VARCHAR(200) NOT NULL DEFAULT '',
-  ProductName VARCHAR(200) NOT NULL DEFAULT '',
-  ProductComment VARCHAR(500) NOT NULL DEFAULT '',
-  ProductSetType INT NOT NULL DEFAULT 0,
-  OrderLinkID INT NOT NULL DEFAULT 0,
-  Amount DECIMAL(12,3) NOT NULL DEFAULT 0,
-  KDSDate DATE NOT NULL,
-  KDSStartTime DATETIME NULL,
-  KDSFinishTime DATETIME NULL,
-  ProcessStartTime DATETIME NULL,
-  ProcessFinishTime DATETIME NULL,
-  ProcessMinute INT NOT NULL DEFAULT -1,
-  DisplayTableName VARCHAR(50) NOT NULL DEFAULT '',
-  SeatNo VARCHAR(50) NOT NULL DEFAULT '',
-  KDSOrderNo INT NOT NULL DEFAULT -1,
-  KDSStatus INT NOT NULL DEFAULT 0,
-  PrintStaffName VARCHAR(50) NOT NULL DEFAULT '',
-  InsertDateTime DATETIME NOT NULL,
-  PrinterID INT NOT NULL,
-  PrinterName VARCHAR(100) NOT NULL DEFAULT '',
-  PrinterProperty VARCHAR(255) NOT NULL DEFAULT '',
-  OrderFromComputerID INT NOT NULL DEFAULT 0,
-  PrintStatus INT NOT NULL,
-  PrintDateTime DATETIME NOT NULL,
-  FinishPrintDateTime DATETIME NOT NULL,
-  PrintComputerID INT NOT NULL
-);
+CREATE TABLE KDS_PrintJobOrderDetail LIKE KDS_PrintJobOrderDetailFront;
+ALTER TABLE KDS_PrintJobOrderDetail ALTER PrintStatus DROP DEFAULT, ADD PrintDateTime DATETIME NOT NULL,
+  ADD FinishPrintDateTime DATETIME NOT NULL, ADD PrintComputerID INT NOT NULL;
 
 
 -- The heading a front function prints on its reprints, by shop (function 15: the Pocket PC's
