@@ -138,6 +138,7 @@ Module JobOrderForZapDelivery
 
         ' Fonts larger than 12 pt fall back to Tahoma 10 so text fits the 35 mm column.
         If (font2.Size > 12) Then
+            fontBold.Dispose()
             font2 = New Font("Tahoma", 10)
             fontBold = New Font("Tahoma", 10, FontStyle.Bold)
             font3Small = New Font("Tahoma", 10, FontStyle.Regular)
@@ -256,6 +257,13 @@ Module JobOrderForZapDelivery
 
         Catch ex As Exception
             Throw ex
+        Finally
+            ' The fonts made above are let go; the shared summary font stays.
+            fontBold.Dispose()
+            If clsUtilData.POSJobOrderCustomerSummaryFont.Size > 12 Then
+                font2.Dispose()
+                font3Small.Dispose()
+            End If
         End Try
     End Sub
 

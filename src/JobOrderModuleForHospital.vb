@@ -108,6 +108,7 @@ Module JobOrderModuleForHospital
         ypos = 60
 
         e1.DrawLine(pen, HOSPITAL_HEADER_COLUMN1_XPOS, ypos, 205, ypos)
+        pen.Dispose()
 
     End Sub
     Private Sub PrintJobOrderFormHospital(ByVal e1 As Drawing.Graphics, ByVal hospitalOrder As JobOrderHospital_Data, ByRef mealIndex As Integer, ByRef startOrderPageIndex As Integer)
@@ -411,6 +412,7 @@ Module JobOrderModuleForHospital
 
         ' With the adjustment this is a rule at X = 75 − 60 + 5 = 20, from Y 28 to 195.
         e1.DrawLine(pen, xpos, endY, ypos, endX)
+        pen.Dispose()
 
 
     End Sub

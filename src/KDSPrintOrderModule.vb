@@ -235,6 +235,7 @@ pggg123456:
             ' below does not shift up.
             If isImageAvail Then
                 y = PritUtilNET.PrintImage(e, x, x2, y, y + 20, logoImage)
+                logoImage.Dispose()
             Else
                 y = PritUtilNET.NextLine(e, POSJobOrderHeaderFont, y)
                 y = PritUtilNET.NextLine(e, POSJobOrderHeaderFont, y)
@@ -444,6 +445,7 @@ pggg123456:
                 End If
                 If isImageAvail Then
                     y = PritUtilNET.PrintImage(e, x, x2, y, y + 20, logoImage)
+                    logoImage.Dispose()
                 Else
                     y = PritUtilNET.NextLine(e, POSJobOrderHeaderFont, y)
                     y = PritUtilNET.NextLine(e, POSJobOrderHeaderFont, y)
@@ -620,6 +622,7 @@ pggg123456:
         End If
         If isImageAvail Then
             y = PritUtilNET.PrintImage(e, x, x2, y, y + 20, logoImage)
+            logoImage.Dispose()
         Else
             y = PritUtilNET.NextLine(e, POSJobOrderHeaderFont, y)
             y = PritUtilNET.NextLine(e, POSJobOrderHeaderFont, y)

@@ -250,6 +250,8 @@ Partial Public Class POSPrintJobOrder
                             ' The image gets a 25 mm tall box, followed by two blank title-font
                             ' lines.
                             yPosition = PrintUtilNET.PritUtilNET.PrintImage(e.Graphics, newImgX, rightMargin, yPosition, yPosition + 25, imgToPrint)
+                            imgToPrint.Dispose()
+                            newBarCode.Dispose()
                             yPosition = PrintUtilNET.PritUtilNET.NextLine(e.Graphics, clsUtilData.POSJobOrderTransactionNameFont, yPosition)
                             yPosition = PrintUtilNET.PritUtilNET.NextLine(e.Graphics, clsUtilData.POSJobOrderTransactionNameFont, yPosition)
                     End Select

@@ -117,6 +117,7 @@ Partial Public Class POSPrintJobOrder
 
         'เตรียมเอาไว้ สำหรับเก็บค่าของ ForPrintKDSType
         Dim curForPrintKDSType As Int32 = 0
+        Dim printedForPrintKDSType As Int32 = 0
         'END
 
         Dim prevOrderLinkID As Int32
@@ -472,6 +473,7 @@ Partial Public Class POSPrintJobOrder
                     End Select
 
                     'Added on 01-07-2014
+                    spaComponent = New DataTable
                     If FrontUtil.clsUtilData.POSShopProperty("PrintProductComponentAmountToKitchen") <> 0 Then
                         'Select Case the Product type to check for print Recipe'
                         Select Case dv(ordRowCount)("ProductSetType")
@@ -479,11 +481,10 @@ Partial Public Class POSPrintJobOrder
                                 EnumProductSetType.ProductAddInProductSet, EnumProductSetType.SingleFreeProduct, EnumProductSetType.ComponentFreeProduct
                                 Select Case FrontUtil.clsUtilData.POSShopProperty("PrintProductComponentAmountToKitchen")
                                     Case 1
-                                        ' spaComponent is replaced only in this block. A row
-                                        ' whose type or setting is not matched here keeps the
-                                        ' table fetched for an earlier row. Settings 1 and 2
-                                        ' differ only in the boolean argument; any other value
-                                        ' fetches nothing.
+                                        ' spaComponent is emptied for every row above, so a
+                                        ' row whose type or setting is not matched here prints
+                                        ' no components. Settings 1 and 2 differ only in the
+                                        ' boolean argument; any other value fetches nothing.
                                         spaComponent = GetSelectComponentForPrint(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, dv(ordRowCount)("OrderDetailID"), dv(ordRowCount)("ProductID"), dv(ordRowCount)("SaleMode"), saleDate, False, isFromTempTable)
                                     Case 2
                                         spaComponent = GetSelectComponentForPrint(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, dv(ordRowCount)("OrderDetailID"), dv(ordRowCount)("ProductID"), dv(ordRowCount)("SaleMode"), saleDate, True, isFromTempTable)
@@ -537,6 +538,7 @@ Partial Public Class POSPrintJobOrder
                 ' Reset after every printed row so the next product set on the same ticket can
                 ' get a spacer.
                 startPrint = False
+                printedForPrintKDSType = dv(ordRowCount)("ForPrintKDSType")
 
             ElseIf curForPrintKDSType = 2 And curForPrintKDSType <> dv(ordRowCount)("ForPrintKDSType") Then
                 If FrontUtil.clsUtilData.POSJobOrderToDBFeature <> 0 Then
@@ -555,10 +557,9 @@ Partial Public Class POSPrintJobOrder
         ' means no row was printed, and an empty order prints nothing but still returns True.
         If jobOrderPrevPrinterID <> -1 Then
             Try
-                ' This takes the type of the last row in the view, which can be a row skipped
-                ' above. The footer and print path follow that row, not necessarily the last
-                ' printed one.
-                curForPrintKDSType = dv(dv.Count - 1)("ForPrintKDSType")
+                ' The footer and print path follow the last printed row, not a row skipped
+                ' after it.
+                curForPrintKDSType = printedForPrintKDSType
 
                 If dtJobOrderFooter.Rows.Count <> 0 And curForPrintKDSType = 0 Then
                     Call GenerateJobOrderForHeaderOrFooter(clsVariable, dtJobOrderFooter, False, 0)

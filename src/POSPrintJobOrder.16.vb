@@ -273,6 +273,7 @@ Partial Public Class POSPrintJobOrder
         Dim currentDateTime As String
         Dim isPrintSummary As Integer
         Dim prevPrintSummary As Integer
+        Dim isPrintError As Boolean
 
         startPrintDateTimeStr = FormatDateTimeForMySQL(startPrintDateTime)
 
@@ -420,7 +421,9 @@ Partial Public Class POSPrintJobOrder
             End If
             InsertErrorDetail(clsVariable.POSDBUtil, clsVariable.POSConn, messageText)
             WriteJobOrderToLogFile(messageText, "", clsVariable.LogFileExtName)
-            Return False
+            ' The groups printed before the error still get their status below; the rest stay
+            ' waiting.
+            isPrintError = True
 
         End Try
 
@@ -457,7 +460,9 @@ Partial Public Class POSPrintJobOrder
             realDataTransaction = clsVariable.POSConn.BeginTransaction(IsolationLevel.Serializable)
             Try
                 If printSuccessOrder <> "" Then
-                    printSuccessOrder = Mid(printSuccessOrder, 1, Len(printSuccessOrder) - 2)
+                    ' A retry finds the lists already trimmed, so each is cut only while it still
+                    ' ends with ", ".
+                    If printSuccessOrder.EndsWith(", ") Then printSuccessOrder = Mid(printSuccessOrder, 1, Len(printSuccessOrder) - 2)
                     ' Printed groups are moved with status 2, groups with an invalid printer get
                     ' status 3, and failed prints get status 99.
                     MovePrintJobOrderDetailToRealTable(clsVariable.POSDBUtil, clsVariable.POSConn, realDataTransaction, clsVariable.dtPrintJobOrderField,
@@ -465,12 +470,12 @@ Partial Public Class POSPrintJobOrder
                 End If
 
                 If printOnlySummaryOrder <> "" Then
-                    printOnlySummaryOrder = Mid(printOnlySummaryOrder, 1, Len(printOnlySummaryOrder) - 2)
+                    If printOnlySummaryOrder.EndsWith(", ") Then printOnlySummaryOrder = Mid(printOnlySummaryOrder, 1, Len(printOnlySummaryOrder) - 2)
                     UpdatePrintJobOrderStatus(clsVariable.POSDBUtil, clsVariable.POSConn, realDataTransaction, transID, transComID, printOnlySummaryOrder, 3, True, False)
                 End If
 
                 If printUnSuccessOrder <> "" Then
-                    printUnSuccessOrder = Mid(printUnSuccessOrder, 1, Len(printUnSuccessOrder) - 2)
+                    If printUnSuccessOrder.EndsWith(", ") Then printUnSuccessOrder = Mid(printUnSuccessOrder, 1, Len(printUnSuccessOrder) - 2)
                     UpdatePrintJobOrderStatus(clsVariable.POSDBUtil, clsVariable.POSConn, realDataTransaction, transID, transComID, printUnSuccessOrder, 99, True, False)
                 End If
 
@@ -488,15 +493,15 @@ Partial Public Class POSPrintJobOrder
                 End If
             End Try
         Loop
-        Return True
+        Return Not isPrintError
 
     End Function
 #End Region
 
 #Region "KDS Job Order"
     ''' <summary>
-    ''' Saves the buffered KDS lines under one new print number, in batches of 100, retrying the
-    ''' whole save on error.
+    ''' Saves the buffered KDS lines under one new print number, in batches of 100, retrying from
+    ''' the first line not yet written on error.
     ''' </summary>
     Private Sub KDS_SaveKDSPrintJobOrderIntoDB(ByVal transID As Integer, ByVal transComID As Integer, ByVal processID As String, ByVal kdsStep As Integer, ByVal kdsID As Integer, ByVal orderFromComID As Integer, ByVal printKDSType As Integer, ByVal printerID As Integer, ByVal printerName As String, ByVal printerProperty As String, ByVal isClearPrintArray As Boolean)
 
@@ -535,14 +540,19 @@ Partial Public Class POSPrintJobOrder
 
         Dim complete As Boolean
         Dim retryCount As Integer
+        Dim savedCount As Integer
 
         complete = False
         retryCount = 0
+        savedCount = 0
         While complete = False
             Try
+                ' A retry starts with an empty batch at the first line not yet written.
+                queryString = New StringBuilder
+                no_of_data = 0
                 ' This uses the same one-past-the-end loop as the job order save: the extra pass
                 ' only flushes the last batch.
-                For count = 0 To arrayPOSKDSToPrint.Count
+                For count = savedCount To arrayPOSKDSToPrint.Count
                     If count = 0 Then
                         chkFlag = False
                     Else
@@ -566,6 +576,7 @@ Partial Public Class POSPrintJobOrder
                             End If
                             AddDataIntoKDSPrintJobDetail(clsVariable.POSDBUtil, clsVariable.POSConn, clsVariable.dtKDSPrintJobOrderField, saveSQL)
                         End If
+                        savedCount = count
 
                         queryString = New StringBuilder
                         no_of_data = 0
@@ -616,14 +627,14 @@ Partial Public Class POSPrintJobOrder
                 Exit While
 
             Catch ex As Exception
-                ' The save is tried at most four times. After the fourth failure the method exits
-                ' without clearing the buffer and without writing the finish log line.
+                ' The save is tried at most four times. The fourth failure is thrown on to the
+                ' caller, without clearing the buffer and without writing the finish log line.
                 retryCount = retryCount + 1
                 POSDBSQLFront.POSUtilSQL.UnLockAllTable(clsVariable.POSDBUtil, clsVariable.POSConn)
                 saveSQL = "Error In KDS_SavePrintJobOrderIntoDB #" & retryCount & "(TransactionID = " & transID & ", ComputerID = " & transComID & " :" & ex.ToString()
                 InsertErrorDetail(clsVariable.POSDBUtil, clsVariable.POSConn, saveSQL)
                 If retryCount > 3 Then
-                    Exit Sub
+                    Throw
                 End If
             Finally
 

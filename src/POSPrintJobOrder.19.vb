@@ -272,7 +272,7 @@ Partial Public Class POSPrintJobOrder
                         End If
 
                     Catch ex2 As Exception
-                        Dim err2 As String = "Error At Delete Data In Move PrintJobOrder Data To Real Table. TransactionID = " & transID & ", ComputerID = " & transComID & ", PrintNo IN (" & strUpdateReadyToServeData & ") " & retryCount & vbLf & ex.ToString
+                        Dim err2 As String = "Error At Delete Data In Move PrintJobOrder Data To Real Table. TransactionID = " & transID & ", ComputerID = " & transComID & ", PrintNo IN (" & strUpdateReadyToServeData & ") " & retryCount & vbLf & ex2.ToString
                         POSDBSQLFront.POSUtilSQL.InsertErrorDetail(clsVariable.POSDBUtil, clsVariable.POSConn, err2)
                     End Try
 

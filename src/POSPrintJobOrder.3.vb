@@ -232,8 +232,6 @@ Partial Public Class POSPrintJobOrder
             Else
                 strWhereProductID = Mid(strWhereProductID, 1, Len(strWhereProductID) - 2)
             End If
-
-            dtOutOfStock = POSDBSQLFront.POSProductSQL.GetCurrentOutOfStockProduct(clsVariable.POSDBUtil, clsVariable.POSConn, strWhereProductID, FrontUtil.clsUtilData.POSShopID)
         End If
 
         Dim calculateAllStepProcess As Boolean ''เอาไว้เช็คว่าต้องคำนวณ Process time ในแต่ละขั้น (การ + process time ของ order item นั้น กับของเก่า) 
@@ -253,6 +251,10 @@ Partial Public Class POSPrintJobOrder
             transactionSQL = clsVariable.POSConn.BeginTransaction(IsolationLevel.Serializable)
 
             Try
+                ' A retry fills the three lists afresh.
+                indexOrderForPrint = 0
+                indexOrderForPrintSpa = 0
+                indexBonusOrderForPrint = 0
                 ' Status 1 and 2 go to the normal print list, 6 and 8 to the spa list, and 7
                 ' to the bonus list. Any other status joins no list but still gets an
                 ' order-book row below.
@@ -358,6 +360,9 @@ Partial Public Class POSPrintJobOrder
                 End If
 
                 If FrontUtil.clsUtilData.POSOutOfStockType = POSTypeClass.OutOfStockProduct.Check Then
+                    ' The stock is read inside the transaction, so a terminal submitting at the
+                    ' same time waits for it or retries, and reads the stock this one leaves.
+                    dtOutOfStock = POSDBSQLFront.POSProductSQL.GetCurrentOutOfStockProduct(clsVariable.POSDBUtil, clsVariable.POSConn, strWhereProductID, FrontUtil.clsUtilData.POSShopID)
                     Dim arrTmpDataRow() As DataRow
                     For i = 0 To outOfStockProductID.Length - 1
                         ' Products with no row in dtOutOfStock are not updated.
@@ -371,6 +376,9 @@ Partial Public Class POSPrintJobOrder
                             If noCurrentStock < 0 Then
                                 noCurrentStock = 0
                             End If
+                            ' A product listed twice deducts its second amount from what the
+                            ' first left.
+                            arrTmpDataRow(0)("CurrentStock") = noCurrentStock
 
                             ' This step does not set lastStep, so a failure here is logged
                             ' under the previous step name.

@@ -113,7 +113,7 @@ Partial Public Class POSPrintJobOrder
     Public Function RePrintJobOrderFromFront(transID As Integer, comID As Integer, strOrderID As String, _
                                              tableID As Integer, strTableNo As String, noCustomer As Integer, customerName As String, printAllRed As Boolean, _
                                              orderStaffID As Integer, orderStaffCode As String, orderStaffFirstName As String, orderStaffLastName As String, currentSaleDate As Date, _
-                                             orderFromComID As Integer, frontFunctionID As Integer, issplitTransaction As Boolean, resultText As String) As Boolean
+                                             orderFromComID As Integer, frontFunctionID As Integer, issplitTransaction As Boolean, ByRef resultText As String) As Boolean
 
         Dim transSaleMode As Integer = POSManageTransaction.GetTransactionSaleMode(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, True)
 

@@ -302,14 +302,15 @@ Partial Public Class POSPrintJobOrder
                             printJobDataListForPrintDirectToPrinterName = POSTypeClass.PrintDataListToPrinter_Data.NewPrintReceiptDataFor3Column("", currentOrder.PrintAtLeft, currentOrder.PrintAtRight, clsUtilData.POSJobOrderDetailFont)
                         End If
 
-                    ' An empty left text becomes "<COPY>". In both branches, the three-column line
-                    ' built after End If is the one added, with the left text in its middle
-                    ' column.
+                    ' An empty left text becomes "<COPY>". Otherwise a left-aligned "<COPY>" line
+                    ' comes first. In both branches the three-column line built after End If
+                    ' follows, with the left text in its middle column.
                     Case JobOrderLineType.Header_COPY
                         If currentOrder.PrintAtLeft = "" Then
                             currentOrder.PrintAtLeft = "<COPY>"
                         Else
                             printJobDataListForPrintDirectToPrinterName = POSTypeClass.PrintDataListToPrinter_Data.NewPrintReceiptDataForPrintLeft("<COPY>", POSJobOrderTransactionNameFont, False)
+                            printJobDataList(rowIndex).Add(printJobDataListForPrintDirectToPrinterName)
                         End If
 
                         printJobDataListForPrintDirectToPrinterName = POSTypeClass.PrintDataListToPrinter_Data.NewPrintReceiptDataFor3Column("", currentOrder.PrintAtLeft, currentOrder.PrintAtRight, POSJobOrderTransactionNameFont)
@@ -346,13 +347,15 @@ Partial Public Class POSPrintJobOrder
                         newPrintFont = SetFontForPrintJobOrder(currentOrder.UseFontType, clsUtilData.POSJobOrderComponentFont)
 
                         ' Setting 1 prints the component text across the page, and setting 2 adds
-                        ' its right-hand text as a second column. No other value builds a new line
-                        ' here.
+                        ' its right-hand text as a second column. Any other value adds no line, as
+                        ' the printer draws none.
                         Select Case clsUtilData.POSShopProperty("PrintProductComponentAmountToKitchen")
                             Case 1
                                 printJobDataListForPrintDirectToPrinterName = POSTypeClass.PrintDataListToPrinter_Data.NewPrintReceiptDataForPrintAcrossPage(currentOrder.PrintAtLeft, newPrintFont)
                             Case 2
                                 printJobDataListForPrintDirectToPrinterName = POSTypeClass.PrintDataListToPrinter_Data.NewPrintReceiptDataFor2Column(currentOrder.PrintAtLeft, currentOrder.PrintAtRight, newPrintFont)
+                            Case Else
+                                printJobDataListForPrintDirectToPrinterName.PrintLineType = -100
                         End Select
 
                     Case JobOrderLineType.Header_REPRINT

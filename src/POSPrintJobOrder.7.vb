@@ -546,7 +546,8 @@ Partial Public Class POSPrintJobOrder
                     Select Case clsUtilData.POSMainSystemCompany
                         Case MainSystemForCompany.CZ
 
-                            If jobOrderFormat.NotPrintNoCustomer = False Then
+                            ' The staff name is on the customer line when that line prints.
+                            If jobOrderFormat.NotPrintNoCustomer = True Then
                                 '2- Date Time Staff name
                                 printText = pRoMiSeUtil.pRoMiSeUtil.FormatDateTimeForDisplay(printDateTime, clsUtilData.StringFormat_PrintReceiptDateTime, clsUtilData.CurrentCultureString) & " " & orderStaffName
                             Else
@@ -628,9 +629,10 @@ Partial Public Class POSPrintJobOrder
                     Case 3
                         '@6 - 7 => print the list of order detail in each list of category and subcate name of job order
                         numOldCategoryNo = 0
+                        oldFlexibleProductID = 0
                         ' Sorting keeps the rows of one OrderGroupID and OrderLinkID together. A
-                        ' flexible package header is printed once each time OrderLinkID changes,
-                        ' tracked by oldFlexibleProductID.
+                        ' flexible package header is printed once on each printer's slip each time
+                        ' OrderLinkID changes, tracked by oldFlexibleProductID.
                         Dim selectDataView As DataView = dtGetOrder.DefaultView
                         selectDataView.Sort = "OrderGroupID, OrderLinkID, OrderDetailID "
                         dtGetOrderForPrint = New DataTable 'for handle check condition that not print any information of order price header and footer to checker

@@ -390,7 +390,7 @@ Partial Public Class POSPrintJobOrder
 
                     'Create print Order comment
                     GeneratePrintSummaryPriceForCommentOrder(dtOrderForPrintSummary.Rows(i), dtComment,
-                                                             isDisplayPrice, isDisplayAmountFirst, False, useFontType,
+                                                             isDisplayPrice, isDisplayAmountFirst, isForCancelOrder, useFontType,
                                                              tmpPrice)
 
                     tmpTotalForOrderPrice += tmpPrice

@@ -150,7 +150,8 @@ Partial Public Class POSPrintJobOrder
                 End If
                 Select Case POSMainSystemCompany
                     Case MainSystemForCompany.BriviDex
-                        If jobOrderFormat.NotPrintNoCustomer = False Then
+                        ' The staff name goes on the customer line below when that line prints.
+                        If jobOrderFormat.NotPrintNoCustomer = True Then
                             printText = FormatDateTimeForDisplay(printDateTime, StringFormat_PrintReceiptDateTime, CurrentCultureString) & " " & orderStaffName
                         Else
                             printText = FormatDateTimeForDisplay(printDateTime, StringFormat_PrintReceiptDateTime, CurrentCultureString)

@@ -160,7 +160,7 @@ Friend Class frmInsertSubmitOrderDetail
                         pos = InStr(txtStaffCode.Text, "^")
                         If pos > 0 Then
                             staffcode = Trim(Mid(txtStaffCode.Text, 1, pos - 1))
-                            pwd = Mid(txtStaffCode.Text, pos + 1)
+                            pwd = System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(Mid(txtStaffCode.Text, pos + 1), "SHA1")
                         Else
                             staffcode = Trim(txtStaffCode.Text)
                             pwd = System.Web.Security.FormsAuthentication.HashPasswordForStoringInConfigFile(txtStaffPassword.Text, "SHA1")

@@ -76,9 +76,10 @@ Namespace POSTypeClass
 
     ''' <summary>
     ''' One line of a slip handed to a client that prints it itself: its kind (PrintLineType),
-    ''' its texts, font and colour.
+    ''' its texts, font and colour. A value: the library reuses one variable for every line and
+    ''' marks it not to be added, which must leave the lines already added as they are.
     ''' </summary>
-    Public Class PrintDataListToPrinter_Data
+    Public Structure PrintDataListToPrinter_Data
         Public Const LINETYPE_LEFT As Integer = 1
         Public Const LINETYPE_CENTER As Integer = 2
         Public Const LINETYPE_ACROSSPAGE As Integer = 3
@@ -89,9 +90,9 @@ Namespace POSTypeClass
         Public Const LINETYPE_BARCODE As Integer = 8
 
         Public PrintLineType As Integer
-        Public LeftText As String = ""
-        Public CenterText As String = ""
-        Public RightText As String = ""
+        Public LeftText As String
+        Public CenterText As String
+        Public RightText As String
         Public PrintFont As Font
         Public IsRedColor As Boolean
 
@@ -137,7 +138,7 @@ Namespace POSTypeClass
         Public Shared Function NewPrintReceiptDataForPrintBarCode(ByVal barcodeText As String, ByVal font As Font) As PrintDataListToPrinter_Data
             Return NewLine(LINETYPE_BARCODE, barcodeText, "", "", font, False)
         End Function
-    End Class
+    End Structure
 
     Public Enum ProductSetType
         FlexibleProduct = 7

@@ -19,10 +19,16 @@ Friend Module TestDatabase
         End Get
     End Property
 
+    Friend ReadOnly Property ConnectionString As String
+        Get
+            Dim setting As String = Environment.GetEnvironmentVariable("POSPRINTJOBORDER_DB")
+            If String.IsNullOrEmpty(setting) Then setting = "Server=127.0.0.1;Port=3306;Database=posjoborder;Uid=pos;Pwd=pos;CharSet=utf8mb4"
+            Return setting
+        End Get
+    End Property
+
     Friend Function OpenEmptyDatabase() As MySqlConnection
-        Dim connectionString As String = Environment.GetEnvironmentVariable("POSPRINTJOBORDER_DB")
-        If String.IsNullOrEmpty(connectionString) Then connectionString = "Server=127.0.0.1;Port=3306;Database=posjoborder;Uid=pos;Pwd=pos;CharSet=utf8mb4"
-        Dim conn As New MySqlConnection(connectionString)
+        Dim conn As New MySqlConnection(ConnectionString)
         conn.Open()
         Dim dropTables As New List(Of String)
         Using reader As MySqlDataReader = New MySqlCommand("SHOW TABLES", conn).ExecuteReader()
