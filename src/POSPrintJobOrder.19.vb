@@ -61,6 +61,7 @@ Partial Public Class POSPrintJobOrder
         arrayPOSKDSToPrint.Clear()
 
         Dim pass As Boolean = False
+        Dim isPrintError As Boolean = False
 
         Try
             arrayPOSKDSToPrint.Clear()
@@ -193,13 +194,13 @@ Partial Public Class POSPrintJobOrder
             End If
 
         Catch ex As Exception
-            ' Any failure while building or printing returns False before any status update or
-            ' log is written, and resultText is left unchanged.
+            ' A failure while building or printing leaves resultText unchanged and makes the
+            ' result False; the groups printed before it still get their log and status below.
             If clsVariable.FromPrintManager = False Then POSFrontAuthorizeAndMessage.MessageDialog("Error At PrintJobOrderFromDBToPrinter Function." & vbLf & ex.ToString, "POSPrintJobOrder Error", MessageBoxIcon.Hand)
 
             POSDBSQLFront.POSUtilSQL.InsertErrorDetail(clsVariable.POSDBUtil, clsVariable.POSConn, "Error At PrintJobOrderFromDBToPrinter Function." & vbLf & ex.ToString)
 
-            Return False
+            isPrintError = True
         End Try
 
         ' A failure to write the print log is recorded but does not stop the status updates
@@ -281,7 +282,7 @@ Partial Public Class POSPrintJobOrder
             End Try
         End While
 
-        Return True
+        Return Not isPrintError
     End Function
 
     ''' <summary>
