@@ -547,9 +547,6 @@ Partial Public Class POSPrintJobOrder
         savedCount = 0
         While complete = False
             Try
-                ' A retry starts with an empty batch at the first line not yet written.
-                queryString = New StringBuilder
-                no_of_data = 0
                 ' This uses the same one-past-the-end loop as the job order save: the extra pass
                 ' only flushes the last batch.
                 For count = savedCount To arrayPOSKDSToPrint.Count
@@ -630,6 +627,9 @@ Partial Public Class POSPrintJobOrder
                 ' The save is tried at most four times. The fourth failure is thrown on to the
                 ' caller, without clearing the buffer and without writing the finish log line.
                 retryCount = retryCount + 1
+                ' A retry starts with an empty batch at the first line not yet written.
+                queryString = New StringBuilder
+                no_of_data = 0
                 POSDBSQLFront.POSUtilSQL.UnLockAllTable(clsVariable.POSDBUtil, clsVariable.POSConn)
                 saveSQL = "Error In KDS_SavePrintJobOrderIntoDB #" & retryCount & "(TransactionID = " & transID & ", ComputerID = " & transComID & " :" & ex.ToString()
                 InsertErrorDetail(clsVariable.POSDBUtil, clsVariable.POSConn, saveSQL)
