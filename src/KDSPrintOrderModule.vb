@@ -308,7 +308,7 @@ pggg123456:
                 If kdsOrder.ProductHeader <> "" Then
                     If strFirstLine <> kdsOrder.ProductHeader Or j <> kdsOrder.OrderLinkID Then
                         strLine = kdsOrder.ProductHeader
-                        PritUtilNET.PrintLeft(e, POSJobOrderDetailFont, strLine, x, x2, y)
+                        PritUtilNET.PrintLeft(e, POSJobOrderDetailFont, strLine, x, x2 - x, y)
                         y = NextLine(e, POSJobOrderDetailFont, y)
 
                         strFirstLine = kdsOrder.ProductHeader
@@ -829,6 +829,8 @@ pggg123456:
 
         ' The barcode is drawn into a band 25 units high.
         currentYPos = PritUtilNET.PrintImage(e, prXPos, marginRight, currentYPos, currentYPos + 25, prBarCodeImage)
+        prBarCodeImage.Dispose()
+        bc.Dispose()
 
         currentYPos = PritUtilNET.NextLine(e, POSJobOrderDetailFont, currentYPos)
 
