@@ -11,10 +11,7 @@ Public Class DBModeTests
     ' The seeded shop with its computers set to keep job orders in the database, as the front
     ' (computer 1) loads it.
     Private Function OpenShopInDBMode() As MySqlConnection
-        Dim conn As MySqlConnection = TestDatabase.OpenShopWithOrders(0)
-        TestDatabase.Run(conn, "UPDATE ComputerName SET JobOrderToDBFeature = 1;")
-        TestDatabase.LoadFrontSettings(conn, 1)
-        Return conn
+        Return TestDatabase.OpenShopWithOrders(0, "UPDATE ComputerName SET JobOrderToDBFeature = 1;")
     End Function
 
     ' Each saved ticket: "PrintNo PrinterName: its left texts", runs of spaces made one as in the

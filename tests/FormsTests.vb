@@ -7,17 +7,15 @@ Public Class FormsTests
 
     ' A hospital's meal: a patient on bed T5 of Ward A with a lunch of two menu items.
     Private Function OpenHospitalWithMealOrders() As MySql.Data.MySqlClient.MySqlConnection
-        Dim conn = TestDatabase.OpenShopWithOrders(0)
-        TestDatabase.Run(conn, "INSERT INTO ProgramProperty (PropertyID, PropertyValue, PropertyTextValue) VALUES (140, 1, '1|0');" &
-                               "INSERT INTO Zone (ZoneID, ZoneName) VALUES (3, 'Ward A'); UPDATE TableNo SET ZoneID = 3;" &
-                               "INSERT INTO Members (MemberID, MemberCode, MemberFirstName, MemberLastName, MemberBirthDay, Religion) VALUES (500, 'HN0001', 'Somsri', 'Dee', '1980-05-01', 'Buddhist');" &
-                               "UPDATE OrderTransactionFront SET MemberDiscountID = 500;" &
-                               "INSERT INTO Products (ProductID, ProductName, ProductSetType, ProductDesp, ProductDeptName, Calorie) VALUES" &
-                               " (60, 'Lunch', 1, NULL, '', 0), (61, 'Diet Menu A', 7, 'Soft diet', 'Nutrition', 0), (62, 'Rice Porridge', -6, NULL, '', 250), (63, 'Steamed Fish', -6, NULL, '', 180);" &
-                               "INSERT INTO ProductSetItem (SetProductID, ProductID) VALUES (60, 61); INSERT INTO ProductPrinter (ProductID, PrinterID) VALUES (61, 10), (62, 10), (63, 10);" &
-                               "DELETE FROM OrderDetailFront; INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, Amount, OrderLinkID) VALUES" &
-                               " (11, 100, 1, 61, 1, 0), (12, 100, 1, 62, 1, 11), (13, 100, 1, 63, 2, 11);")
-        TestDatabase.LoadFrontSettings(conn, 1)
+        Dim conn = TestDatabase.OpenShopWithOrders(0, "INSERT INTO ProgramProperty (PropertyID, PropertyValue, PropertyTextValue) VALUES (140, 1, '1|0');" &
+                                                      "INSERT INTO Zone (ZoneID, ZoneName) VALUES (3, 'Ward A'); UPDATE TableNo SET ZoneID = 3;" &
+                                                      "INSERT INTO Members (MemberID, MemberCode, MemberFirstName, MemberLastName, MemberBirthDay, Religion) VALUES (500, 'HN0001', 'Somsri', 'Dee', '1980-05-01', 'Buddhist');" &
+                                                      "UPDATE OrderTransactionFront SET MemberDiscountID = 500;" &
+                                                      "INSERT INTO Products (ProductID, ProductName, ProductSetType, ProductDesp, ProductDeptName, Calorie) VALUES" &
+                                                      " (60, 'Lunch', 1, NULL, '', 0), (61, 'Diet Menu A', 7, 'Soft diet', 'Nutrition', 0), (62, 'Rice Porridge', -6, NULL, '', 250), (63, 'Steamed Fish', -6, NULL, '', 180);" &
+                                                      "INSERT INTO ProductSetItem (SetProductID, ProductID) VALUES (60, 61); INSERT INTO ProductPrinter (ProductID, PrinterID) VALUES (61, 10), (62, 10), (63, 10);" &
+                                                      "DELETE FROM OrderDetailFront; INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, Amount, OrderLinkID) VALUES" &
+                                                      " (11, 100, 1, 61, 1, 0), (12, 100, 1, 62, 1, 11), (13, 100, 1, 63, 2, 11);")
         PrintedPdf.ClearQueues()
         Return conn
     End Function
@@ -62,12 +60,10 @@ Public Class FormsTests
     ' The seeded shop under the delivery form, printing slips of take-away sales (sale mode 2) on
     ' printer 30, with a take-away sale 100 whose orders extraSql changes, as its front loads it.
     Private Function OpenDeliveryShop(ByVal extraSql As String) As MySql.Data.MySqlClient.MySqlConnection
-        Dim conn = TestDatabase.OpenShopWithOrders(0)
-        TestDatabase.Run(conn, "INSERT INTO ProgramProperty (PropertyID, PropertyValue) VALUES (140, 2);" &
-                               "INSERT INTO Printers (PrinterID, PrinterName, PrinterDeviceName, PrinterStatus) VALUES (30, 'Delivery', 'DELIVERY', 1);" &
-                               "INSERT INTO DeliveryConfig (PrinterIDForJobOrder, NewLineChar, PrintIncludePrice, PrintSaleMode2, PrintSaleMode3) VALUES ('30', '|', 1, 1, 0);" &
-                               "UPDATE OrderTransactionFront SET SaleMode = 2;" & extraSql)
-        TestDatabase.LoadFrontSettings(conn, 1)
+        Dim conn = TestDatabase.OpenShopWithOrders(0, "INSERT INTO ProgramProperty (PropertyID, PropertyValue) VALUES (140, 2);" &
+                                                      "INSERT INTO Printers (PrinterID, PrinterName, PrinterDeviceName, PrinterStatus) VALUES (30, 'Delivery', 'DELIVERY', 1);" &
+                                                      "INSERT INTO DeliveryConfig (PrinterIDForJobOrder, NewLineChar, PrintIncludePrice, PrintSaleMode2, PrintSaleMode3) VALUES ('30', '|', 1, 1, 0);" &
+                                                      "UPDATE OrderTransactionFront SET SaleMode = 2;" & extraSql)
         PrintedPdf.ClearQueues()
         Return conn
     End Function

@@ -26,10 +26,8 @@ Public Class SubmitSettingsTests
 
     <Fact>
     Public Sub StaffAndOrderBookDialogGoesOnTheTicketAndCancelStopsTheSubmit()
-        Using conn = TestDatabase.OpenShopWithOrders(0)
-            TestDatabase.Run(conn, "UPDATE ShopProperty SET InsertStaffWhenSubmitOrder = 1; UPDATE ComputerName SET RecordInOrderBook = 1 WHERE ComputerID = 1;" &
-                                   "INSERT INTO Staffs (StaffID, StaffCode, StaffFirstName) VALUES (8, 'S08', 'Malee');")
-            TestDatabase.LoadFrontSettings(conn, 1)
+        Using conn = TestDatabase.OpenShopWithOrders(0, "UPDATE ShopProperty SET InsertStaffWhenSubmitOrder = 1; UPDATE ComputerName SET RecordInOrderBook = 1 WHERE ComputerID = 1;" &
+                                                        "INSERT INTO Staffs (StaffID, StaffCode, StaffFirstName) VALUES (8, 'S08', 'Malee');")
             PrintedPdf.ClearQueues()
 
             AnswerDialog(Of POSPrintJobOrder.frmInsertSubmitOrderDetail)(Sub(dialog) dialog.xcmdCancel.PerformClick())
@@ -54,11 +52,9 @@ Public Class SubmitSettingsTests
 
     <Fact>
     Public Sub StaffCodeAndPasswordTypedTogetherLetTheStaffOrder()
-        Using conn = TestDatabase.OpenShopWithOrders(0)
-            TestDatabase.Run(conn, "UPDATE ShopProperty SET InsertStaffWhenSubmitOrder = 2;" &
-                                   "INSERT INTO Staffs (StaffID, StaffCode, StaffFirstName, StaffRoleID, StaffPassword) VALUES (8, 'S08', 'Malee', 3, UPPER(SHA1('1234')));" &
-                                   "INSERT INTO StaffRolePermission (StaffRoleID, PermissionName) VALUES (3, 'POS_System'); INSERT INTO StaffRoleShop (StaffRoleID, ShopID) VALUES (3, 1);")
-            TestDatabase.LoadFrontSettings(conn, 1)
+        Using conn = TestDatabase.OpenShopWithOrders(0, "UPDATE ShopProperty SET InsertStaffWhenSubmitOrder = 2;" &
+                                                        "INSERT INTO Staffs (StaffID, StaffCode, StaffFirstName, StaffRoleID, StaffPassword) VALUES (8, 'S08', 'Malee', 3, UPPER(SHA1('1234')));" &
+                                                        "INSERT INTO StaffRolePermission (StaffRoleID, PermissionName) VALUES (3, 'POS_System'); INSERT INTO StaffRoleShop (StaffRoleID, ShopID) VALUES (3, 1);")
             PrintedPdf.ClearQueues()
 
             AnswerDialog(Of POSPrintJobOrder.frmInsertSubmitOrderDetail)(Sub(dialog)
@@ -83,11 +79,9 @@ Public Class SubmitSettingsTests
 
     <Fact>
     Public Sub ChosenPrinterAndStaffOfTheWorkingSessionAreWhereAndWhoTheOrdersPrint()
-        Using conn = TestDatabase.OpenShopWithOrders(0)
-            TestDatabase.Run(conn, "UPDATE ShopProperty SET InsertStaffWhenSubmitOrder = 3; UPDATE ProductPrinter SET PrinterID = -99 WHERE ProductID = 1;" &
-                                   "INSERT INTO Staffs (StaffID, StaffCode, StaffFirstName) VALUES (8, 'S08', 'Malee');" &
-                                   "INSERT INTO StaffWorkingSession (ShopID, SaleDate, StaffID) VALUES (1, '2026-12-15', 8);")
-            TestDatabase.LoadFrontSettings(conn, 1)
+        Using conn = TestDatabase.OpenShopWithOrders(0, "UPDATE ShopProperty SET InsertStaffWhenSubmitOrder = 3; UPDATE ProductPrinter SET PrinterID = -99 WHERE ProductID = 1;" &
+                                                        "INSERT INTO Staffs (StaffID, StaffCode, StaffFirstName) VALUES (8, 'S08', 'Malee');" &
+                                                        "INSERT INTO StaffWorkingSession (ShopID, SaleDate, StaffID) VALUES (1, '2026-12-15', 8);")
             PrintedPdf.ClearQueues()
 
             AnswerDialog(Of POSPrintJobOrder.frmSelectStaffFromWorkingSession)(Sub(dialog)
@@ -107,11 +101,9 @@ Public Class SubmitSettingsTests
 
     <Fact>
     Public Sub CheckerAndCustomerSummarySlipsListTheItemsAndTotals()
-        Using conn = TestDatabase.OpenShopWithOrders(0)
-            TestDatabase.Run(conn, "INSERT INTO ProgramProperty (PropertyID, PropertyValue, PropertyTextValue) VALUES (44, 2, 'CHECKER'), (59, 1, 'KITCHEN2');" &
-                                   "UPDATE OrderDetailFront SET Discount = 10 WHERE OrderDetailID = 2;" &
-                                   "INSERT INTO ReceiptHeaderFooter (ShopID, HeaderFooterType, LineNo, TextInLine) VALUES (1, 7, 1, 'Thank you');")
-            TestDatabase.LoadFrontSettings(conn, 1)
+        Using conn = TestDatabase.OpenShopWithOrders(0, "INSERT INTO ProgramProperty (PropertyID, PropertyValue, PropertyTextValue) VALUES (44, 2, 'CHECKER'), (59, 1, 'KITCHEN2');" &
+                                                        "UPDATE OrderDetailFront SET Discount = 10 WHERE OrderDetailID = 2;" &
+                                                        "INSERT INTO ReceiptHeaderFooter (ShopID, HeaderFooterType, LineNo, TextInLine) VALUES (1, 7, 1, 'Thank you');")
             PrintedPdf.ClearQueues()
 
             Assert.True(TestDatabase.SubmitAsFront(conn))
@@ -135,12 +127,10 @@ Public Class SubmitSettingsTests
     Public Sub CheckerSlipsOfEachPrinterHeadTheChosenItemsWithTheirSet()
         ' Property 44 at 3 lists the orders by set on the checker; the second printer leaves out the
         ' bar's orders, so it makes a second slip.
-        Using conn = TestDatabase.OpenShopWithOrders(0)
-            TestDatabase.Run(conn, "INSERT INTO ProgramProperty (PropertyID, PropertyValue, PropertyTextValue) VALUES (44, 3, 'CHECKER||,KITCHEN2|20|');" &
-                                   "INSERT INTO Products (ProductID, ProductName, ProductSetType) VALUES (70, 'Rice Set', 7), (71, 'Basil Pork', -6), (72, 'Fried Egg', -6);" &
-                                   "INSERT INTO ProductPrinter (ProductID, PrinterID) VALUES (70, 10), (71, 10), (72, 10);" &
-                                   "INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, Amount, OrderLinkID) VALUES (5, 100, 1, 70, 1, 0), (6, 100, 1, 71, 1, 5), (7, 100, 1, 72, 1, 5);")
-            TestDatabase.LoadFrontSettings(conn, 1)
+        Using conn = TestDatabase.OpenShopWithOrders(0, "INSERT INTO ProgramProperty (PropertyID, PropertyValue, PropertyTextValue) VALUES (44, 3, 'CHECKER||,KITCHEN2|20|');" &
+                                                        "INSERT INTO Products (ProductID, ProductName, ProductSetType) VALUES (70, 'Rice Set', 7), (71, 'Basil Pork', -6), (72, 'Fried Egg', -6);" &
+                                                        "INSERT INTO ProductPrinter (ProductID, PrinterID) VALUES (70, 10), (71, 10), (72, 10);" &
+                                                        "INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, Amount, OrderLinkID) VALUES (5, 100, 1, 70, 1, 0), (6, 100, 1, 71, 1, 5), (7, 100, 1, 72, 1, 5);")
             PrintedPdf.ClearQueues()
 
             Assert.True(TestDatabase.SubmitAsFront(conn))
@@ -156,12 +146,10 @@ Public Class SubmitSettingsTests
     <Fact>
     Public Sub ComponentsPrintOnlyUnderTheProductTheyMakeUp()
         ' A lunch box package with its paper box, and a product of the package after it.
-        Using conn = TestDatabase.OpenShopWithOrders(0)
-            TestDatabase.Run(conn, "UPDATE ShopProperty SET PrintProductComponentAmountToKitchen = 2;" &
-                                   "INSERT INTO Products (ProductID, ProductName, ProductSetType) VALUES (70, 'Lunch Box', 8), (71, 'Fried Chicken', 9);" &
-                                   "INSERT INTO ProductPrinter (ProductID, PrinterID) VALUES (70, 10), (71, 10); INSERT INTO ProductComponent (ProductID, MaterialName, UnitSmallName) VALUES (70, 'Paper box', 'pc');" &
-                                   "INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, Amount, OrderLinkID) VALUES (5, 100, 1, 70, 1, 0), (6, 100, 1, 71, 1, 5);")
-            TestDatabase.LoadFrontSettings(conn, 1)
+        Using conn = TestDatabase.OpenShopWithOrders(0, "UPDATE ShopProperty SET PrintProductComponentAmountToKitchen = 2;" &
+                                                        "INSERT INTO Products (ProductID, ProductName, ProductSetType) VALUES (70, 'Lunch Box', 8), (71, 'Fried Chicken', 9);" &
+                                                        "INSERT INTO ProductPrinter (ProductID, PrinterID) VALUES (70, 10), (71, 10); INSERT INTO ProductComponent (ProductID, MaterialName, UnitSmallName) VALUES (70, 'Paper box', 'pc');" &
+                                                        "INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, Amount, OrderLinkID) VALUES (5, 100, 1, 70, 1, 0), (6, 100, 1, 71, 1, 5);")
             PrintedPdf.ClearQueues()
 
             Assert.True(TestDatabase.SubmitAsFront(conn))
@@ -174,14 +162,12 @@ Public Class SubmitSettingsTests
 
     <Fact>
     Public Sub StockPrintNumbersDepositAndBillReferenceAreRecordedAndPrinted()
-        Using conn = TestDatabase.OpenShopWithOrders(0)
-            TestDatabase.Run(conn, "UPDATE ShopProperty SET OutOfStockType = 1; UPDATE OrderTransactionFront SET SaleMode = 4, TransactionName = 'Khun Nid';" &
-                                   "INSERT INTO ProductStock (ShopID, ProductID, CurrentStock) VALUES (1, 1, 5), (1, 3, 2);" &
-                                   "INSERT INTO ProgramProperty (PropertyID, PropertyValue) VALUES (22, 1), (82, 2);" &
-                                   "INSERT INTO DepositSaleModeConfig (ShopID, PrinterIDForJobOrder, PrintDepositDetailInJobOrder) VALUES (1, '20', 2);" &
-                                   "INSERT INTO DepositTransaction (TransactionID, ComputerID, PickupDate, PickupTime) VALUES (100, 1, '2026-12-20', '2026-12-20 17:30:00');" &
-                                   "INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, Amount, SaleMode) VALUES (5, 100, 1, 1, 1, 2);")
-            TestDatabase.LoadFrontSettings(conn, 1)
+        Using conn = TestDatabase.OpenShopWithOrders(0, "UPDATE ShopProperty SET OutOfStockType = 1; UPDATE OrderTransactionFront SET SaleMode = 4, TransactionName = 'Khun Nid';" &
+                                                        "INSERT INTO ProductStock (ShopID, ProductID, CurrentStock) VALUES (1, 1, 5), (1, 3, 2);" &
+                                                        "INSERT INTO ProgramProperty (PropertyID, PropertyValue) VALUES (22, 1), (82, 2);" &
+                                                        "INSERT INTO DepositSaleModeConfig (ShopID, PrinterIDForJobOrder, PrintDepositDetailInJobOrder) VALUES (1, '20', 2);" &
+                                                        "INSERT INTO DepositTransaction (TransactionID, ComputerID, PickupDate, PickupTime) VALUES (100, 1, '2026-12-20', '2026-12-20 17:30:00');" &
+                                                        "INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, Amount, SaleMode) VALUES (5, 100, 1, 1, 1, 2);")
             PrintedPdf.ClearQueues()
 
             ' Another terminal sells a fried rice at the same time, and commits once this submit

@@ -61,11 +61,9 @@ Public Class SubmitTests
 
     <Fact>
     Public Sub UnderProperty10OrdersAndSummaryPrintOnThePrinterOfTheTablesZone()
-        Using conn = TestDatabase.OpenShopWithOrders(0)
-            TestDatabase.Run(conn, "INSERT INTO ProgramProperty (PropertyID, PropertyValue, PropertyTextValue) VALUES (10, 1, NULL), (44, 2, '10');" &
-                                   "INSERT INTO Printers (PrinterID, PrinterName, PrinterDeviceName) VALUES (15, 'Kitchen 2', 'KITCHEN2');" &
-                                   "UPDATE TableNo SET ZoneID = 3; INSERT INTO PrinterZone (PrinterID, ZoneID, ZonePrinterID) VALUES (10, 3, 15), (20, 4, 15);")
-            TestDatabase.LoadFrontSettings(conn, 1)
+        Using conn = TestDatabase.OpenShopWithOrders(0, "INSERT INTO ProgramProperty (PropertyID, PropertyValue, PropertyTextValue) VALUES (10, 1, NULL), (44, 2, '10');" &
+                                                        "INSERT INTO Printers (PrinterID, PrinterName, PrinterDeviceName) VALUES (15, 'Kitchen 2', 'KITCHEN2');" &
+                                                        "UPDATE TableNo SET ZoneID = 3; INSERT INTO PrinterZone (PrinterID, ZoneID, ZonePrinterID) VALUES (10, 3, 15), (20, 4, 15);")
             PrintedPdf.ClearQueues()
 
             Assert.True(TestDatabase.SubmitAsFront(conn))

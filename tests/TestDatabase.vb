@@ -88,10 +88,10 @@ Friend Module TestDatabase
     ''' <summary>
     ''' A shop as a front sees it: shop 1 with front computer 1 (its printer KITCHEN1) and the
     ''' print manager computer 9, kitchen printers 10 (KITCHEN1) and 20 (BAR), a table, staff,
-    ''' products and sale transaction 100 of computer 1 on table 5 with its waiting orders. The
-    ''' front's settings are then loaded into clsUtilData.
+    ''' products and sale transaction 100 of computer 1 on table 5 with its waiting orders, then
+    ''' extraSql. The front's settings are then loaded into clsUtilData.
     ''' </summary>
-    Friend Function OpenShopWithOrders(ByVal hasCheckerSystem As Integer) As MySqlConnection
+    Friend Function OpenShopWithOrders(ByVal hasCheckerSystem As Integer, Optional ByVal extraSql As String = "") As MySqlConnection
         Dim conn As MySqlConnection = OpenEmptyDatabase()
         Run(conn, "INSERT INTO ShopProperty (ShopID, ShopName, ShopType, HasCheckerSystem) VALUES (1, 'Main', 1, " & hasCheckerSystem & ");" &
                   "INSERT INTO ComputerName (ComputerID, ComputerName, ShopID, PrinterName) VALUES (1, 'FRONT-1', 1, 'KITCHEN1'), (9, 'PRINT-MANAGER', 1, NULL);" &
@@ -104,7 +104,7 @@ Friend Module TestDatabase
                   "INSERT INTO ProductPrinter (ProductID, PrinterID) VALUES (1, 10), (2, 10), (3, 20);" &
                   "INSERT INTO OrderTransactionFront (TransactionID, ComputerID, ShopID, SaleDate, SaleMode, TableID, NoCustomer) VALUES (100, 1, 1, '2026-12-15', 1, 5, 2);" &
                   "INSERT INTO OrderDetailFront (OrderDetailID, TransactionID, ComputerID, ProductID, Amount, Price, OrderLinkID) VALUES" &
-                  " (1, 100, 1, 1, 2, 60, 0), (2, 100, 1, 2, 1, 80, 0), (3, 100, 1, 3, 3, 25, 0), (4, 100, 1, 50, 1, 0, 1);")
+                  " (1, 100, 1, 1, 2, 60, 0), (2, 100, 1, 2, 1, 80, 0), (3, 100, 1, 3, 3, 25, 0), (4, 100, 1, 50, 1, 0, 1);" & extraSql)
         LoadFrontSettings(conn, 1)
         Return conn
     End Function
