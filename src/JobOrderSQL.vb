@@ -184,7 +184,7 @@ Public Module JobOrderSQL
         ' of its own (or lets the front choose) goes to the printer saved with it. printerIDList,
         ' when given, replaces them all; secondIDList adds printers whose rows carry
         ' forPrintKDSType.
-        ' KDS prints pick their orders by process and step instead (JobOrderSQL.4.vb).
+        ' KDS prints pick their orders by process and step instead (JobOrderSQL.KDS.vb).
         If isForKDS Then
             InsertKDSOrderIntoPrinterDetailTemp(dbUtil, conn, transID, computerID, orderDetailIDList, printerIDList, processID, kdsStepList, kdsID)
             Exit Sub
