@@ -113,7 +113,7 @@ Module JobOrderForZapDelivery
             ' Clearing empties the caller's list too, because both names refer to the same list.
             If isClearPrintArray = True Then
                 arrayMelnevexOrderToPrint.Clear()
-                pdocJobOrderDelivery.DocumentName = "JobOrder"
+                pdocJobOrderDelivery.DocumentName = JOBORDER_DOCUMENTNAME
             End If
 
 

@@ -67,7 +67,7 @@ Partial Public Class POSPrintJobOrder
 
         Dim billReferenceNo As String
         ' The bill reference number is printed only when program property 82 is 2.
-        If GetProgramPropertyValue(POSProgramPropertyList, 82, 0) = 2 Then
+        If GetProgramPropertyValue(POSProgramPropertyList, ProgramProperty.PrintBillReceiptReferenceNo, 0) = 2 Then
             billReferenceNo = CheckAndGetBillReceiptReferenceNo(transID, comID, GetTransactionSaleDate(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID))
         Else
             billReferenceNo = ""
@@ -100,7 +100,7 @@ Partial Public Class POSPrintJobOrder
 
         'Check Or Update PrintRecordNo เนื่องจากต้องถามจาก PropertyID 22 ก่อน
         'เพราะถ้าลบสินค้าจะได้ไม่ต้องถาม PrintRecordNo
-        If GetProgramPropertyValue(POSProgramPropertyList, 22, 0) = 1 Then
+        If GetProgramPropertyValue(POSProgramPropertyList, ProgramProperty.SetPaperPrintNoForOrderForPrintWhenSubmitOrder, 0) = 1 Then
             ' This runs before the empty-row check, so it is reached even when no order rows came
             ' back.
             SetPaperPrintNoForOrderForPrintForReprintOrder(transID, comID, dtTemp, True)
@@ -365,7 +365,7 @@ Partial Public Class POSPrintJobOrder
             If isClearPrintArray = True Then
                 arrayPOSOrderToPrint.Clear()
 
-                pdocJobOrder.DocumentName = "JobOrder"
+                pdocJobOrder.DocumentName = JOBORDER_DOCUMENTNAME
             End If
         Catch ex As Exception
             Throw ex

@@ -22,7 +22,7 @@ Partial Public Class POSPrintJobOrder
 
         ' Deposit details print only for sale mode 4 with the deposit config on, and always first,
         ' above the printer name and reprint mark.
-        If transactionSaleMode = 4 And clsUtilData.DepositSaleMode_ConfigSetting.PrintDepositDetailInJobOrder <> 0 Then
+        If transactionSaleMode = POSTypeClass.SaleMode.DepositSaleMode And clsUtilData.DepositSaleMode_ConfigSetting.PrintDepositDetailInJobOrder <> 0 Then
             '## Generate  Customer, Deposit Code, Mem Code, Recipient , Deposit Detail
             GenerateJobOrderForDepositDetail(clsVariable, dtDepositDetail)
         End If
@@ -142,7 +142,7 @@ Partial Public Class POSPrintJobOrder
 
         ' The receipt ref prints only when program property 82 is 2 and billReceiptRef is not
         ' empty.
-        If pRoMiSeProgramProperty.ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 82, 0) = 2 And billReceiptRef <> "" Then
+        If pRoMiSeProgramProperty.ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramPropertyFunction.ProgramProperty.PrintBillReceiptReferenceNo, 0) = 2 And billReceiptRef <> "" Then
             '## Add Receipt Ref
             txtOrder = POSLanguageFunction.GetLanguageText(25, 44, "Ref.") & " " & billReceiptRef
             arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(txtOrder, "", 0, isPrintRed))
@@ -350,10 +350,10 @@ Partial Public Class POSPrintJobOrder
                             ' Program property 25 set to 1 appends the unit price, and 2 appends
                             ' price times amount. For example, 10 × 3 prints (30). Any other value
                             ' appends no price.
-                            Select Case pRoMiSeProgramProperty.ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 25, 0)
-                                Case 1
+                            Select Case pRoMiSeProgramProperty.ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramPropertyMenber.ShowPriceInJobOrder, 0)
+                                Case PrintPricePortionEnum.PerItem
                                     commentText = commentText & " - (" & Format(commentRows(i).Item("Price"), clsUtilData.StringFormat_Price) & ")"
-                                Case 2
+                                Case PrintPricePortionEnum.PerTransaction
                                     commentText = commentText & " - (" & Format(commentRows(i).Item("Price") * commentRows(i).Item("Amount"), clsUtilData.StringFormat_Price) & ")"
                             End Select
                     End Select

@@ -66,8 +66,8 @@ Partial Public Class POSPrintJobOrder
         ' it as a barcode after the comments, so 1 prints both. Summaries and ProcessOrderNo -1
         ' print neither.
         If rOrderNormalProduct("ProcessOrderNo") <> -1 And isForPrintSummary = False Then
-            Select Case ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 31, 0)
-                Case 0, 1
+            Select Case ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramPropertyMenber.BarCodeOrderPrinting, 0)
+                Case ORDERPROCESSNO_PRINT_PROCESSNO, ORDERPROCESSNO_PRINT_PROCESSNOANDBARCODE
                     strPrintAmountAndName = "# " & rOrderNormalProduct("ProcessOrderNo")
                     Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(strPrintAmountAndName, "", "", 6, isPrintRed, useFontType))
             End Select
@@ -107,7 +107,7 @@ Partial Public Class POSPrintJobOrder
             ' Property 25 chooses the price suffix. PerItem shows the unit price, and
             ' PerTransaction shows price times amount, so 50 x 3 shows (150). Flexible set items
             ' never show a price.
-            Select Case ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 25, 0)
+            Select Case ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramPropertyMenber.ShowPriceInJobOrder, 0)
                 Case PrintPricePortionEnum.PerItem
                     strPrintProductName = strPrintProductName & " (" & Format(rOrderNormalProduct("Price"), clsUtilData.StringFormat_Price) & ")"
                 Case PrintPricePortionEnum.PerTransaction
@@ -172,8 +172,8 @@ Partial Public Class POSPrintJobOrder
         End If
 
         If rOrderNormalProduct("ProcessOrderNo") <> -1 And isForPrintSummary = False Then
-            Select Case ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 31, 0)
-                Case 1, 2
+            Select Case ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramPropertyMenber.BarCodeOrderPrinting, 0)
+                Case ORDERPROCESSNO_PRINT_PROCESSNOANDBARCODE, ORDERPROCESSNO_PRINT_BARCODE
                     'Print Bar code
                     orderProcessStringForPrintJobOrder = CreateOrderProcessStringForPrintBarCode(rOrderNormalProduct("ProcessOrderNo"))
                     Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(orderProcessStringForPrintJobOrder, "", "", 9, isPrintRed, useFontType))

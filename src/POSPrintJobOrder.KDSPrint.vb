@@ -306,7 +306,7 @@ Partial Public Class POSPrintJobOrder
             ' rows.
             If isClearPrintArray Then
                 arrayPOSKDSToPrint.Clear()
-                pdocJobOrder.DocumentName = "JobOrder"
+                pdocJobOrder.DocumentName = JOBORDER_DOCUMENTNAME
             End If
         Catch ex As Exception
             Throw ex

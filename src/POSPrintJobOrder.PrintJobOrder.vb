@@ -56,7 +56,7 @@ Partial Public Class POSPrintJobOrder
             ' The split runs before the copy below, so the rows it produces are the ones that
             ' get sorted and printed.
             Call SplitPrintOrderByAmount(dtOrder, -1)
-        ElseIf clsVariable.JobOrderPrintForm = 2 Then
+        ElseIf clsVariable.JobOrderPrintForm = JobOrderPrintFormat.Full Then
             Call SplitPrintOrderByAmount(dtOrder, 2)
         End If
         '#End
@@ -196,7 +196,7 @@ Partial Public Class POSPrintJobOrder
 
                                 'Added on 15-08-2015 Melnevex Delivery'
                                 If curForPrintKDSType = 2 Then
-                                    Call JobOrderForZapDelivery.PrintJobOrderForMelnevexDeliveryToPrinter(clsVariable, False, True, jobOrderProperty, jobOrderFormat, jobOrderPrinterName, "JobOrder", arrayPOSOrderToPrint)
+                                    Call JobOrderForZapDelivery.PrintJobOrderForMelnevexDeliveryToPrinter(clsVariable, False, True, jobOrderProperty, jobOrderFormat, jobOrderPrinterName, JOBORDER_DOCUMENTNAME, arrayPOSOrderToPrint)
                                 Else
                                     Call PrintJobOrderToPrinter(False, True)
                                 End If
@@ -350,7 +350,7 @@ Partial Public Class POSPrintJobOrder
                                 Else
                                     'Added on 15-08-2015'
                                     If curForPrintKDSType = 2 Then
-                                        Call JobOrderForZapDelivery.PrintJobOrderForMelnevexDeliveryToPrinter(clsVariable, False, True, jobOrderProperty, jobOrderFormat, jobOrderPrinterName, "JobOrder", arrayPOSOrderToPrint)
+                                        Call JobOrderForZapDelivery.PrintJobOrderForMelnevexDeliveryToPrinter(clsVariable, False, True, jobOrderProperty, jobOrderFormat, jobOrderPrinterName, JOBORDER_DOCUMENTNAME, arrayPOSOrderToPrint)
                                     Else
                                         Call PrintJobOrderToPrinter(False, True)
                                     End If
@@ -407,7 +407,7 @@ Partial Public Class POSPrintJobOrder
                                     ReDim orderIDToUpdateSaveOrderID(-1)
                                 Else
                                     If curForPrintKDSType = 2 Then
-                                        Call JobOrderForZapDelivery.PrintJobOrderForMelnevexDeliveryToPrinter(clsVariable, False, True, jobOrderProperty, jobOrderFormat, jobOrderPrinterName, "JobOrder", arrayPOSOrderToPrint)
+                                        Call JobOrderForZapDelivery.PrintJobOrderForMelnevexDeliveryToPrinter(clsVariable, False, True, jobOrderProperty, jobOrderFormat, jobOrderPrinterName, JOBORDER_DOCUMENTNAME, arrayPOSOrderToPrint)
                                     Else
                                         Call PrintJobOrderToPrinter(False, True)
                                     End If
@@ -547,7 +547,7 @@ Partial Public Class POSPrintJobOrder
 
                     ReDim orderIDToUpdateSaveOrderID(-1)
                 Else
-                    Call JobOrderForZapDelivery.PrintJobOrderForMelnevexDeliveryToPrinter(clsVariable, False, True, jobOrderProperty, jobOrderFormat, jobOrderPrinterName, "JobOrder", arrayPOSOrderToPrint)
+                    Call JobOrderForZapDelivery.PrintJobOrderForMelnevexDeliveryToPrinter(clsVariable, False, True, jobOrderProperty, jobOrderFormat, jobOrderPrinterName, JOBORDER_DOCUMENTNAME, arrayPOSOrderToPrint)
                 End If
             End If
 
@@ -578,7 +578,7 @@ Partial Public Class POSPrintJobOrder
                 Else
                     'Added on 15-08-2015'
                     If curForPrintKDSType = 2 Then
-                        Call JobOrderForZapDelivery.PrintJobOrderForMelnevexDeliveryToPrinter(clsVariable, False, True, jobOrderProperty, jobOrderFormat, jobOrderPrinterName, "JobOrder", arrayPOSOrderToPrint)
+                        Call JobOrderForZapDelivery.PrintJobOrderForMelnevexDeliveryToPrinter(clsVariable, False, True, jobOrderProperty, jobOrderFormat, jobOrderPrinterName, JOBORDER_DOCUMENTNAME, arrayPOSOrderToPrint)
                     Else
                         Call PrintJobOrderToPrinter(False, True)
                     End If

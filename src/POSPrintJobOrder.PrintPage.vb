@@ -175,9 +175,9 @@ Partial Public Class POSPrintJobOrder
                             ' Setting 1 prints only the component text, and 2 adds the right-hand
                             ' text. Any other value draws nothing and does not move the cursor.
                             Select Case clsUtilData.POSShopProperty("PrintProductComponentAmountToKitchen")
-                                Case 1
+                                Case PrintComponent_Property_Enum.IsPrint
                                     yPosition = PrintUtilNET.PritUtilNET.PrintAcrossPage(e.Graphics, fontToPrint, lineData.PrintAtLeft, leftMargin, rightMargin, yPosition, brushToPrint, jobOrderProperty.SpaceBetweenLine)
-                                Case 2
+                                Case PrintComponent_Property_Enum.IsOverwriteAmount
                                     yPosition = PrintUtilNET.PritUtilNET.PrintLeftRightAcrossPage(e.Graphics, fontToPrint, lineData.PrintAtLeft, lineData.PrintAtRight, leftMargin, rightMargin, yPosition, brushToPrint, jobOrderProperty.SpaceBetweenLine)
                             End Select
                         Case POSPrintJobOrderClasses.NoTranLine
@@ -304,7 +304,7 @@ Partial Public Class POSPrintJobOrder
             ' and 2 prints the barcode only, as paired with the check near the end. A missing
             ' setting defaults to 0.
             Select Case ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramPropertyMenber.BarCodeOrderPrinting, 0)
-                Case 0, 1
+                Case ORDERPROCESSNO_PRINT_PROCESSNO, ORDERPROCESSNO_PRINT_PROCESSNOANDBARCODE
                     '*** ถ้าเป็นให้พิมพ์รายการสินค้า
                     LeftText = "# " & rOrderSpaProduct.Item("ProcessOrderNo")
                     arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(LeftText, "", POSPrintJobOrderClasses.UserOpenAndCloseTransactionLine, isPrintRed))
@@ -321,9 +321,9 @@ Partial Public Class POSPrintJobOrder
             ' Setting 1 appends the unit price and 2 appends price times amount. For example,
             ' price 300 and amount 2 append "(600)" in the price format.
             Select Case ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramPropertyMenber.ShowPriceInJobOrder, 0)
-                Case 1
+                Case PrintPricePortionEnum.PerItem
                     RightText &= " (" & Format(rOrderSpaProduct.Item("Price"), clsUtilData.StringFormat_Price) & ")"
-                Case 2
+                Case PrintPricePortionEnum.PerTransaction
                     RightText &= " (" & Format(rOrderSpaProduct.Item("Price") * rOrderSpaProduct.Item("Amount"), clsUtilData.StringFormat_Price) & ")"
             End Select
         End If
@@ -399,10 +399,8 @@ Partial Public Class POSPrintJobOrder
 
         ' Components are listed only when the shop setting is non-zero. Its value of 1 or 2 then
         ' picks the layout in PrintPage.
-        If clsUtilData.POSShopProperty("PrintProductComponentAmountToKitchen") <> 0 Then
-            If clsUtilData.POSShopProperty("PrintProductComponentAmountToKitchen") <> 0 Then
-                GenerateJobOrderForProductComponent(dtComponent, isPrintRed)
-            End If
+        If clsUtilData.POSShopProperty("PrintProductComponentAmountToKitchen") <> PrintComponent_Property_Enum.None Then
+            GenerateJobOrderForProductComponent(dtComponent, isPrintRed)
         End If
 
         GenerateJobOrderForOrderComment(CInt(rOrderSpaProduct.Item("OrderDetailID")), _
@@ -422,7 +420,7 @@ Partial Public Class POSPrintJobOrder
 
         If rOrderSpaProduct.Item("ProcessOrderNo") <> -1 Then
             Select Case ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramPropertyMenber.BarCodeOrderPrinting, 0)
-                Case 1, 2
+                Case ORDERPROCESSNO_PRINT_PROCESSNOANDBARCODE, ORDERPROCESSNO_PRINT_BARCODE
                     'Print BarCode
                     LeftText = CreateOrderProcessStringForPrintBarCode(CStr(rOrderSpaProduct.Item("ProcessOrderNo")))
                     arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(LeftText, "", POSPrintJobOrderClasses.BarCodeLine, isPrintRed))
@@ -435,7 +433,7 @@ Partial Public Class POSPrintJobOrder
             Case -6
                 'not print space between line
             Case Else
-                If jobOrderProperty.SpaceBetweenOrder <> 0 Then
+                If jobOrderProperty.SpaceBetweenOrder <> PrintJobOrderSpaceBetweenOrderEnum.NoLineSpace Then
                     arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData("", "", "", POSPrintJobOrderClasses.SpaceTwoLine, False, 0))
                 End If
         End Select

@@ -187,7 +187,7 @@ Partial Public Class POSPrintJobOrder
         Dim dt As DataTable = JobOrderSQL.GetPrinterDetailFronPrinterName(clsVariable.POSDBUtil, clsVariable.POSConn, printerName)
 
         For i = 0 To dt.Rows.Count - 1
-            If dt.Rows(i).Item("PrinterStatus") <> 1 Then
+            If dt.Rows(i).Item("PrinterStatus") <> PRINTERSTATUS_ENABLE Then
                 For j = 0 To printerName.Length - 1
                     If Trim(printerName(j)) = Trim(dt.Rows(i).Item("PrinterDeviceName")) Then
                         txtNoPrint &= printerName(j) & ", "
@@ -214,7 +214,7 @@ Partial Public Class POSPrintJobOrder
             ' The For limit is read only once, so removals can let i reach Rows.Count; this exit
             ' stops an out-of-range read.
             If i = dtOrder.Rows.Count Then Exit For
-            If dtOrder.Rows(i).Item("PrinterStatus") <> 1 Then
+            If dtOrder.Rows(i).Item("PrinterStatus") <> PRINTERSTATUS_ENABLE Then
                 ' Collects PrinterIDs, which are turned into printer names below for the message.
                 txtNoPrint &= dtOrder.Rows(i).Item("PrinterID") & ", "
                 dtOrder.Rows.RemoveAt(i)

@@ -230,7 +230,7 @@ Partial Public Class POSPrintJobOrder
         If isFromTempTable Then
             bolEditWithPromotionCard = False
         Else
-            If transSaleMode = 4 Then
+            If transSaleMode = POSTypeClass.SaleMode.DepositSaleMode Then
                 bolEditWithPromotionCard = True
                 dtPromotionDetailType = POSManageTransaction.GetDepositTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID)
             Else
@@ -266,7 +266,7 @@ Partial Public Class POSPrintJobOrder
                 arrayPromotionDetailType = New String() {}
                 strConfigList = New String() {}
 
-                If clsVariable.JobOrderPrintForm = 2 Then 'Print Melnevex Job Order ให้เฉพาะบางเมนูรายการอาหาร
+                If clsVariable.JobOrderPrintForm = JobOrderPrintFormat.Full Then 'Print Melnevex Job Order ให้เฉพาะบางเมนูรายการอาหาร
                     If clsVariable.MelnevexPrintDeliveryConfig.IsThisSaleModePrintMelnevexDelivery(transSaleMode) Then
                         strConfigList = clsVariable.MelnevexPrintDeliveryConfig.DeliveryPrinterIDForJobOrder
                         selectJobOrderPrintType = 2
@@ -283,7 +283,7 @@ Partial Public Class POSPrintJobOrder
         End If
 
         ' A receipt reference number is printed only when property 82 is 2.
-        If GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, 82, 0) = 2 Then
+        If GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, ProgramProperty.PrintBillReceiptReferenceNo, 0) = 2 Then
             receiptReferenceNo = CheckAndGetBillReceiptReferenceNo(transID, comID, currentSaleDate)
         Else
             receiptReferenceNo = ""
@@ -324,9 +324,9 @@ Partial Public Class POSPrintJobOrder
                     bolCheckForPrintSummaryPriceOutsideHelp = False
                 Else
                     'Print Summary Price Receipt For Print Order Help
-                    If GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, 44, 0) > 0 Then bolCheckForPrintSummaryPriceHelp = True
+                    If GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, ProgramProperty.PrintInquiryOrder, 0) > 0 Then bolCheckForPrintSummaryPriceHelp = True
 
-                    If GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, 59, 0) > 0 Then bolCheckForPrintSummaryPriceOutsideHelp = True
+                    If GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, ProgramProperty.PrintProductPriceForCustomer, 0) > 0 Then bolCheckForPrintSummaryPriceOutsideHelp = True
                 End If
 
             Case 8, 11
@@ -339,11 +339,11 @@ Partial Public Class POSPrintJobOrder
                     bolCheckForPrintSummaryPriceOutsideHelp = False
                 Else
                     'Print Summary Price Receipt For Print Order Help
-                    If GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, 44, 0) = 3 Then
+                    If GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, ProgramProperty.PrintInquiryOrder, 0) = 3 Then
                         bolCheckForPrintSummaryPriceHelp = True
                     End If
 
-                    If GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, 59, 0) = 3 Then
+                    If GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, ProgramProperty.PrintProductPriceForCustomer, 0) = 3 Then
                         bolCheckForPrintSummaryPriceOutsideHelp = True
                     End If
                 End If
@@ -354,14 +354,14 @@ Partial Public Class POSPrintJobOrder
                     bolCheckForPrintSummaryPriceOutsideHelp = False
                 Else
                     'Print Summary Price Receipt For Print Order Help
-                    Select Case GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, 44, 0)
+                    Select Case GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, ProgramProperty.PrintInquiryOrder, 0)
                         Case 1, 3, 4
                             bolCheckForPrintSummaryPriceHelp = True
                         Case Else
                             bolCheckForPrintSummaryPriceHelp = False
                     End Select
 
-                    Select Case GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, 59, 0)
+                    Select Case GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, ProgramProperty.PrintProductPriceForCustomer, 0)
                         Case 1, 3, 4
                             bolCheckForPrintSummaryPriceOutsideHelp = True
                         Case Else
@@ -371,7 +371,7 @@ Partial Public Class POSPrintJobOrder
 
             Case 14, 15
                 'Print Summary Price Receipt For Print Order Help
-                If GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, 44, 0) = 3 Then
+                If GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, ProgramProperty.PrintInquiryOrder, 0) = 3 Then
                     bolCheckForPrintSummaryPriceHelp = True
                 End If
 
@@ -385,12 +385,12 @@ Partial Public Class POSPrintJobOrder
         ' set. It has 0 to 2 entries, in that order.
         If bolCheckForPrintSummaryPriceHelp = True Then
             ReDim Preserve arraySummaryPriceHelpCondition(arraySummaryPriceHelpCondition.Length)
-            arraySummaryPriceHelpCondition(arraySummaryPriceHelpCondition.Length - 1) = GetProgramPropertyTextValue(FrontUtil.clsUtilData.POSProgramPropertyList, 44, "")
+            arraySummaryPriceHelpCondition(arraySummaryPriceHelpCondition.Length - 1) = GetProgramPropertyTextValue(FrontUtil.clsUtilData.POSProgramPropertyList, ProgramProperty.PrintInquiryOrder, "")
         End If
 
         If bolCheckForPrintSummaryPriceOutsideHelp = True Then
             ReDim Preserve arraySummaryPriceHelpCondition(arraySummaryPriceHelpCondition.Length)
-            arraySummaryPriceHelpCondition(arraySummaryPriceHelpCondition.Length - 1) = GetProgramPropertyTextValue(FrontUtil.clsUtilData.POSProgramPropertyList, 59, "")
+            arraySummaryPriceHelpCondition(arraySummaryPriceHelpCondition.Length - 1) = GetProgramPropertyTextValue(FrontUtil.clsUtilData.POSProgramPropertyList, ProgramProperty.PrintProductPriceForCustomer, "")
         End If
         '----------------------------------------------------------
 
@@ -448,7 +448,7 @@ Partial Public Class POSPrintJobOrder
             While bolIsLoopSuccess = False
                 Try
                     JobOrderSQL.InsertAllTransactionDataIntoPrinterDetailTemp(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, strOrderID, arrayPromotionDetailType, isFromTempTable, 0, "", 0, False, bolEditWithPromotionCard, orderFromComID, strConfigList, selectJobOrderPrintType)
-                    If clsVariable.JobOrderPrintForm = 2 Then
+                    If clsVariable.JobOrderPrintForm = JobOrderPrintFormat.Full Then
                         If clsVariable.MelnevexPrintDeliveryConfig.IsThisSaleModePrintMelnevexDelivery(transSaleMode) Then
                             JobOrderSQL.CheckAndRemoveNotPrintMelnevexDeliveryInPrinterDetailTemp(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, isFromTempTable, clsUtilData.POSShopID)
                         End If
@@ -476,7 +476,7 @@ Partial Public Class POSPrintJobOrder
             End While
             'End Loop Insert to Table
 
-            If GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, 22, 0) = 1 Then
+            If GetProgramPropertyValue(FrontUtil.clsUtilData.POSProgramPropertyList, ProgramProperty.SetPaperPrintNoForOrderForPrintWhenSubmitOrder, 0) = 1 Then
                 'Set Paper Print No(1 orderdetailid = 1 paper print)
                 SetPaperPrintNoForOrderForPrintForReprintOrder(transID, comID, dtOrderForPrint, isFromTempTable)
             End If
@@ -506,7 +506,7 @@ Partial Public Class POSPrintJobOrder
             Select Case frontFunctionID
                 Case 17
                     If bolCheckForPrintSummaryPriceHelp = True Then
-                        orderInfo = GetProgramPropertyTextValue(FrontUtil.clsUtilData.POSProgramPropertyList, 44, "")
+                        orderInfo = GetProgramPropertyTextValue(FrontUtil.clsUtilData.POSProgramPropertyList, ProgramProperty.PrintInquiryOrder, "")
 
                         ' True marks the inside summary receipt and False marks the outside
                         ' one. Both use the same order data and header text.
@@ -518,7 +518,7 @@ Partial Public Class POSPrintJobOrder
                     End If
 
                     If bolCheckForPrintSummaryPriceOutsideHelp = True Then
-                        orderInfo = GetProgramPropertyTextValue(FrontUtil.clsUtilData.POSProgramPropertyList, 59, "")
+                        orderInfo = GetProgramPropertyTextValue(FrontUtil.clsUtilData.POSProgramPropertyList, ProgramProperty.PrintProductPriceForCustomer, "")
 
                         GenerateAndPrintReceiptForPrintSummaryPrice(transSaleMode, transID, comID, dtOrderForPrint, dtOrderNoForPrint, _
                                                                     tableID, strTableNo, strMergeTableNo, "", orderStaffHeader, noCustomer, customerName, strQueueNo, receiptReferenceNo, _
@@ -534,7 +534,7 @@ Partial Public Class POSPrintJobOrder
                     End If
                 Case 10, 13
                     If bolCheckForPrintSummaryPriceHelp = True Then
-                        orderInfo = GetProgramPropertyTextValue(FrontUtil.clsUtilData.POSProgramPropertyList, 44, "")
+                        orderInfo = GetProgramPropertyTextValue(FrontUtil.clsUtilData.POSProgramPropertyList, ProgramProperty.PrintInquiryOrder, "")
 
                         GenerateAndPrintReceiptForPrintSummaryPrice(transSaleMode, transID, comID, dtOrderForPrint, dtOrderNoForPrint, _
                                                                     tableID, strTableNo, strMergeTableNo, "", orderStaffHeader, noCustomer, customerName, strQueueNo, receiptReferenceNo, _
@@ -544,7 +544,7 @@ Partial Public Class POSPrintJobOrder
                     End If
 
                     If bolCheckForPrintSummaryPriceOutsideHelp = True Then
-                        orderInfo = GetProgramPropertyTextValue(FrontUtil.clsUtilData.POSProgramPropertyList, 59, "")
+                        orderInfo = GetProgramPropertyTextValue(FrontUtil.clsUtilData.POSProgramPropertyList, ProgramProperty.PrintProductPriceForCustomer, "")
 
                         GenerateAndPrintReceiptForPrintSummaryPrice(transSaleMode, transID, comID, dtOrderForPrint, dtOrderNoForPrint, _
                                                                     tableID, strTableNo, strMergeTableNo, "", orderStaffHeader, noCustomer, customerName, strQueueNo, receiptReferenceNo, _
@@ -558,7 +558,7 @@ Partial Public Class POSPrintJobOrder
                     End If
                 Case 14, 15
                     If bolCheckForPrintSummaryPriceHelp = True Then
-                        orderInfo = GetProgramPropertyTextValue(FrontUtil.clsUtilData.POSProgramPropertyList, 44, "")
+                        orderInfo = GetProgramPropertyTextValue(FrontUtil.clsUtilData.POSProgramPropertyList, ProgramProperty.PrintInquiryOrder, "")
 
                         GenerateAndPrintReceiptForPrintSummaryPrice(transSaleMode, transID, comID, dtOrderForPrint, dtOrderNoForPrint, _
                                                                     tableID, strTableNo, strMergeTableNo, "", orderStaffHeader, noCustomer, customerName, strQueueNo, receiptReferenceNo, _
@@ -578,7 +578,7 @@ Partial Public Class POSPrintJobOrder
 
             If bolIsLoopSummaryPrice = False Then
                 Select Case clsVariable.JobOrderPrintForm
-                    Case 1
+                    Case JobOrderPrintFormat.HospitalGovernment
                         ' Job order form 1 prints the hospital layout and skips the main job
                         ' order printer.
                         PrintJobOrderForHospitalForm(transID, comID, dtOrderForPrint, currentSaleDate, currentDateTimeLongDateTime, orderFromComID, orderStaffID, tempString, True)

@@ -41,11 +41,9 @@ Partial Public Class POSPrintJobOrder
         Dim currentDate As String
         Dim printJobOrderPrintNo As Integer
 
-        Dim printJobOrderForm As Integer
-        printJobOrderForm = clsVariable.JobOrderPrintForm
         ' In the hospital form the method goes on even with no buffered lines, so the order rows
         ' are still saved.
-        If printJobOrderForm = 1 Then
+        If clsVariable.JobOrderPrintForm = JobOrderPrintFormat.HospitalGovernment Then
         Else
             If arrayPOSOrderToPrint.Count = 0 Then
                 Exit Sub
@@ -219,12 +217,10 @@ Partial Public Class POSPrintJobOrder
         Dim fn_return As Boolean
 
         Dim currentDateTime As Date
-        Dim printJobOrderForm As Integer
 
         currentDateTime = POSDBSQLFront.POSUtilSQL.GetServerCurrentDateTime(clsVariable.POSDBUtil, clsVariable.POSConn)
 
-        printJobOrderForm = clsVariable.JobOrderPrintForm
-        If printJobOrderForm = 1 Then ' Print Hospital Form
+        If clsVariable.JobOrderPrintForm = JobOrderPrintFormat.HospitalGovernment Then ' Print Hospital Form
             dtPrintJobOrder = JobOrderSQL.GetPrintJobOrderDetailForPrintHospitalForm(clsVariable.POSDBUtil, clsVariable.POSConn,
                                                                                      transID, transComID, True, currentDateTime, False, "")
             fn_return = PrintJobOrderForHospitalFormFromDBToPrinter(transID, transComID, True, currentDateTime, dtPrintJobOrder, resultText)

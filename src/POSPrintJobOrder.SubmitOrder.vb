@@ -40,9 +40,8 @@ Partial Public Class POSPrintJobOrder
         End If
 
         Dim KioskIsExpressKitchen As Boolean
-        ' Sale mode 4, which is also treated as the deposit sale mode below, combined with
-        ' PrintToKitchen 2.
-        If (transactionSaleMode = 4 And POSComputerProperty("PrintToKitchen") = 2) Then
+        ' The deposit sale mode combined with PrintToKitchen 2.
+        If (transactionSaleMode = POSTypeClass.SaleMode.DepositSaleMode And POSComputerProperty("PrintToKitchen") = 2) Then
             KioskIsExpressKitchen = True
         Else
             KioskIsExpressKitchen = False
@@ -117,11 +116,11 @@ Partial Public Class POSPrintJobOrder
         ' The staff and order-book dialogs are shown only for a local submit, never when
         ' FromPrintManager is set. Cancelling either dialog returns False with an empty resultText
         ' before anything is saved.
-        If (POSShopProperty("InsertStaffWhenSubmitOrder") <> 0 Or _
+        If (POSShopProperty("InsertStaffWhenSubmitOrder") <> INSERTSTAFF_NOT Or _
             POSComputerProperty("RecordInOrderBook") = 1) And _
             Not clsVariable.FromPrintManager Then 'Print Job Order When Submit Order
 
-            If POSShopProperty("InsertStaffWhenSubmitOrder") = 3 Then 'Select Staff From Table
+            If POSShopProperty("InsertStaffWhenSubmitOrder") = INSERTSTAFF_FROMWORKINGSESSION Then 'Select Staff From Table
                 Dim selectStaffFromTableOrder As New frmSelectStaffFromWorkingSession(clsVariable)
                 selectStaffFromTableOrder.ShowDialog()
                 If selectStaffFromTableOrder.ClickCancel Then
@@ -153,7 +152,7 @@ Partial Public Class POSPrintJobOrder
                 ' The staff chosen in the dialog replaces the caller's staff only when
                 ' InsertStaffWhenSubmitOrder is non-zero. With only RecordInOrderBook = 1, the
                 ' dialog supplies just the book and order number.
-                If POSShopProperty("InsertStaffWhenSubmitOrder") <> 0 Then
+                If POSShopProperty("InsertStaffWhenSubmitOrder") <> INSERTSTAFF_NOT Then
                     orderStaffID = insertStaffSubmitOrderDetail.OrderStaffID
                     If jobOrderFormat.NotPrintOrderStaffCode Then
                         orderStaffFullNameWithCode = insertStaffSubmitOrderDetail.OrderStaffFirstName
@@ -424,7 +423,7 @@ Partial Public Class POSPrintJobOrder
                 End Try
             Loop
 
-            If transactionSaleMode = 4 Then 'Deposit Sale Mode
+            If transactionSaleMode = POSTypeClass.SaleMode.DepositSaleMode Then
                 dtForPrintDeposit = GetDepositTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID)
             End If
 

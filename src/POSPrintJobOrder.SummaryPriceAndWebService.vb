@@ -66,7 +66,7 @@ Partial Public Class POSPrintJobOrder
 
         ' Property 82 set to 2 is the only value that fills a bill receipt reference number; any
         ' other value leaves it empty.
-        Dim tmpCalculateCheckNoOption As Integer = GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 82, 0)
+        Dim tmpCalculateCheckNoOption As Integer = GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramProperty.PrintBillReceiptReferenceNo, 0)
         If tmpCalculateCheckNoOption = 2 Then
             receiptReferenceNo = CheckAndGetBillReceiptReferenceNo(transID, comID, currentSaleDate)
         Else
@@ -151,15 +151,15 @@ Partial Public Class POSPrintJobOrder
             ' Properties 44 and 59 each print one summary slip when above zero, using their text
             ' value as tmpNoGroupBy. The two calls differ only in the True/False argument, so one
             ' reprint gives zero, one or two slips from the same order data and print time.
-            If GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 44, 0) > 0 Then
-                tmpNoGroupBy = GetProgramPropertyTextValue(clsUtilData.POSProgramPropertyList, 44, "")
+            If GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramProperty.PrintInquiryOrder, 0) > 0 Then
+                tmpNoGroupBy = GetProgramPropertyTextValue(clsUtilData.POSProgramPropertyList, ProgramProperty.PrintInquiryOrder, "")
                 GenerateAndPrintReceiptForPrintSummaryPrice(saleMode, transID, comID, dtOrderForPrint, dtOrderDetail, tableID, strTableNo, strTableNoForMergeTable, "", OrderStaffName, noCustomer, customerName _
                                                             , queueNo, receiptReferenceNo, tmpNoGroupBy, "", "", noSubmitOrder, frontFunctionID _
                                                             , isFromTempTable, printDate, orderFromComID, New DataTable, New DataTable, clsUtilData.POSCurrentDate, True, bolFindOrderInTemp)
             End If
 
-            If GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 59, 0) > 0 Then
-                tmpNoGroupBy = GetProgramPropertyTextValue(clsUtilData.POSProgramPropertyList, 59, "")
+            If GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramProperty.PrintProductPriceForCustomer, 0) > 0 Then
+                tmpNoGroupBy = GetProgramPropertyTextValue(clsUtilData.POSProgramPropertyList, ProgramProperty.PrintProductPriceForCustomer, "")
                 GenerateAndPrintReceiptForPrintSummaryPrice(saleMode, transID, comID, dtOrderForPrint, dtOrderDetail, tableID, strTableNo, strTableNoForMergeTable, "", OrderStaffName, noCustomer, customerName _
                                                             , queueNo, receiptReferenceNo, tmpNoGroupBy, "", "", noSubmitOrder, frontFunctionID _
                                                             , isFromTempTable, printDate, orderFromComID, New DataTable, New DataTable, clsUtilData.POSCurrentDate, False, bolFindOrderInTemp)
@@ -493,7 +493,7 @@ Partial Public Class POSPrintJobOrder
 
         ' JobOrderPrintForm 1 reads and prints the group in the hospital-form layout. Any other
         ' value uses the line-detail layout, reading only the given PrintNo group.
-        If clsVariable.JobOrderPrintForm = 1 Then
+        If clsVariable.JobOrderPrintForm = JobOrderPrintFormat.HospitalGovernment Then
             dtPrintOrderHospitalForm = GetPrintJobOrderDetailForPrintHospitalForm(clsVariable.POSDBUtil, clsVariable.POSConn _
                                                                           , transID, transComID, True, dateBegin, False, printJobDataGroupOfPrintNo)
             Return PrintJobOrderForHospitalFormFromDBToPrinter(transID, transComID, True, dateBegin, dtPrintOrderHospitalForm, resultText)

@@ -50,12 +50,12 @@ Partial Public Class POSPrintJobOrder
         If isForPrintCheckerSummary = True Then
             ' Property 44 controls the checker slip and property 59 controls the customer slip. A
             ' value of 0 skips the whole slip, including the submit count update at the end.
-            programPropertyValue = ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 44, 0)
+            programPropertyValue = ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramPropertyFunction.ProgramProperty.PrintInquiryOrder, 0)
             ' The location value is passed to the footer and detail generators, so the checker
             ' slip and customer slip can lay out differently.
             orderPrintLocation = 2
         Else
-            programPropertyValue = ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 59, 0)
+            programPropertyValue = ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramPropertyFunction.ProgramProperty.PrintProductPriceForCustomer, 0)
             orderPrintLocation = 1
         End If
 
@@ -609,7 +609,7 @@ Partial Public Class POSPrintJobOrder
                 End Select
 
                 ' The reference line needs property 82 = 2 and a non-empty reference number.
-                If ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 82, 0) = 2 _
+                If ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramPropertyFunction.ProgramProperty.PrintBillReceiptReferenceNo, 0) = 2 _
                     And billDetailRefNo <> "" Then
                     'print ref no for credit bill detial
                     printText = POSLanguageFunction.GetLanguageText(25, 44, "Ref.") & " " & billDetailRefNo
@@ -779,7 +779,7 @@ Partial Public Class POSPrintJobOrder
             Case 0
                 programPropertyValue = 0
                 If isForPrintCheckerSummary = True Then
-                    If ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 59, 0) = 0 Then
+                    If ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramPropertyFunction.ProgramProperty.PrintProductPriceForCustomer, 0) = 0 Then
                         programPropertyValue = 1
                     End If
                 Else

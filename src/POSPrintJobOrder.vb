@@ -128,7 +128,7 @@ Partial Public Class POSPrintJobOrder
         End If
         jobOrderFormat = JobOrderFormat_Data.SetJobOrderFormatPropertyForPrint(GetProgramPropertyTextValue(clsUtilData.POSProgramPropertyList, 2, ""))
 
-        pdocJobOrder.DocumentName = "JobOrder"
+        pdocJobOrder.DocumentName = JOBORDER_DOCUMENTNAME
         jobOrderProperty = New JobOrderProperty_Data(defaultJobOrderPaperWidth)
         ' A web service instance forces the shared job-order-to-DB flag on. This affects every
         ' later reader of clsUtilData in the same process.

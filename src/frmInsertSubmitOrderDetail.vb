@@ -66,7 +66,7 @@ Friend Class frmInsertSubmitOrderDetail
         slideDistance = 40
 
         Select Case POSShopProperty("InsertStaffWhenSubmitOrder")
-            Case 1
+            Case INSERTSTAFF_STAFFCODE
                 grbOrderStaff.Height = INSERTSTAFF_HEIGHT_ONLYSTAFFCODE
                 lblStaffPassword.Visible = False
                 txtStaffPassword.Visible = False
@@ -74,7 +74,7 @@ Friend Class frmInsertSubmitOrderDetail
                 grbOrderStaff.Top = currentLocaY
                 currentLocaY = currentLocaY + grbOrderStaff.Height
                 slideDistance = slideDistance + grbOrderStaff.Height
-            Case 2
+            Case INSERTSTAFF_STAFFCODEPASSWORD
                 grbOrderStaff.Height = INSERTSTAFF_HEIGHT_STAFFCODEANDPASSWORD
                 lblStaffPassword.Visible = True
                 txtStaffPassword.Visible = True
@@ -149,10 +149,10 @@ Friend Class frmInsertSubmitOrderDetail
                 Dim isLoginGrant As Boolean
 
                 Select Case POSShopProperty("InsertStaffWhenSubmitOrder")
-                    Case 1
+                    Case INSERTSTAFF_STAFFCODE
                         ' only staff code
                         dt = POSMemberStaff.GetStaffDetail(clsVariable.POSDBUtil, clsVariable.POSConn, Trim(txtStaffCode.Text))
-                    Case 2
+                    Case INSERTSTAFF_STAFFCODEPASSWORD
                         Dim pos As Integer
                         Dim staffcode As String
                         Dim pwd As String
@@ -255,7 +255,7 @@ Friend Class frmInsertSubmitOrderDetail
         Select Case e.KeyChar
             Case Chr(Keys.Enter)
                 Select Case POSShopProperty("InsertStaffWhenSubmitOrder")
-                    Case 1
+                    Case INSERTSTAFF_STAFFCODE
                         ' only staff code
                         If POSComputerProperty("RecordInOrderBook") = 1 Then
                             ' user can input book number
@@ -267,7 +267,7 @@ Friend Class frmInsertSubmitOrderDetail
 
                             SubmitOrderDetail()
                         End If
-                    Case 2
+                    Case INSERTSTAFF_STAFFCODEPASSWORD
                         ' staff code and pwd
                         txtStaffPassword.Select()
                         If isPasswordMode = False Then
@@ -445,10 +445,10 @@ Friend Class frmInsertSubmitOrderDetail
                 txtTarget = txtBookNumber
             ElseIf txtTarget Is txtBookNumber Then
                 Select Case POSShopProperty("InsertStaffWhenSubmitOrder")
-                    Case 1
+                    Case INSERTSTAFF_STAFFCODE
                         txtStaffCode.Select()
                         txtTarget = txtStaffCode
-                    Case 2
+                    Case INSERTSTAFF_STAFFCODEPASSWORD
                         txtStaffPassword.Select()
                         txtTarget = txtStaffPassword
                 End Select
@@ -464,7 +464,7 @@ Friend Class frmInsertSubmitOrderDetail
     Private Sub xcmdKeyPadOK_ButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles xcmdKeyPadOK.Click
         If txtTarget Is txtStaffCode Then
             Select Case POSShopProperty("InsertStaffWhenSubmitOrder")
-                Case 2
+                Case INSERTSTAFF_STAFFCODEPASSWORD
 
                     ' staff code and pwd
                     txtStaffPassword.Select()
