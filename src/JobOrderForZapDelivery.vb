@@ -146,8 +146,8 @@ Module JobOrderForZapDelivery
 
         Dim i As Integer
         Dim j As Integer
-        Dim startXPos As Integer = 5
-        Dim endXPos As Integer = 40
+        Dim startXPos As Integer = ZAPPDELIVERY_START_XPOS
+        Dim endXPos As Integer = ZAPPDELIVERY_END_XPOS
         yPos = 0
 
         Try

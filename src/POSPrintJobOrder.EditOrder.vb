@@ -209,7 +209,7 @@ Partial Public Class POSPrintJobOrder
                 End If
 
                 'save order id ของ order นั้น เพื่อการ save productstatus usage
-                If clsUtilData.POSJobOrderToDBFeature <> 0 Then
+                If clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                     'save order id ของ order นั้น เพื่อการ save productstatus usage
                     InsertOrderIDToSaveOrderID(dtTemp.Rows(0).Item("OrderDetailID"), arrayOrderDetailID)
                 End If
@@ -246,7 +246,7 @@ Partial Public Class POSPrintJobOrder
                 ' With the job-order-to-DB feature on, the slip is stored and the print manager is
                 ' notified instead of printing here. Otherwise it prints directly, including any
                 ' copy, and the print list is cleared.
-                If clsUtilData.POSJobOrderToDBFeature <> 0 Then
+                If clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                     SavePrintJobOrderIntoDB(transID, comID, arrayOrderDetailID, editComID, 0, currentPrinterID, currentPrinterName, currentPrinterNameOfPrinterForCheck, POSCurrentDate, True)
 
                     If clsVariable.FromWebService = False Then

@@ -48,7 +48,7 @@ Partial Public Class POSPrintJobOrder
         End If
         ' In database mode the job is saved for the print manager instead of printed. The page
         ' list is reset first so only this call's reprint header goes with it.
-        If clsUtilData.POSJobOrderToDBFeature <> 0 Then
+        If clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
             arrayPOSOrderToPrint.Clear()
             If reprintHeader <> "" Then
                 arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(reprintHeader, "", 7, False))
@@ -60,7 +60,7 @@ Partial Public Class POSPrintJobOrder
         End If
         ' The print manager is notified only in database mode, and never when the call comes
         ' from the web service.
-        If clsUtilData.POSJobOrderToDBFeature <> 0 And Not clsVariable.FromWebService Then
+        If clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature And Not clsVariable.FromWebService Then
             SendMessageToFrontPrintManager(transID, transComID, orderFromComID, orderStaffID, 0, "PrintJobOrderHospital")
         End If
 
@@ -350,7 +350,7 @@ Partial Public Class POSPrintJobOrder
                 ' printer.
                 If dvOrder(i)("PrinterID") <> beforePrinterID Then
                     If jobOrderPrinterName <> "" Then
-                        If clsUtilData.POSJobOrderToDBFeature <> 0 Then
+                        If clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                             SavePrintJobOrderIntoDB(transID, transComID, saveOrderID, orderFromComID, 0, beforePrinterID, jobOrderPrinterName, propertyName, saleDate, True)
                             ReDim saveOrderID(-1)
                         Else
@@ -378,7 +378,7 @@ Partial Public Class POSPrintJobOrder
                     If beforePrinterID <> -1 Then
                         ' Printer validity is checked only when printing directly. In database
                         ' mode the name is stored as given.
-                        If clsUtilData.POSJobOrderToDBFeature = 0 Then
+                        If clsUtilData.POSJobOrderToDBFeature = JobOrderToDBFeature_Data.NoneFeature Then
                             pdocJobOrder.PrinterSettings.PrinterName = jobOrderPrinterName
                             If (Not pdocJobOrder.PrinterSettings.IsValid()) Then
                                 ' The print manager has no screen, so the problem is logged
@@ -424,7 +424,7 @@ Partial Public Class POSPrintJobOrder
 
                 ' In database mode the IDs of all rows for the current printer are collected
                 ' and saved when the printer changes.
-                If clsUtilData.POSJobOrderToDBFeature <> 0 Then
+                If clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                     InsertOrderIDToSaveOrderID(dvOrder(i)("OrderDetailID"), saveOrderID)
                 End If
 
@@ -442,7 +442,7 @@ Partial Public Class POSPrintJobOrder
         ' flushed.
         If beforePrinterID <> -1 Then
             Try
-                If clsUtilData.POSJobOrderToDBFeature <> 0 Then
+                If clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                     SavePrintJobOrderIntoDB(transID, transComID, saveOrderID, orderFromComID, 0, beforePrinterID, jobOrderPrinterName, propertyName, saleDate, False)
                 Else
                     PrintJobOrderToPrinter(False, False)
@@ -485,7 +485,7 @@ Partial Public Class POSPrintJobOrder
                     jobOrderPrinterName = pdocJobOrder.PrinterSettings.PrinterName
                     ' saveOrderID still holds the IDs collected for the last printer, since it
                     ' is not reset after the final save.
-                    If clsUtilData.POSJobOrderToDBFeature <> 0 Then
+                    If clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                         SavePrintJobOrderIntoDB(transID, transComID, saveOrderID, orderFromComID, 0, beforePrinterID, jobOrderPrinterName, propertyName, saleDate, False)
                     Else
                         PrintJobOrderToPrinter(True, False)

@@ -290,7 +290,7 @@ Partial Public Class POSPrintJobOrder
                 arrStrProductNameLine = Split(strPrintAmountAndName, clsVariable.MelnevexPrintDeliveryConfig.NewLineChar, , CompareMethod.Binary)
             End If
             For i = 0 To arrStrProductNameLine.Length - 1
-                Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(arrStrProductNameLine(i), "", strComponentProductString, 1001, False, 0))
+                Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(arrStrProductNameLine(i), "", strComponentProductString, JobOrderForZapDelivery.PRINT_MELNEVEX_DELIVERY_DETAIL, False, 0))
             Next
 
 
@@ -298,7 +298,7 @@ Partial Public Class POSPrintJobOrder
                 ' The price uses a fixed pattern plus a currency suffix, not the shop's price
                 ' format. For example, 1234.5 prints as "1,234.5".
                 strPrintAmountAndName = Format(vOrderNormalProduct(arrOrderIndexNeedToPrinted(j))("Price"), "#,##0.##") & " บาท"
-                Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(strPrintAmountAndName, "", strComponentProductString, 1002, False, 0))
+                Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(strPrintAmountAndName, "", strComponentProductString, JobOrderForZapDelivery.PRINT_MELNEVEX_DELIVERY_PRICE, False, 0))
             End If
 
             'add Comment 
@@ -335,14 +335,14 @@ Partial Public Class POSPrintJobOrder
             For i = 0 To arrStrProductNameLine.Length - 1
                 ' Each segment is wrapped to the width from 5 to 40 mm using the customer summary
                 ' font.
-                arrayLines = PrintUtilNET.PritUtilNET.TextArrayForMultilpleLine(Graphics.FromImage(New Bitmap(1, 1)), clsUtilData.POSJobOrderCustomerSummaryFont, arrStrProductNameLine(i), 5, 40)
+                arrayLines = PrintUtilNET.PritUtilNET.TextArrayForMultilpleLine(Graphics.FromImage(New Bitmap(1, 1)), clsUtilData.POSJobOrderCustomerSummaryFont, arrStrProductNameLine(i), JobOrderForZapDelivery.ZAPPDELIVERY_START_XPOS, JobOrderForZapDelivery.ZAPPDELIVERY_END_XPOS)
                 For k = 0 To arrayLines.Length - 1
                     ' Only the first three wrapped lines of each segment are kept. Any further
                     ' text is dropped.
                     If k > 2 Then
                         Exit For
                     End If
-                    Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(arrayLines(k), "", "", 1003, False, 0))
+                    Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(arrayLines(k), "", "", JobOrderForZapDelivery.PRINT_MELNEVEX_DELIVERY_COMMENT, False, 0))
                 Next
             Next
 
@@ -383,24 +383,24 @@ Partial Public Class POSPrintJobOrder
     ''' </summary>
     Private Sub GenerateJobOrderForDepositDetail(ByVal clsVariable As ClassGlobalVariable, ByVal dtDepositDetail As DataTable)
         Dim strPrintText As String
-        Dim dateTempD As Date
-        Dim timeTempD As Date
+        Dim pickupDate As Date
+        Dim pickupTime As Date
 
         strPrintText = POSLanguageFunction.GetLanguageText(25, 40, "ออเดอร์ล่วงหน้า")
         Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(strPrintText, "", 6, False))
         If dtDepositDetail.Rows.Count = 0 Then
             Exit Sub
         End If
-        dateTempD = dtDepositDetail.Rows(0)("PickupDate")
+        pickupDate = dtDepositDetail.Rows(0)("PickupDate")
 
         Select Case clsUtilData.DepositSaleMode_ConfigSetting.PrintDepositDetailInJobOrder
             Case PrintJobOrderDepositDetailTypeEnum.LongDate
 
-                strPrintText = POSLanguageFunction.GetLanguageText(25, 41, "วัน") & pRoMiSeUtil.pRoMiSeUtil.FormatDateTimeForDisplay(dateTempD, "ddddd dd/MM/yyyy", clsUtilData.CurrentCultureString)
+                strPrintText = POSLanguageFunction.GetLanguageText(25, 41, "วัน") & pRoMiSeUtil.pRoMiSeUtil.FormatDateTimeForDisplay(pickupDate, "ddddd dd/MM/yyyy", clsUtilData.CurrentCultureString)
 
             Case Else
 
-                strPrintText = POSLanguageFunction.GetLanguageText(25, 41, "วัน") & " " & pRoMiSeUtil.pRoMiSeUtil.FormatDateTimeForDisplay(dateTempD, clsUtilData.StringFormat_Date, clsUtilData.CurrentCultureString)
+                strPrintText = POSLanguageFunction.GetLanguageText(25, 41, "วัน") & " " & pRoMiSeUtil.pRoMiSeUtil.FormatDateTimeForDisplay(pickupDate, clsUtilData.StringFormat_Date, clsUtilData.CurrentCultureString)
         End Select
 
         Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(strPrintText, "", 0, False))
@@ -410,9 +410,9 @@ Partial Public Class POSPrintJobOrder
         If IsDBNull(dtDepositDetail.Rows(0)("PickupTime")) Then
             dtDepositDetail.Rows(0)("PickupTime") = Date.MinValue
         End If
-        timeTempD = dtDepositDetail.Rows(0)("PickupTime")
+        pickupTime = dtDepositDetail.Rows(0)("PickupTime")
 
-        strPrintText = POSLanguageFunction.GetLanguageText(25, 42, "เวลา") & " " & pRoMiSeUtil.pRoMiSeUtil.FormatDateTimeForDisplay(timeTempD, clsUtilData.StringFormat_Time, clsUtilData.CurrentCultureString)
+        strPrintText = POSLanguageFunction.GetLanguageText(25, 42, "เวลา") & " " & pRoMiSeUtil.pRoMiSeUtil.FormatDateTimeForDisplay(pickupTime, clsUtilData.StringFormat_Time, clsUtilData.CurrentCultureString)
         Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(strPrintText, "", 0, False))
 
 
@@ -474,45 +474,43 @@ Partial Public Class POSPrintJobOrder
 
 
         Dim i As Integer
-        Dim rowIndex1 As Integer
+        Dim parentRowIndex As Integer
         Dim strPrintAmountAndName As String
-        Dim strPrintPriceComponent As String
 
-        rowIndex1 = -1
+        parentRowIndex = -1
         For i = 0 To dvPrintOrder.Count - 1
             If dvPrintOrder(i)("OrderDetailID") = orderLinkID Then
-                rowIndex1 = i
+                parentRowIndex = i
                 Exit For
             End If
         Next
 
-        If rowIndex1 = -1 Then Exit Sub
+        If parentRowIndex = -1 Then Exit Sub
 
         ' This shares currentOrderGroupID with the item lines, so a group heading printed here is
         ' not repeated for the set's items.
         If clsUtilData.POSAssignGroupNoWhenOrder Then
-            If currentOrderGroupID <> dvPrintOrder(rowIndex1)("OrderGroupID") Then
-                If IsDBNull(dvPrintOrder(rowIndex1)("GroupNoPrintName")) Then
-                    dvPrintOrder(rowIndex1)("GroupNoPrintName") = ""
+            If currentOrderGroupID <> dvPrintOrder(parentRowIndex)("OrderGroupID") Then
+                If IsDBNull(dvPrintOrder(parentRowIndex)("GroupNoPrintName")) Then
+                    dvPrintOrder(parentRowIndex)("GroupNoPrintName") = ""
                 End If
-                If Trim(dvPrintOrder(rowIndex1)("GroupNoPrintName")) <> "" Then
-                    Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData("", CStr(dvPrintOrder(rowIndex1)("GroupNoPrintName")), "", 13, False, 0))
+                If Trim(dvPrintOrder(parentRowIndex)("GroupNoPrintName")) <> "" Then
+                    Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData("", CStr(dvPrintOrder(parentRowIndex)("GroupNoPrintName")), "", 13, False, 0))
                 End If
-                currentOrderGroupID = dvPrintOrder(rowIndex1)("OrderGroupID")
+                currentOrderGroupID = dvPrintOrder(parentRowIndex)("OrderGroupID")
             End If
         End If
 
-        strPrintAmountAndName = Format(dvPrintOrder(rowIndex1)("Amount"), clsUtilData.StringFormat_Amount)
+        strPrintAmountAndName = Format(dvPrintOrder(parentRowIndex)("Amount"), clsUtilData.StringFormat_Amount)
         strPrintAmountAndName = strPrintAmountAndName & "   "
-        strPrintAmountAndName = strPrintAmountAndName & dvPrintOrder(rowIndex1)("ProductName")
+        strPrintAmountAndName = strPrintAmountAndName & dvPrintOrder(parentRowIndex)("ProductName")
         strPrintAmountAndName = strPrintAmountAndName & " ** "
 
-        strPrintPriceComponent = ""
-        Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(strPrintAmountAndName, strPrintPriceComponent, 1, isPrintRed))
+        Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(strPrintAmountAndName, "", 1, isPrintRed))
         ' Passing True indents these comments to the deeper set-item level.
-        Call GenerateJobOrderForOrderComment(dvPrintOrder(rowIndex1)("OrderDetailID"), dvPrintOrder(rowIndex1)("Amount"), dtComment, isPrintRed, True)
-        If Not IsDBNull(dvPrintOrder(rowIndex1)("Comment")) AndAlso dvPrintOrder(rowIndex1)("Comment") <> "" Then
-            strPrintAmountAndName = "     ***" & dvPrintOrder(rowIndex1)("Comment")
+        Call GenerateJobOrderForOrderComment(dvPrintOrder(parentRowIndex)("OrderDetailID"), dvPrintOrder(parentRowIndex)("Amount"), dtComment, isPrintRed, True)
+        If Not IsDBNull(dvPrintOrder(parentRowIndex)("Comment")) AndAlso dvPrintOrder(parentRowIndex)("Comment") <> "" Then
+            strPrintAmountAndName = "     ***" & dvPrintOrder(parentRowIndex)("Comment")
             Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(strPrintAmountAndName, "", 4, isPrintRed))
         End If
 
@@ -545,15 +543,15 @@ Partial Public Class POSPrintJobOrder
         If isSkipCreateHeader = 1 Then
             Exit Sub
         End If
-        Dim strValue1 As String
-        Dim headerOfValue1 As String
+        Dim valueText As String
+        Dim labelText As String
 
-        headerOfValue1 = "Order No"
-        strValue1 = ": " & queueNo
-        Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(headerOfValue1, "", strValue1, 1000, False, 0))
-        headerOfValue1 = "Date"
-        strValue1 = ": " & pRoMiSeUtil.pRoMiSeUtil.FormatDateTimeForDisplay(clsUtilData.POSCurrentDate, clsUtilData.StringFormat_PrintReceiptDate, clsUtilData.CurrentCultureString)
-        Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(headerOfValue1, "", strValue1, 1000, False, 0))
+        labelText = "Order No"
+        valueText = ": " & queueNo
+        Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(labelText, "", valueText, JobOrderForZapDelivery.PRINT_MELNEVEX_DELIVERY_HEADER, False, 0))
+        labelText = "Date"
+        valueText = ": " & pRoMiSeUtil.pRoMiSeUtil.FormatDateTimeForDisplay(clsUtilData.POSCurrentDate, clsUtilData.StringFormat_PrintReceiptDate, clsUtilData.CurrentCultureString)
+        Me.arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(labelText, "", valueText, JobOrderForZapDelivery.PRINT_MELNEVEX_DELIVERY_HEADER, False, 0))
 
 
     End Sub

@@ -68,7 +68,7 @@ Partial Public Class POSPrintJobOrder
 
         ' This entry is written only when tickets go to a printer, not when jobs are saved to the
         ' database.
-        If clsUtilData.POSSaveToLogFile And clsUtilData.POSJobOrderToDBFeature = 0 Then
+        If clsUtilData.POSSaveToLogFile And clsUtilData.POSJobOrderToDBFeature = JobOrderToDBFeature_Data.NoneFeature Then
             clsUtilData.WriteJobOrderToLogFile("Print KDS Job Order From KDS Front For TransactionID = " & transID & ", ComputerID = " & transComID, "", clsVariable.LogFileExtName)
         End If
 
@@ -102,7 +102,7 @@ Partial Public Class POSPrintJobOrder
                                 clsUtilData.WriteJobOrderToLogFile("Print KDS Job Order To Printer : " & strPrinterName, "", clsVariable.LogFileExtName)
                             End If
 
-                            If clsUtilData.POSJobOrderToDBFeature <> 0 Then
+                            If clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                                 KDS_SaveKDSPrintJobOrderIntoDB(transID, transComID, processID, kdsStep, kdsID, printFromComID, forPrintType,
                                                                forPrintCompID, strPrinterName, strPrinterProperty, True)
                             Else
@@ -138,7 +138,7 @@ Partial Public Class POSPrintJobOrder
 
                             ' The printer is checked only in direct-print mode. In database mode
                             ' the name is saved without checking it.
-                            If clsUtilData.POSJobOrderToDBFeature = 0 Then
+                            If clsUtilData.POSJobOrderToDBFeature = JobOrderToDBFeature_Data.NoneFeature Then
                                 'Set Printer To Print'
                                 pdocJobOrder.PrinterSettings.PrinterName = strPrinterName
                                 If pdocJobOrder.PrinterSettings.IsValid = False Then
@@ -232,7 +232,7 @@ Partial Public Class POSPrintJobOrder
                                                      tmpdtOrder.Rows(i)("SaleModeName"), tmpdtOrder.Rows(i)("ProductHeaderName"), tmpdtOrder.Rows(i)("ProductName"), tmpdtOrder.Rows(i)("ProductComment"), tmpdtOrder.Rows(i)("ProductSetType"), tmpdtOrder.Rows(i)("OrderLinkID"), tmpdtOrder.Rows(i)("ProductAmount"), tmpdtOrder.Rows(i)("OrderDate"),
                                                      dtmTmpKDSStartTime, dtmTmpKDSFinishTime, dtmTmpProcessStartTime, dtmTmpProcessFinishTime, intTmpProcessTime, tmpdtOrder.Rows(i)("DisplayTableName"), tmpdtOrder.Rows(i)("SeatNo"), j, k, strTmpPrintStaffFirstname, forPrintType)
 
-                    If clsUtilData.POSSaveToLogFile And clsUtilData.POSJobOrderToDBFeature = 0 Then
+                    If clsUtilData.POSSaveToLogFile And clsUtilData.POSJobOrderToDBFeature = JobOrderToDBFeature_Data.NoneFeature Then
                         strTmpSQLstr = "OrderDetailID = " & tmpdtOrder.Rows(i)("OrderDetailID") & ", ProcessID = " & tmpdtOrder.Rows(i)("ProcessID") & ", ProductName = " & tmpdtOrder.Rows(i)("ProductName") & ", DisplayTableName = " & tmpdtOrder.Rows(i)("DisplayTableName")
                         clsUtilData.WriteJobOrderToLogFile("Insert KDS Data : " & strTmpSQLstr, "", clsVariable.LogFileExtName)
                     End If
@@ -255,7 +255,7 @@ Partial Public Class POSPrintJobOrder
                     clsUtilData.WriteJobOrderToLogFile("Print KDS Job Order To Printer : " & strPrinterName, "", clsVariable.LogFileExtName)
                 End If
 
-                If clsUtilData.POSJobOrderToDBFeature <> 0 Then
+                If clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                     KDS_SaveKDSPrintJobOrderIntoDB(transID, transComID, processID, kdsStep, kdsID, printFromComID, forPrintType,
                                                    forPrintCompID, strPrinterName, strPrinterProperty, True)
                 Else

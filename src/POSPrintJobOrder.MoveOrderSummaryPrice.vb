@@ -36,17 +36,17 @@ Partial Public Class POSPrintJobOrder
             Exit Sub
         End If
 
-        Dim summaryPrice As Decimal = 0
+        Dim discountAmount As Decimal = 0
         Dim serviceCharge As Decimal = 0
         Dim serviceChargeVAT As Decimal = 0
         Dim totalPrice As Decimal = 0
-        Dim returnAmount As Decimal = 0
+        Dim excludeVATAmount As Decimal = 0
         Dim transactionName As String = ""
         Dim dtMoveTableFromTransaction As DataTable
         Dim dtPriceDetail As DataTable
-        Dim setPrintOrderTerminalCount As Integer = 1
+        Dim printCopyCount As Integer = 1
         Dim numOfPrinter As Integer
-        Dim orderGroupPriceQTY As Integer
+        Dim copyIndex As Integer
         Dim objectCounter As Integer
 
         ' Joins the target order IDs into a comma list, e.g. {12, 15} gives "12, 15". With no IDs,
@@ -69,7 +69,7 @@ Partial Public Class POSPrintJobOrder
         Else
             serviceCharge = dtMoveTableFromTransaction.Rows(0).Item("ServiceCharge")
             serviceChargeVAT = dtMoveTableFromTransaction.Rows(0).Item("ServiceChargeVAT")
-            returnAmount = dtMoveTableFromTransaction.Rows(0).Item("TransactionExcludeVAT")
+            excludeVATAmount = dtMoveTableFromTransaction.Rows(0).Item("TransactionExcludeVAT")
 
             Dim tableName As String
             Dim numOfCustomer As Integer
@@ -85,7 +85,7 @@ Partial Public Class POSPrintJobOrder
             dtPriceDetail = GetTransactionTotalPriceAndDiscountDetail(clsVariable.POSDBUtil, clsVariable.POSConn, dtMoveTableFromTransaction.Rows(0).Item("TransactionID"), dtMoveTableFromTransaction.Rows(0).Item("ComputerID"), "", isFromTempTable, dataFromDepositOrder)
             If dtPriceDetail.Rows.Count <> 0 Then
                 ' Nulls are set to 0 so the subtraction below cannot fail. Example: TotalPrice 500
-                ' and SalePrice 80 give summaryPrice 420.
+                ' and SalePrice 80 give discountAmount 420.
                 If IsDBNull(dtPriceDetail.Rows(0).Item("SalePrice")) Then
                     dtPriceDetail.Rows(0).Item("SalePrice") = 0
                 End If
@@ -93,10 +93,10 @@ Partial Public Class POSPrintJobOrder
                     dtPriceDetail.Rows(0).Item("TotalPrice") = 0
                 End If
                 totalPrice = dtPriceDetail.Rows(0).Item("TotalPrice")
-                summaryPrice = dtPriceDetail.Rows(0).Item("TotalPrice") - dtPriceDetail.Rows(0).Item("SalePrice")
+                discountAmount = dtPriceDetail.Rows(0).Item("TotalPrice") - dtPriceDetail.Rows(0).Item("SalePrice")
             Else
                 totalPrice = 0
-                summaryPrice = 0
+                discountAmount = 0
             End If
 
             Dim moveFromText As String
@@ -108,7 +108,7 @@ Partial Public Class POSPrintJobOrder
                 arrayPOSOrderToPrint.Clear()
 
                 Dim printOrderData As PrintJobOrder_Data
-                Dim printText, houseText As String
+                Dim printText, staffText As String
 
                 ' For this company the printer name goes at the top of the slip. For all others it
                 ' is added after the customer lines below.
@@ -167,8 +167,8 @@ Partial Public Class POSPrintJobOrder
                     Case MainSystemForCompany.BriviDex
                         If jobOrderFormat.NotPrintNoCustomer = False Then
                             printText = GetLanguageText(25, 14, "ลูกค้า :") & " " & numOfCustomer
-                            houseText = orderStaffName
-                            printOrderData = PrintJobOrder_Data.NewPrintOrderData(printText, houseText, 0, False)
+                            staffText = orderStaffName
+                            printOrderData = PrintJobOrder_Data.NewPrintOrderData(printText, staffText, 0, False)
                             arrayPOSOrderToPrint.Add(printOrderData)
                         End If
 
@@ -199,7 +199,7 @@ Partial Public Class POSPrintJobOrder
                     End If
                 End If
 
-                GenerateProductAndPriceDetailForPrintSummaryPrice(frontFunctionID, summaryProperty, useFontType, isGroupSameProduct, True, isDisplayAmountFirst, True, dtPrintOrderForSummary, dtCommentForSummary, summaryPrice, serviceCharge, serviceChargeVAT, returnAmount, totalPrice)
+                GenerateProductAndPriceDetailForPrintSummaryPrice(frontFunctionID, summaryProperty, useFontType, isGroupSameProduct, True, isDisplayAmountFirst, True, dtPrintOrderForSummary, dtCommentForSummary, discountAmount, serviceCharge, serviceChargeVAT, excludeVATAmount, totalPrice)
                 If dtJobOrderFooter.Rows.Count <> 0 Then
                     GenerateJobOrderForHeaderOrFooter(clsVariable, dtJobOrderFooter, False, useFontType)
                 Else
@@ -227,7 +227,7 @@ Partial Public Class POSPrintJobOrder
 
                         ' The printer is only chosen when printing directly. An invalid name falls
                         ' back to the system default printer.
-                        If POSJobOrderToDBFeature = 0 Then
+                        If POSJobOrderToDBFeature = JobOrderToDBFeature_Data.NoneFeature Then
                             pdocJobOrder.PrinterSettings.PrinterName = Trim(singlePrinterData.PrinterName(numOfPrinter))
                             If pdocJobOrder.PrinterSettings.IsValid = False Then
                                 pdocJobOrder.PrinterSettings.PrinterName = PritUtilNET.PrintDocumentDefaultPrinter(pdocJobOrder.PrinterSettings)
@@ -238,10 +238,10 @@ Partial Public Class POSPrintJobOrder
                             WriteJobOrderToLogFile("Print Summary Checker For MoveOrderFrom To Printer : " & singlePrinterData.PrinterName(numOfPrinter), "", clsVariable.LogFileExtName)
                         End If
 
-                        ' setPrintOrderTerminalCount is always 1 here, so each printer gets one
+                        ' printCopyCount is always 1 here, so each printer gets one
                         ' copy.
-                        For orderGroupPriceQTY = 0 To setPrintOrderTerminalCount - 1
-                            If POSJobOrderToDBFeature <> 0 Then
+                        For copyIndex = 0 To printCopyCount - 1
+                            If POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                                 ' With the database feature on, the job is stored along with the
                                 ' printer name instead of being printed.
                                 SavePrintJobOrderIntoDB(moveToTransID, moveToTransComID, moveToOrderID, orderFromComID, 1, 0, singlePrinterData.PrinterName(numOfPrinter), printerProperty, saleDate, False)
@@ -322,9 +322,9 @@ Partial Public Class POSPrintJobOrder
     Private Function SetFontForPrintJobOrder(ByVal fontType As Integer, ByVal defaultFont As Font) As Font
 
         Select Case fontType
-            Case 2
+            Case PrintJobOrder_Data.FONTTYPE_PRICESUMMARY
                 SetFontForPrintJobOrder = POSJobOrderPriceSummaryFont
-            Case 1
+            Case PrintJobOrder_Data.FONTTYPE_CUSTOMERSUMMARY
                 SetFontForPrintJobOrder = POSJobOrderCustomerSummaryFont
             Case Else
                 SetFontForPrintJobOrder = defaultFont

@@ -183,7 +183,7 @@ Partial Public Class POSPrintJobOrder
                             'ADDED END on 09-03-2012'
 
                             'ADDED on 20-06-2012'
-                            If FrontUtil.clsUtilData.POSJobOrderToDBFeature <> 0 Then
+                            If FrontUtil.clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                                 ' In database mode the ticket is stored with the
                                 ' OrderDetailIDs it covers instead of being printed. The array
                                 ' is then emptied so the next ticket starts with none.
@@ -254,7 +254,7 @@ Partial Public Class POSPrintJobOrder
 
                             ' Printer checks run only when printing directly. In database mode
                             ' the printer name is stored as is, even if it is not installed.
-                            If FrontUtil.clsUtilData.POSJobOrderToDBFeature = 0 Then
+                            If FrontUtil.clsUtilData.POSJobOrderToDBFeature = JobOrderToDBFeature_Data.NoneFeature Then
                                 'prepare to change default printer for print job order'
                                 pdocJobOrder.PrinterSettings.PrinterName = jobOrderPrinterName
 
@@ -339,7 +339,7 @@ Partial Public Class POSPrintJobOrder
                                     Call GenerateJobOrderForHeaderOrFooter(clsVariable, dtJobOrderFooter, False, 0)
                                 End If
 
-                                If FrontUtil.clsUtilData.POSJobOrderToDBFeature <> 0 Then
+                                If FrontUtil.clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
 
                                     '#ADDED on 25-11-2010'
                                     Call SavePrintJobOrderIntoDB(transID, transComID, orderIDToUpdateSaveOrderID, orderFromComID, curForPrintKDSType,
@@ -400,7 +400,7 @@ Partial Public Class POSPrintJobOrder
                                     Call GenerateJobOrderForHeaderOrFooter(clsVariable, dtJobOrderFooter, False, 0)
                                 End If
 
-                                If FrontUtil.clsUtilData.POSJobOrderToDBFeature <> 0 Then
+                                If FrontUtil.clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                                     Call SavePrintJobOrderIntoDB(transID, transComID, orderIDToUpdateSaveOrderID, orderFromComID, curForPrintKDSType,
                                                              jobOrderPrevPrinterID, jobOrderPrinterName, jobOrderPrinterProperty, saleDate, True)
 
@@ -517,7 +517,7 @@ Partial Public Class POSPrintJobOrder
                     End Select
                     'Added on 21-06-2010'
 
-                    If FrontUtil.clsUtilData.POSJobOrderToDBFeature <> 0 Then
+                    If FrontUtil.clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                         ' IDs are collected only for database mode, where they are saved with
                         ' the ticket that contains them.
                         Call InsertOrderIDToSaveOrderID(dv(ordRowCount)("OrderDetailID"), orderIDToUpdateSaveOrderID)
@@ -541,7 +541,7 @@ Partial Public Class POSPrintJobOrder
                 printedForPrintKDSType = dv(ordRowCount)("ForPrintKDSType")
 
             ElseIf curForPrintKDSType = 2 And curForPrintKDSType <> dv(ordRowCount)("ForPrintKDSType") Then
-                If FrontUtil.clsUtilData.POSJobOrderToDBFeature <> 0 Then
+                If FrontUtil.clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                     Call SavePrintJobOrderIntoDB(transID, transComID, orderIDToUpdateSaveOrderID, orderFromComID, curForPrintKDSType,
                                              jobOrderPrevPrinterID, jobOrderPrinterName, jobOrderPrinterProperty, saleDate, True)
 
@@ -569,7 +569,7 @@ Partial Public Class POSPrintJobOrder
                     FrontUtil.clsUtilData.WriteJobOrderToLogFile("Print Job Order To Printer : " & jobOrderPrinterName, "", clsVariable.LogFileExtName)
                 End If
 
-                If FrontUtil.clsUtilData.POSJobOrderToDBFeature <> 0 Then
+                If FrontUtil.clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                     Call SavePrintJobOrderIntoDB(transID, transComID, orderIDToUpdateSaveOrderID, orderFromComID, curForPrintKDSType,
                                                       jobOrderPrevPrinterID, jobOrderPrinterName, jobOrderPrinterProperty, saleDate, True)
 
@@ -599,7 +599,7 @@ Partial Public Class POSPrintJobOrder
         End If
 
         '2014-09-02
-        If FrontUtil.clsUtilData.POSJobOrderToDBFeature <> 0 And clsVariable.FromWebService = False Then
+        If FrontUtil.clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature And clsVariable.FromWebService = False Then
             Call SendMessageToFrontPrintManager(transID, transComID, orderFromComID, orderStaffID, tableID, "PrintJobOrder")
         End If
 

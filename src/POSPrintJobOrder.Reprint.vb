@@ -601,7 +601,7 @@ Partial Public Class POSPrintJobOrder
             End If
 
             'Update Table SynTransactionItem
-            If clsUtilData.POSJobOrderToDBFeature <> 0 And Not clsVariable.FromWebService Then 'POS Come from POS Interface
+            If clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature And Not clsVariable.FromWebService Then 'POS Come from POS Interface
                 ' The print manager is told only when the job-order-to-database feature is on
                 ' and the call did not come through the web service.
                 SendMessageToFrontPrintManager(transID, comID, orderFromComID, orderStaffID, tableID, "RePrintJobOrder")

@@ -54,7 +54,7 @@ Partial Public Class POSPrintJobOrder
         ' that case.
         If clsVariable.FromPrintManager Then
             msgText = "Submit Order For TransactionID = " & transID & " AND ComputerID = " & comID
-            If POSJobOrderToDBFeature <> 0 And POSComputerProperty("PrintToKitchen") = 2 Then
+            If POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature And POSComputerProperty("PrintToKitchen") = 2 Then
                 Return PrintJobOrderFromDBToPrinter(transID, comID, resultText)
             End If
         End If
@@ -648,7 +648,7 @@ Partial Public Class POSPrintJobOrder
                             KDS_PrintKDSOrderProcess(transID, comID, "", kdsProcessNo, 0, 0, POSComputerID, "", "", True, 1, kdsHeaderSaleModeForCheckPrintSummary, ForPrintKDSType.Summary, resultText)
 
                             'On (15-01-2018)
-                            If POSJobOrderToDBFeature <> 0 And Not clsVariable.FromWebService Then
+                            If POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature And Not clsVariable.FromWebService Then
                                 msgText = "SubmitAndPrintProduct : Print KDS Summary"
                                 SendMessageToFrontPrintManager(transID, comID, orderFromComID, orderStaffID, tableID, msgText)
                             End If

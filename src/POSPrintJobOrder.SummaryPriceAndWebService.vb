@@ -169,7 +169,7 @@ Partial Public Class POSPrintJobOrder
             DropTablePrintOrderDetailTemp(clsVariable.POSDBUtil, clsVariable.POSConn, orderFromComID)
             ' The front print manager is told of the reprint only when the job-order-to-database
             ' feature is on and the call did not come from the web service.
-            If clsUtilData.POSJobOrderToDBFeature <> 0 And Not clsVariable.FromWebService Then
+            If clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature And Not clsVariable.FromWebService Then
                 SendMessageToFrontPrintManager(transID, comID, orderFromComID, orderStaffID, tableID, "RePrintOrderSummaryPrice")
             End If
             resultText = ""

@@ -31,7 +31,7 @@ Partial Public Class POSPrintJobOrder
         Dim tmpOrderGroupID As Integer
         Dim tmpTotalForOrderPrice As Decimal
 
-        Dim strPrice As String
+        Dim labelText As String
         Dim tmpPriceString As String
         Dim tmpAmountString As String
         Dim tmpProductNameWithProductLink As String
@@ -415,7 +415,7 @@ Partial Public Class POSPrintJobOrder
 
             Select Case frontFunctionID
                 Case EnumFrontEndBackEndFunctionID.FunctionID_CancelOrder
-                    strPrice = FrontUtil.POSLanguageFunction.GetLanguageText(
+                    labelText = FrontUtil.POSLanguageFunction.GetLanguageText(
                 FrontUtil.EnumLanguageForm.TableAndMainForm,
                 FrontUtil.EnumMainFormLanguageTextIndex.PrintJobOrder_Summary_TotalForCancel,
                 "Total For Cancel ")
@@ -424,20 +424,20 @@ Partial Public Class POSPrintJobOrder
                     tmpPriceString = Format(tmpTotalForOrderPrice * -1, FrontUtil.clsUtilData.StringFormat_Price)
                 Case EnumFrontEndBackEndFunctionID.FunctionID_MoveOrder, EnumFrontEndBackEndFunctionID.FunctionID_MoveOrderTable
                     If isForMoveOrderFrom = True Then
-                        strPrice = FrontUtil.POSLanguageFunction.GetLanguageText(
+                        labelText = FrontUtil.POSLanguageFunction.GetLanguageText(
                                                     FrontUtil.EnumLanguageForm.TableAndMainForm,
                                                     FrontUtil.EnumMainFormLanguageTextIndex.PrintJobOrder_Summary_TotalForMove,
                                                     "Total For Move ")
                         tmpPriceString = Format(tmpTotalForOrderPrice * -1, FrontUtil.clsUtilData.StringFormat_Price)
                     Else
-                        strPrice = FrontUtil.POSLanguageFunction.GetLanguageText(
+                        labelText = FrontUtil.POSLanguageFunction.GetLanguageText(
                 FrontUtil.EnumLanguageForm.TableAndMainForm,
                 FrontUtil.EnumMainFormLanguageTextIndex.PrintJobOrder_Summary_TotalForOrder,
                 "Total For Order")
                         tmpPriceString = Format(tmpTotalForOrderPrice, FrontUtil.clsUtilData.StringFormat_Price)
                     End If
                 Case Else
-                    strPrice = FrontUtil.POSLanguageFunction.GetLanguageText(
+                    labelText = FrontUtil.POSLanguageFunction.GetLanguageText(
                   FrontUtil.EnumLanguageForm.TableAndMainForm,
                   FrontUtil.EnumMainFormLanguageTextIndex.PrintJobOrder_Summary_TotalForOrder,
                   "Total For Order")
@@ -446,7 +446,7 @@ Partial Public Class POSPrintJobOrder
 
 
             arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(
-                                             strPrice, "", tmpPriceString, EnumOrderColumnDetailType.OrderWithoutServeAndVATColumn, False, useFontType))
+                                             labelText, "", tmpPriceString, EnumOrderColumnDetailType.OrderWithoutServeAndVATColumn, False, useFontType))
 
             ' The blank separator and the final Total Price line appear only when some adjustment
             ' is non-zero; otherwise Sub Total is the last price line.
@@ -457,7 +457,7 @@ Partial Public Class POSPrintJobOrder
             End If
 
             '===== Print Subtotal Price
-            strPrice = FrontUtil.POSLanguageFunction.GetLanguageText(
+            labelText = FrontUtil.POSLanguageFunction.GetLanguageText(
                             FrontUtil.EnumLanguageForm.TableAndMainForm,
                             FrontUtil.EnumMainFormLanguageTextIndex.PrintJobOrder_Summary_SubTotalPrice,
                             "Sub Total Price")
@@ -466,17 +466,17 @@ Partial Public Class POSPrintJobOrder
             tmpPriceString = Format(transactionTotalPrice, FrontUtil.clsUtilData.StringFormat_Price)
 
             arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(
-                                             strPrice, "", tmpPriceString, EnumOrderColumnDetailType.OrderWithoutServeAndVATColumn, False, useFontType))
+                                             labelText, "", tmpPriceString, EnumOrderColumnDetailType.OrderWithoutServeAndVATColumn, False, useFontType))
             '===== Print Discount
             If discountPrice <> 0 Then
-                strPrice = FrontUtil.POSLanguageFunction.GetLanguageText(
+                labelText = FrontUtil.POSLanguageFunction.GetLanguageText(
                                 FrontUtil.EnumLanguageForm.TableAndMainForm,
                                 FrontUtil.EnumMainFormLanguageTextIndex.PrintJobOrder_Summary_Discount,
                                 "Discount")
                 tmpPriceString = Format(-discountPrice, FrontUtil.clsUtilData.StringFormat_Price)
 
                 arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(
-                                                     strPrice, "", tmpPriceString, EnumOrderColumnDetailType.OrderWithoutServeAndVATColumn, False, useFontType))
+                                                     labelText, "", tmpPriceString, EnumOrderColumnDetailType.OrderWithoutServeAndVATColumn, False, useFontType))
 
                 ' Discount prints negated and is taken off the caller's total, which goes back
                 ' changed through ByRef.
@@ -494,7 +494,7 @@ Partial Public Class POSPrintJobOrder
                         ' The label is the text, a space, the shop's service charge rate in
                         ' percent format and "%". The rate shown comes from the shop setting, not
                         ' from serviceCharge.
-                        strPrice = FrontUtil.POSLanguageFunction.GetLanguageText(
+                        labelText = FrontUtil.POSLanguageFunction.GetLanguageText(
                             FrontUtil.EnumLanguageForm.TableAndMainForm,
                             FrontUtil.EnumMainFormLanguageTextIndex.PrintJobOrder_Summary_ServiceCharge,
                             "ServiceCharge") & " " &
@@ -503,20 +503,20 @@ Partial Public Class POSPrintJobOrder
                         tmpPriceString = Format(serviceCharge, FrontUtil.clsUtilData.StringFormat_Price)
 
                         arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(
-                                         strPrice, "", tmpPriceString, EnumOrderColumnDetailType.OrderWithoutServeAndVATColumn, False, useFontType))
+                                         labelText, "", tmpPriceString, EnumOrderColumnDetailType.OrderWithoutServeAndVATColumn, False, useFontType))
                     End If
 
                     tmpVATexc = serviceChargeVAT + excludeVAT 'serviceChargeVAT (รวมติดลบไว้แล้ว) + excludeVAT (รวมติดลบไว้แล้ว)
                     ' ===== Print VAT
                     If tmpVATexc <> 0 Then
-                        strPrice = FrontUtil.POSLanguageFunction.GetLanguageText(
+                        labelText = FrontUtil.POSLanguageFunction.GetLanguageText(
                             FrontUtil.EnumLanguageForm.TableAndMainForm,
                             FrontUtil.EnumMainFormLanguageTextIndex.PrintJobOrder_Summary_VAT,
                             "VAT")
                         tmpPriceString = Format(tmpVATexc, FrontUtil.clsUtilData.StringFormat_Price)
 
                         arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(
-                                                         strPrice, "", tmpPriceString, EnumOrderColumnDetailType.OrderWithoutServeAndVATColumn, False, useFontType))
+                                                         labelText, "", tmpPriceString, EnumOrderColumnDetailType.OrderWithoutServeAndVATColumn, False, useFontType))
 
                     End If
 
@@ -524,7 +524,7 @@ Partial Public Class POSPrintJobOrder
                     ' ===== Print Service Charge
                     tmpVATexc = serviceCharge + serviceChargeVAT
                     If tmpVATexc <> 0 Then
-                        strPrice = FrontUtil.POSLanguageFunction.GetLanguageText(
+                        labelText = FrontUtil.POSLanguageFunction.GetLanguageText(
                             FrontUtil.EnumLanguageForm.TableAndMainForm,
                             FrontUtil.EnumMainFormLanguageTextIndex.PrintJobOrder_Summary_ServiceCharge,
                             "ServiceCharge") & " " &
@@ -533,20 +533,20 @@ Partial Public Class POSPrintJobOrder
                         tmpPriceString = Format(tmpVATexc, FrontUtil.clsUtilData.StringFormat_Price)
 
                         arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(
-                                         strPrice, "", tmpPriceString, EnumOrderColumnDetailType.OrderWithoutServeAndVATColumn, False, useFontType))
+                                         labelText, "", tmpPriceString, EnumOrderColumnDetailType.OrderWithoutServeAndVATColumn, False, useFontType))
                     End If
 
                     ' Print Product Level Exclude VAT
                     tmpVATexc = excludeVAT
                     If tmpVATexc <> 0 Then
-                        strPrice = FrontUtil.POSLanguageFunction.GetLanguageText(
+                        labelText = FrontUtil.POSLanguageFunction.GetLanguageText(
                             FrontUtil.EnumLanguageForm.TableAndMainForm,
                             FrontUtil.EnumMainFormLanguageTextIndex.PrintJobOrder_Summary_VAT,
                             "VAT")
                         tmpPriceString = Format(tmpVATexc, FrontUtil.clsUtilData.StringFormat_Price)
 
                         arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(
-                                                         strPrice, "", tmpPriceString, EnumOrderColumnDetailType.OrderWithoutServeAndVATColumn, False, useFontType))
+                                                         labelText, "", tmpPriceString, EnumOrderColumnDetailType.OrderWithoutServeAndVATColumn, False, useFontType))
 
                     End If
 
@@ -564,14 +564,14 @@ Partial Public Class POSPrintJobOrder
                             FrontUtil.clsUtilData.POSNoDigitForRoundingDecimal)
 
             If discountPrice <> 0 Or serviceCharge <> 0 Or serviceChargeVAT <> 0 Or excludeVAT <> 0 Then
-                strPrice = FrontUtil.POSLanguageFunction.GetLanguageText(
+                labelText = FrontUtil.POSLanguageFunction.GetLanguageText(
                FrontUtil.EnumLanguageForm.TableAndMainForm,
                FrontUtil.EnumMainFormLanguageTextIndex.PrintJobOrder_Summary_TotalPrice,
                "Total Price")
                 tmpPriceString = Format(transactionTotalPrice, FrontUtil.clsUtilData.StringFormat_Price)
 
                 arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(
-                        strPrice, "", tmpPriceString, EnumOrderColumnDetailType.OrderWithoutServeAndVATColumn, False, useFontType))
+                        labelText, "", tmpPriceString, EnumOrderColumnDetailType.OrderWithoutServeAndVATColumn, False, useFontType))
 
             End If
 

@@ -18,7 +18,7 @@ Partial Public Class POSPrintJobOrder
                                                             ByVal listOfPrinterName As String, ByVal reprintHeader As String, ByVal reprintReason As String, ByVal noSubmitOrder As Integer, ByVal frontFunctionID As Integer, _
                                                             ByVal isFromTempTable As Boolean, ByVal printDateTime As Date, ByVal orderFromComID As Integer, ByVal dtJobOrderHeader As DataTable, ByVal dtJobOrderFooter As DataTable, _
                                                             ByVal saleDate As Date, ByVal isForPrintCheckerSummary As Boolean, ByVal dataFromDepositOrder As Boolean)
-        Dim isPrintNormalSummaryPrice As Boolean
+        Dim isDisplayAmountFirst As Boolean
         Dim orderDetailID As Integer
         Dim printerID As Integer
         Dim isNotSamePrinterAndIsInThatCondition As Boolean
@@ -28,7 +28,7 @@ Partial Public Class POSPrintJobOrder
         Dim dtForMoveOrderFrom As DataTable
         Dim rowIndex, colIndex, isIncludeComment, printOrderNoPaymentTime As Integer
         Dim listOfSaveOrderID() As Integer
-        Dim isCheckAndNormalPrint As Boolean
+        Dim isDisplayPrice As Boolean
         Dim orderIDText As String
         Dim printText As String
         Dim printSubText As String
@@ -36,14 +36,14 @@ Partial Public Class POSPrintJobOrder
         Dim isValid As Boolean
         Dim isPrintSpaceBetweenOrder As Boolean
         Dim isIncludeDetailComment As Boolean
-        Dim printerNameInEachList() As String
-        Dim printerName As String
+        Dim printerListAndProperty() As String
+        Dim printerProperty As String
         Dim listOfPrintJobOrderSummaryProperty As List(Of JobOrderSummaryPrinterListProperty_Data)
         Dim oneOrderSummaryPrinterListProperty As JobOrderSummaryPrinterListProperty_Data
         Dim jobOrderSummaryPrintProperty As JobOrderSummaryPrintProperty_Data
         Dim programPropertyValue As Integer
-        Dim orderPrintLocation As Integer
-        Dim numOldCategoryNo As Integer
+        Dim useFontType As Integer
+        Dim currentOrderGroupID As Integer
         Dim oldFlexibleProductID As Integer
 
         'initial program property value
@@ -51,12 +51,12 @@ Partial Public Class POSPrintJobOrder
             ' Property 44 controls the checker slip and property 59 controls the customer slip. A
             ' value of 0 skips the whole slip, including the submit count update at the end.
             programPropertyValue = ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramPropertyFunction.ProgramProperty.PrintInquiryOrder, 0)
-            ' The location value is passed to the footer and detail generators, so the checker
-            ' slip and customer slip can lay out differently.
-            orderPrintLocation = 2
+            ' The font type is passed to the footer and detail generators, so the checker slip and
+            ' customer slip each print in their own font.
+            useFontType = PrintJobOrder_Data.FONTTYPE_PRICESUMMARY
         Else
             programPropertyValue = ProgramPropertyFunction.GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramPropertyFunction.ProgramProperty.PrintProductPriceForCustomer, 0)
-            orderPrintLocation = 1
+            useFontType = PrintJobOrder_Data.FONTTYPE_CUSTOMERSUMMARY
         End If
 
         If programPropertyValue = 0 Then
@@ -75,24 +75,24 @@ Partial Public Class POSPrintJobOrder
         jobOrderSummaryPrintProperty = JobOrderSummaryPrintProperty_Data.SetJobOrderSummaryPropertyForPrint(listOfPrinterName)
 
         ' The part before the first colon is the printer list and the part after it is the printer
-        ' name. For example, "A:B" gives list "A" and printer name "B", and anything after a
+        ' property. For example, "A:B" gives list "A" and property "B", and anything after a
         ' second colon is dropped. The summary print property above was built from the unsplit
         ' string.
-        printerNameInEachList = Split(listOfPrinterName, ":")
+        printerListAndProperty = Split(listOfPrinterName, ":")
         'user can add AutorunNo to printAtPrinter to specify which paper width will be used for printing
         'The following structure will be used in this convention, i.e.,
         'PrintAtPrinter = name of the printer + AutorunNo
-        If printerNameInEachList.Length > 1 Then
-            'if user add autorun no, we also get printerName
-            printerName = printerNameInEachList(1)
+        If printerListAndProperty.Length > 1 Then
+            'if user add autorun no, we also get printerProperty
+            printerProperty = printerListAndProperty(1)
 
             ' jobOrderProperty sets the paper width, header printer name and spacing used by every
             ' printer in this call.
-            jobOrderProperty = JobOrderProperty_Data.SetJobOrderPrinterPropertyForPrint(defaultJobOrderPaperWidth, printerName)
-            listOfPrinterName = printerNameInEachList(0)
+            jobOrderProperty = JobOrderProperty_Data.SetJobOrderPrinterPropertyForPrint(defaultJobOrderPaperWidth, printerProperty)
+            listOfPrinterName = printerListAndProperty(0)
         Else
             'use default paper width
-            printerName = ""
+            printerProperty = ""
             jobOrderProperty = New JobOrderProperty_Data(defaultJobOrderPaperWidth)
         End If
         'convert listOfPrinterName list to list of summary property
@@ -125,7 +125,7 @@ Partial Public Class POSPrintJobOrder
 
             For rowIndex = 0 To dtGetOrder.Rows.Count - 1
                 ' Builds a comma list of IDs for the SQL calls. For example, orders 12 and 15 give
-                ' "12, 15" once the trailing ", " is cut at 129.
+                ' "12, 15" once the trailing ", " is cut below.
                 orderIDText &= dtGetOrder.Rows(rowIndex)("OrderDetailID") & ", "
                 InsertOrderIDToSaveOrderID(CInt(dtGetOrder.Rows(rowIndex)("OrderDetailID")), listOfSaveOrderID)
             Next
@@ -143,9 +143,9 @@ Partial Public Class POSPrintJobOrder
                 orderIDText = Mid(orderIDText, 1, Len(orderIDText) - 2)
             End If
 
-            isCheckAndNormalPrint = False
+            isDisplayPrice = False
             Select Case programPropertyValue
-                Case 3
+                Case PRINTSUMMARYPRICE_DISPLAYASPRINTTOKITCHEN
                     Dim assignPrinterIDInfo As String
 
                     ' The returned IDs are pasted into a DataTable filter expression. They must
@@ -202,7 +202,7 @@ Partial Public Class POSPrintJobOrder
                     For rowIndex = 0 To dtGetOrder.Rows.Count - 1
                         ' The For bound is fixed when the loop starts, but RemoveAt below shrinks
                         ' the table. This guard stops the index from running past the remaining
-                        ' rows. The same applies to the guards at 173, 191 and 290.
+                        ' rows. The same applies to the other guards of this kind.
                         If rowIndex >= dtGetOrder.Rows.Count Then
                             Exit For
                         End If
@@ -229,24 +229,23 @@ Partial Public Class POSPrintJobOrder
 
                 Case Else
 
-                    ' Mode mapping: 2 and 5 skip the transaction totals. 4 and 5 print the normal
-                    ' summary price. So 1 gives totals only, 4 gives both, 5 gives only the normal
-                    ' price, and 2 gives neither.
+                    ' Modes 2 and 5 show amounts only, without prices or the transaction totals.
+                    ' Modes 4 and 5 put the amount first.
                     Select Case programPropertyValue
-                        Case 2, 5
-                            isCheckAndNormalPrint = False
+                        Case PRINTSUMMARYPRICE_DISPLAYONLYAMOUNT, PRINTSUMMARYPRICE_DISPLAYONLYAMOUNT_AMOUNTFIRST
+                            isDisplayPrice = False
                         Case Else
-                            isCheckAndNormalPrint = True
+                            isDisplayPrice = True
                     End Select
 
                     Select Case programPropertyValue
-                        Case 4, 5
-                            isPrintNormalSummaryPrice = True
+                        Case PRINTSUMMARYPRICE_DISPLAYPRICE_AMOUNTFIRST, PRINTSUMMARYPRICE_DISPLAYONLYAMOUNT_AMOUNTFIRST
+                            isDisplayAmountFirst = True
                         Case Else
-                            isPrintNormalSummaryPrice = False
+                            isDisplayAmountFirst = False
                     End Select
 
-                    If isCheckAndNormalPrint = True Then
+                    If isDisplayPrice = True Then
                         dtTransactionDetail = POSDBSQLFront.POSManageTransaction.GetTransactionDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, isFromTempTable)
                         If dtTransactionDetail.Rows.Count <> 0 Then
                             serviceCharge = dtTransactionDetail.Rows(0)("ServiceCharge")
@@ -281,7 +280,7 @@ Partial Public Class POSPrintJobOrder
 
                     ' Function 0 reads the current submit count from the database, and 14 and 15
                     ' keep the value passed in. Function 17 sets -1, which suppresses the "Order
-                    ' No." line at 471 and the count suffix on the queue header.
+                    ' No." line below and the count suffix on the queue header.
                     Select Case frontFunctionID
                         Case 0
                             noSubmitOrder = JobOrderSQL.GetNoOfSubmitOrderFromTransaction(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, isFromTempTable)
@@ -292,7 +291,7 @@ Partial Public Class POSPrintJobOrder
             End Select
 
             ' With no order IDs, an empty table is used. In modes other than 3 this makes the slip
-            ' invalid at 321, so nothing is printed.
+            ' invalid below, so nothing is printed.
             If orderIDText = "" Then
                 'for handle customer name text that print in summary price
                 dtGetOrderForPrint = New DataTable
@@ -324,9 +323,9 @@ Partial Public Class POSPrintJobOrder
 
                 'keep order for print summary price of move order from
                 Select Case frontFunctionID
-                    Case 10, 13
+                    Case EnumFrontEndBackEndFunctionID.FunctionID_MoveOrder, EnumFrontEndBackEndFunctionID.FunctionID_MoveOrderTable
                         ' The copy is taken before header rows are removed and names are prefixed,
-                        ' so the move-order-from summary at 674 works on the full result.
+                        ' so the move-order-from summary below works on the full result.
                         dtForMoveOrderFrom = dtGetOrderForPrint.Copy
                 End Select
 
@@ -349,7 +348,7 @@ Partial Public Class POSPrintJobOrder
                 pRoMiSeUtil.pRoMiSeUtil.SetProductNameBySaleMode(dtGetOrderForPrint, "ProductName", "PrefixTextPrinting")
 
                 Select Case programPropertyValue
-                    Case 3
+                    Case PRINTSUMMARYPRICE_DISPLAYASPRINTTOKITCHEN
                         ' Combining is done only in mode 3 and only when each added amount creates
                         ' a new record.
                         If IsCombineProduct And clsUtilData.POSAmountWhenAddOrderType = clsUtilData.AddAmountOrderType.AddNewRecord Then
@@ -363,7 +362,7 @@ Partial Public Class POSPrintJobOrder
             Select Case programPropertyValue
                 ' Mode 3 prints from dtGetOrder, so its row count decides validity. The other
                 ' modes print from dtGetOrderForPrint.
-                Case 3
+                Case PRINTSUMMARYPRICE_DISPLAYASPRINTTOKITCHEN
                     If dtGetOrder.Rows.Count = 0 Then
                         isValid = False
                     Else
@@ -505,7 +504,7 @@ Partial Public Class POSPrintJobOrder
                         ' number and date footer stay. In other modes the cancel time, staff name
                         ' and reason are printed, and that footer is skipped.
                         Select Case programPropertyValue
-                            Case 3
+                            Case PRINTSUMMARYPRICE_DISPLAYASPRINTTOKITCHEN
                                 isIncludeDetailComment = True
                             Case Else
                                 printText = POSLanguageFunction.GetLanguageText(25, 13, "Cancel Time:") & " " & pRoMiSeUtil.pRoMiSeUtil.FormatDateTimeForDisplay(printDateTime, clsUtilData.StringFormat_PrintReceiptDateTime, clsUtilData.CurrentCultureString)
@@ -626,9 +625,9 @@ Partial Public Class POSPrintJobOrder
                 End If
 
                 Select Case programPropertyValue
-                    Case 3
+                    Case PRINTSUMMARYPRICE_DISPLAYASPRINTTOKITCHEN
                         '@6 - 7 => print the list of order detail in each list of category and subcate name of job order
-                        numOldCategoryNo = 0
+                        currentOrderGroupID = 0
                         oldFlexibleProductID = 0
                         ' Sorting keeps the rows of one OrderGroupID and OrderLinkID together. A
                         ' flexible package header is printed once on each printer's slip each time
@@ -664,7 +663,7 @@ Partial Public Class POSPrintJobOrder
 
                                 'print category for flexible package
                                 GenerateJobOrderForFlexibleProductHeader(selectDataView, CInt(selectDataView(rowIndex)("OrderLinkID")), _
-                                                                         dtGetCustomerPriceAndDiscount, False, True, numOldCategoryNo)
+                                                                         dtGetCustomerPriceAndDiscount, False, True, currentOrderGroupID)
                                 oldFlexibleProductID = CInt(selectDataView(rowIndex)("OrderLinkID"))
                             End If
                             ' Types 6 and 7 are skipped only after the flexible header check
@@ -678,17 +677,17 @@ Partial Public Class POSPrintJobOrder
                             Select Case selectDataView(rowIndex)("DurationTime")
                                 Case 0
                                     GenerateJobOrderForNormalProduct(transSaleMode, selectDataView(rowIndex), dtGetOrderForPrint, dtGetCustomerPriceAndDiscount, tableNo, _
-                                                                     False, True, orderPrintLocation, numOldCategoryNo)
+                                                                     False, True, useFontType, currentOrderGroupID)
                                 Case Else
-                                    GenerateJobOrderForSpaProduct(selectDataView(rowIndex), New DataTable, dtGetOrderForPrint, dtGetCustomerPriceAndDiscount, False, orderPrintLocation)
+                                    GenerateJobOrderForSpaProduct(selectDataView(rowIndex), New DataTable, dtGetOrderForPrint, dtGetCustomerPriceAndDiscount, False, useFontType)
                             End Select
                         Next
 
                     Case Else
 
                         '@7 => print the list of order header in each type with set print summary price
-                        GenerateProductAndPriceDetailForPrintSummaryPrice(frontFunctionID, jobOrderSummaryPrintProperty, orderPrintLocation, _
-                                                                   IsCombineProduct, isCheckAndNormalPrint, isPrintNormalSummaryPrice, False, dtGetOrderForPrint, dtGetCustomerPriceAndDiscount, _
+                        GenerateProductAndPriceDetailForPrintSummaryPrice(frontFunctionID, jobOrderSummaryPrintProperty, useFontType, _
+                                                                   IsCombineProduct, isDisplayPrice, isDisplayAmountFirst, False, dtGetOrderForPrint, dtGetCustomerPriceAndDiscount, _
                                                                    discountAmount, serviceCharge, serviceChargeVAT, excludeVATAmount, totalAmount)
 
                 End Select
@@ -698,7 +697,7 @@ Partial Public Class POSPrintJobOrder
                 ' lines of type 7 are loaded, and a DBNull line prints blank.
                 If dtJobOrderFooter.Rows.Count <> 0 Then
                     '@8 => print the footer of job order
-                    GenerateJobOrderForHeaderOrFooter(clsVariable, dtJobOrderFooter, False, orderPrintLocation)
+                    GenerateJobOrderForHeaderOrFooter(clsVariable, dtJobOrderFooter, False, useFontType)
                 Else
                     '@8 => print the footer of job order
                     dtGetOrderForPrint = JobOrderSQL.GetSummaryPriceHeaderFooter(clsVariable.POSDBUtil, clsVariable.POSConn, clsUtilData.POSShopID, 7)
@@ -708,7 +707,7 @@ Partial Public Class POSPrintJobOrder
                         Else
                             printText = ""
                         End If
-                        arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(printText, "", "", 1, False, orderPrintLocation))
+                        arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(printText, "", "", 1, False, useFontType))
                     Next
                 End If
 
@@ -744,7 +743,7 @@ Partial Public Class POSPrintJobOrder
                             If clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                                 'save data to print job order table in the server
                                 SavePrintJobOrderIntoDB(transID, transComID, listOfSaveOrderID, orderFromComID, 1, 0, _
-                                                         oneOrderSummaryPrinterListProperty.PrinterName(rowIndex), printerName, saleDate, False)
+                                                         oneOrderSummaryPrinterListProperty.PrinterName(rowIndex), printerProperty, saleDate, False)
                             Else
                                 PrintJobOrderToPrinter(True, False)
                             End If
@@ -757,13 +756,13 @@ Partial Public Class POSPrintJobOrder
                 arrayPOSOrderToPrint.Clear()
 
                 ' The move-order-from summary runs after the buffer is cleared, and only for
-                ' functions 10 and 13 in modes that fetch totals. It is given the original comment
+                ' the two move-order functions in modes that fetch totals. It is given the original comment
                 ' table, not this printer's copy.
-                If isCheckAndNormalPrint = True Then
+                If isDisplayPrice = True Then
                     Select Case frontFunctionID
-                        Case 10, 13
-                            GenerateAndPrintSummaryPriceForMoveOrderFrom(orderPrintLocation, jobOrderSummaryPrintProperty, listOfPrintJobOrderSummaryProperty, printerName, _
-                                                                             IsCombineProduct, isPrintNormalSummaryPrice, transID, transComID, _
+                        Case EnumFrontEndBackEndFunctionID.FunctionID_MoveOrder, EnumFrontEndBackEndFunctionID.FunctionID_MoveOrderTable
+                            GenerateAndPrintSummaryPriceForMoveOrderFrom(useFontType, jobOrderSummaryPrintProperty, listOfPrintJobOrderSummaryProperty, printerProperty, _
+                                                                             IsCombineProduct, isDisplayAmountFirst, transID, transComID, _
                                                                              listOfSaveOrderID, dtForMoveOrderFrom, dtCommentForSummary, memberCode, orderStaffName, frontFunctionID, _
                                                                              isFromTempTable, printDateTime, orderFromComID, dtJobOrderHeader, dtJobOrderFooter, saleDate, isForPrintCheckerSummary, dataFromDepositOrder)
                     End Select
@@ -775,7 +774,7 @@ Partial Public Class POSPrintJobOrder
             ' After all printers are done, the submit count of the transaction is raised once. The
             ' customer summary pass always updates it. The checker pass updates it only when
             ' property 59 is 0, so when both slips run the count goes up only once. A slip
-            ' disabled at 63 never reaches this point.
+            ' turned off at the start never reaches this point.
             Case 0
                 programPropertyValue = 0
                 If isForPrintCheckerSummary = True Then
