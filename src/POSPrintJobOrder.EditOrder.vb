@@ -48,14 +48,6 @@ Partial Public Class POSPrintJobOrder
 
         'Check Auto Get Order Detail By QuantityOfAutoGetOrderDetail Or Not
         Dim quantityOfAutoGetOrderDetail As Integer = GetProgramPropertyValue(POSProgramPropertyList, 26, 0)
-        Dim printColor As Integer
-        Dim editStaff As String = editStaffName
-
-        If printRedColor = True Then
-            printColor = 1
-        Else
-            printColor = 0
-        End If
 
         Dim transactionQueueNo As String
         ' A bar shop order placed at a table prints no queue number.
@@ -171,7 +163,7 @@ Partial Public Class POSPrintJobOrder
                     computerName = ""
                 End If
 
-                GenerateJobOrderHeader(1, currentDateTime, orderNumber, editStaff, reprintHeaderText, New DataTable, New DataTable, tableNo, allTableNo, noCustomer, computerName, "", customerName, transactionQueueNo, billReferenceNo, (printColor <> 0), dtTemp.Rows(0).Item("PrintRecordNo"))
+                GenerateJobOrderHeader(1, currentDateTime, orderNumber, editStaffName, reprintHeaderText, New DataTable, New DataTable, tableNo, allTableNo, noCustomer, computerName, "", customerName, transactionQueueNo, billReferenceNo, printRedColor, dtTemp.Rows(0).Item("PrintRecordNo"))
 
                 ' When the quantity changed, two lines are printed: the product name on its own,
                 ' then a "changed from old to new" line.
@@ -182,7 +174,7 @@ Partial Public Class POSPrintJobOrder
                     strProductName = dtTemp.Rows(0).Item("ProductName")
                     sText = " "
 
-                    arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(strProductName, sText, 1, (printColor <> 0)))
+                    arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(strProductName, sText, 1, printRedColor))
 
                     sText = "  " & GetLanguageText(25, 6, "เปลี่ยนจำนวนจาก") & " " & Format(dtTemp.Rows(0).Item("Amount"), StringFormat_Amount) & " " &
                     GetLanguageText(25, 7, "เป็น") & " " & Format(newAmount, StringFormat_Amount)
@@ -205,7 +197,7 @@ Partial Public Class POSPrintJobOrder
                         sText = sText & " "
                     Loop
 
-                    arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(sText & strProductName, "", 1, (printColor <> 0)))
+                    arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(sText & strProductName, "", 1, printRedColor))
                 End If
 
                 'save order id ของ order นั้น เพื่อการ save productstatus usage
@@ -216,7 +208,7 @@ Partial Public Class POSPrintJobOrder
 
                 ' Order comments are generated with the amount stored on the row before the edit,
                 ' not newAmount.
-                GenerateJobOrderForOrderComment(dtTemp.Rows(0).Item("OrderDetailID"), dtTemp.Rows(0).Item("Amount"), dtReturnComment, (printColor <> 0), False)
+                GenerateJobOrderForOrderComment(dtTemp.Rows(0).Item("OrderDetailID"), dtTemp.Rows(0).Item("Amount"), dtReturnComment, printRedColor, False)
 
                 'Add String For Edit Comment
                 If Trim(strComment) <> "" Then
@@ -224,7 +216,7 @@ Partial Public Class POSPrintJobOrder
                     ' with "   ***" and uses line type 4.
                     Dim strProductName As String = "   ***" & strComment
 
-                    arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(strProductName, "", 4, (printColor <> 0)))
+                    arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(strProductName, "", 4, printRedColor))
                 End If
             End If
 

@@ -222,7 +222,7 @@ Partial Public Class POSPrintJobOrder
 
         Dim tempString As String
         Dim bolEditWithPromotionCard As Boolean
-        Dim selectJobOrderPrintType As Integer
+        Dim deliveryForPrintKDSType As Integer
 
         ' Promotion-card editing applies only to data read from the main tables with sale mode
         ' 4. Only then is the deposit detail loaded for printing; otherwise
@@ -269,7 +269,7 @@ Partial Public Class POSPrintJobOrder
                 If clsVariable.JobOrderPrintForm = JobOrderPrintFormat.Full Then 'Print Melnevex Job Order ให้เฉพาะบางเมนูรายการอาหาร
                     If clsVariable.MelnevexPrintDeliveryConfig.IsThisSaleModePrintMelnevexDelivery(transSaleMode) Then
                         strConfigList = clsVariable.MelnevexPrintDeliveryConfig.DeliveryPrinterIDForJobOrder
-                        selectJobOrderPrintType = 2
+                        deliveryForPrintKDSType = POSTypeClass.KDSType.ForDelivery
                     End If
                 End If
         End Select
@@ -290,8 +290,7 @@ Partial Public Class POSPrintJobOrder
         End If
 
         'Get table name merge
-        Dim tmpShopType As MainSystemForCompany = FrontUtil.clsUtilData.POSMainSystemCompany
-        Select Case tmpShopType
+        Select Case FrontUtil.clsUtilData.POSMainSystemCompany
             Case MainSystemForCompany.RestaurantType
                 strMergeTableNo = GetAllTableNoForMergeTable(transID, comID)
             Case Else
@@ -447,7 +446,7 @@ Partial Public Class POSPrintJobOrder
             ' safe to repeat.
             While bolIsLoopSuccess = False
                 Try
-                    JobOrderSQL.InsertAllTransactionDataIntoPrinterDetailTemp(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, strOrderID, arrayPromotionDetailType, isFromTempTable, 0, "", 0, False, bolEditWithPromotionCard, orderFromComID, strConfigList, selectJobOrderPrintType)
+                    JobOrderSQL.InsertAllTransactionDataIntoPrinterDetailTemp(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, strOrderID, arrayPromotionDetailType, isFromTempTable, 0, "", 0, False, bolEditWithPromotionCard, orderFromComID, strConfigList, deliveryForPrintKDSType)
                     If clsVariable.JobOrderPrintForm = JobOrderPrintFormat.Full Then
                         If clsVariable.MelnevexPrintDeliveryConfig.IsThisSaleModePrintMelnevexDelivery(transSaleMode) Then
                             JobOrderSQL.CheckAndRemoveNotPrintMelnevexDeliveryInPrinterDetailTemp(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, isFromTempTable, clsUtilData.POSShopID)
@@ -484,14 +483,14 @@ Partial Public Class POSPrintJobOrder
             ' Delivery print rows lose their prefix and print group here. This must stay
             ' before the SetProductNameBySaleMode calls, which use PrefixTextPrinting as the
             ' prefix column.
-            If selectJobOrderPrintType = 2 Then 'Update KDS Printer apply
-                DataRowOrder = dtOrderForPrint.Select("ForPrintKDSType = " & selectJobOrderPrintType)
+            If deliveryForPrintKDSType = POSTypeClass.KDSType.ForDelivery Then 'Update KDS Printer apply
+                DataRowOrder = dtOrderForPrint.Select("ForPrintKDSType = " & deliveryForPrintKDSType)
                 For j = 0 To DataRowOrder.Length - 1
                     DataRowOrder(j)("PrefixTextPrinting") = ""
                     DataRowOrder(j)("PrintGroup") = 0 'Set no print group = 0
                 Next
 
-                DataRowOrder = dtOrderNoForPrint.Select("ForPrintKDSType = " & selectJobOrderPrintType)
+                DataRowOrder = dtOrderNoForPrint.Select("ForPrintKDSType = " & deliveryForPrintKDSType)
                 For j = 0 To DataRowOrder.Length - 1
                     DataRowOrder(j)("PrefixTextPrinting") = ""
                 Next

@@ -128,8 +128,7 @@ Partial Public Class POSPrintJobOrder
                     Return False
                 End If
 
-                Dim pt_OrderStaffID As Integer = selectStaffFromTableOrder.OrderStaffID
-                orderStaffID = pt_OrderStaffID
+                orderStaffID = selectStaffFromTableOrder.OrderStaffID
 
                 If jobOrderFormat.NotPrintOrderStaffCode Then
                     orderStaffFullNameWithCode = selectStaffFromTableOrder.OrderStaffFirstName
@@ -296,12 +295,10 @@ Partial Public Class POSPrintJobOrder
             Case POSTypeClass.SaleMode.DepositSaleMode
                 transDepositPrinterIDList = DepositSaleMode_ConfigSetting.PrinterIDForJobOrder
             Case Else
-                Dim emptyDepositPrinterIDList(-1) As String
-                transDepositPrinterIDList = emptyDepositPrinterIDList
+                transDepositPrinterIDList = New String() {}
         End Select
 
-        Dim emptyDeliveryPrinterIDList(-1) As String
-        Dim deliveryPrinterIDList() As String = emptyDeliveryPrinterIDList
+        Dim deliveryPrinterIDList() As String = New String() {}
         Dim deliveryForPrintKDSType As Integer = 0
         ' The same condition is tested again after the insert to remove delivery rows that should
         ' not print.
@@ -320,7 +317,7 @@ Partial Public Class POSPrintJobOrder
         End If
         ' Must start empty: the length checks and ReDim Preserve below depend on it.
         Dim arrKDSHeaderForUpdate() As Integer = {}
-        Dim newDetailByOrderBookNo As String = ""
+        Dim refreshKDSID As String = ""
         Dim kdsHeaderSaleModeForCheckPrintSummary As Integer = 0
         Dim parentIDNoteFreeProductList As String = ""
         ' HasCheckerSystem 1 or 2 creates checker numbers and 3 creates KDS records. Any other
@@ -337,24 +334,24 @@ Partial Public Class POSPrintJobOrder
                 ' With skipPrintOrder no KDS records are created, so arrKDSHeaderForUpdate stays
                 ' empty and the KDS redirect and summary at the end are skipped.
                 If Not skipPrintOrder Then 'On:25-07-2019
-                    Dim arrDetailByNewOrder(-1) As Integer
-                    Dim newDetailOrderIDByOrderBook As String = strOrderDetailID
+                    Dim existingKDSProcessID(-1) As Integer
+                    Dim orderIDForKDS As String = strOrderDetailID
                     isThisExecuteFromWebServiceAutoSend = False
                     ' Only the first KDS sale-mode row matching this sale mode with
                     ' InsertKDSWhenAddOrder = 1 counts. It narrows the IDs to those not yet in KDS
-                    ' and fills arrDetailByNewOrder. Otherwise every submitted ID is sent to KDS.
+                    ' and fills existingKDSProcessID. Otherwise every submitted ID is sent to KDS.
                     For i As Short = 0 To POSKDSSaleModeProperty.Rows.Count - 1
                         If POSKDSSaleModeProperty.Rows(i)("SaleMode") = transactionSaleMode And _
                             POSKDSSaleModeProperty.Rows(i)("InsertKDSWhenAddOrder") = 1 Then
-                            newDetailOrderIDByOrderBook = JobOrderSQL.GetOrderIDNotAlreadyInKDSOrderProcessDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, strOrderDetailID, arrDetailByNewOrder)
+                            orderIDForKDS = JobOrderSQL.GetOrderIDNotAlreadyInKDSOrderProcessDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, strOrderDetailID, existingKDSProcessID)
                             isThisExecuteFromWebServiceAutoSend = True
                             Exit For
                         End If
                     Next
-                    POSOrderProcessSQL.POSOrderProcessSQL.KDS_InsertPrintOrderIntoOrderKDSProcessDetailFront(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, newDetailOrderIDByOrderBook, _
+                    POSOrderProcessSQL.POSOrderProcessSQL.KDS_InsertPrintOrderIntoOrderKDSProcessDetailFront(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, orderIDForKDS, _
                                                             POSAssignSeatWhenOrder, orderStaffID, _
                                                             serverCurrentDateTime, tableID, saleDate, POSShopID, orderFromComID, deliveryGroupMealStartGroupNo, _
-                                                            isThisExecuteFromWebServiceAutoSend, arrKDSHeaderForUpdate, newDetailByOrderBookNo, parentIDNoteFreeProductList, kdsHeaderSaleModeForCheckPrintSummary)
+                                                            isThisExecuteFromWebServiceAutoSend, arrKDSHeaderForUpdate, refreshKDSID, parentIDNoteFreeProductList, kdsHeaderSaleModeForCheckPrintSummary)
 
                     ' In auto-send mode the list becomes every order ID already in KDS, not only
                     ' the new ones. The block at the end of paper printing drops all of them from
@@ -369,10 +366,10 @@ Partial Public Class POSPrintJobOrder
                     If isThisExecuteFromWebServiceAutoSend Then
                         ' New IDs are appended one at a time. {5} followed by {7, 8} gives {5, 7,
                         ' 8}.
-                        If arrDetailByNewOrder.Length > 0 Then
-                            For i As Short = 0 To arrDetailByNewOrder.Length - 1
+                        If existingKDSProcessID.Length > 0 Then
+                            For i As Short = 0 To existingKDSProcessID.Length - 1
                                 ReDim Preserve arrKDSHeaderForUpdate(arrKDSHeaderForUpdate.Length)
-                                arrKDSHeaderForUpdate(arrKDSHeaderForUpdate.Length - 1) = arrDetailByNewOrder(i)
+                                arrKDSHeaderForUpdate(arrKDSHeaderForUpdate.Length - 1) = existingKDSProcessID(i)
                             Next
                         End If
                         ' Falls back to the current sale mode when the KDS call left the sale mode
@@ -569,8 +566,6 @@ Partial Public Class POSPrintJobOrder
 
                     If hasPrintForConfigRecord Then
 
-                        Dim pt_dtOrderForPrint As DataTable = dtOrderForPrint.Copy()
-                        Dim pt_dtForPrintKDS As DataTable = dtForPrintKDS.Copy()
                         Dim allNotPrintPrice As Boolean
                         Select Case configRecord
                             Case 0
@@ -580,7 +575,7 @@ Partial Public Class POSPrintJobOrder
                         End Select
 
                         GenerateAndPrintReceiptForPrintSummaryPrice(transactionSaleMode, transID, comID, _
-                                                                    pt_dtOrderForPrint, pt_dtForPrintKDS, _
+                                                                    dtOrderForPrint.Copy(), dtForPrintKDS.Copy(), _
                                                                     tableID, shopTable, mergeTableNo, memberCode, orderStaffFullNameWithCode, noCustomer, _
                                                                     transactionName, queueName, transactionReferenceNo, msgText, "", "", _
                                                                     -1, 0, True, serverCurrentDateTime, orderFromComID, _
@@ -663,8 +658,8 @@ Partial Public Class POSPrintJobOrder
                 End If
 
                 ' The display refresh is requested only when the KDS call reported new details.
-                If newDetailByOrderBookNo <> "" Then
-                    InsertRefreshKDSForDisplayData(orderFromComID, newDetailByOrderBookNo, FormatDateTimeForMySQL(serverCurrentDateTime))
+                If refreshKDSID <> "" Then
+                    InsertRefreshKDSForDisplayData(orderFromComID, refreshKDSID, FormatDateTimeForMySQL(serverCurrentDateTime))
                 End If
         End Select
 

@@ -43,21 +43,21 @@ Partial Public Class POSPrintJobOrder
 
         Dim keepItemOnKDSLine As Integer = 0
 
-        Dim strOrderDetailID As String = ""
+        Dim strKDSProcessID As String = ""
 
         ' Builds a comma list and trims the trailing ", ". For example, {5, 9} becomes "5, 9,
         ' " and then "5, 9". An empty array becomes "-1", so the list passed on is never
         ' empty.
         For i = 0 To kdsProcessID.Length - 1
-            strOrderDetailID = strOrderDetailID & kdsProcessID(i) & ", "
+            strKDSProcessID = strKDSProcessID & kdsProcessID(i) & ", "
         Next
-        If strOrderDetailID <> "" Then
-            strOrderDetailID = Mid(strOrderDetailID, 1, Len(strOrderDetailID) - 2)
+        If strKDSProcessID <> "" Then
+            strKDSProcessID = Mid(strKDSProcessID, 1, Len(strKDSProcessID) - 2)
         Else
-            strOrderDetailID = "-1"
+            strKDSProcessID = "-1"
         End If
 
-        dtAllDetail = JobOrderSQL.GetKDSOrderProcessForAutoPrint(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, strOrderDetailID)
+        dtAllDetail = JobOrderSQL.GetKDSOrderProcessForAutoPrint(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, strKDSProcessID)
 
         ''Prepare Data For Update KDS status And Print out
         For i = 0 To dtAllDetail.Rows.Count - 1
@@ -178,7 +178,7 @@ Partial Public Class POSPrintJobOrder
 
                 ' Products with ProductSetType -1 are left out of the stock deduction
                 ' entirely.
-                If productFromSQL.Rows(i)("ProductSetType") = -1 Then
+                If productFromSQL.Rows(i)("ProductSetType") = EnumProductType.ComponentProduct Then
                     Continue For
 
                 Else
@@ -198,7 +198,7 @@ Partial Public Class POSPrintJobOrder
                     outOfStockAmount(outOfStockAmount.Length - 1) = productFromSQL.Rows(i)("TotalAmount")
 
                     ''Case Product belong to product set that keep stock in it.
-                    If productFromSQL.Rows(i)("ProductSetType") = 1 Then
+                    If productFromSQL.Rows(i)("ProductSetType") = EnumProductSetType.ProductSet Then
                         productInProductSetSQL = POSDBSQLFront.POSProductSQL.GetProductInProductSet(clsVariable.POSDBUtil, clsVariable.POSConn, productFromSQL.Rows(i)("ProductID"), FrontUtil.clsUtilData.POSCurrentDate, productFromSQL.Rows(i)("SaleMode"))
 
                         For j = 0 To productInProductSetSQL.Rows.Count - 1
@@ -260,19 +260,19 @@ Partial Public Class POSPrintJobOrder
                 ' order-book row below.
                 For i = 0 To dtOrderForPrint.Rows.Count - 1
                     Select Case dtOrderForPrint.Rows(i)("OrderStatusID")
-                        Case Is = 2, 1
+                        Case 2, 1
                             ReDim Preserve orderDetailIDForPrint(indexOrderForPrint)
                             orderDetailIDForPrint(indexOrderForPrint) = dtOrderForPrint.Rows(i)("OrderDetailID")
 
                             indexOrderForPrint = indexOrderForPrint + 1
 
-                        Case Is = 6, 8
+                        Case 6, 8
                             ReDim Preserve orderDetailIDForPrintSpa(indexOrderForPrintSpa)
                             orderDetailIDForPrintSpa(indexOrderForPrintSpa) = dtOrderForPrint.Rows(i)("OrderDetailID")
 
                             indexOrderForPrintSpa = indexOrderForPrintSpa + 1
 
-                        Case Is = 7
+                        Case 7
                             ReDim Preserve bonusDetailIDForPrint(indexBonusOrderForPrint)
                             bonusDetailIDForPrint(indexBonusOrderForPrint) = dtOrderForPrint.Rows(i)("OrderDetailID")
 
@@ -558,11 +558,8 @@ Partial Public Class POSPrintJobOrder
         ''Use for Normal Interface
         strAllTableName = fromTableName & "->" & toTableName
 
-        Dim retPrintFunction As Boolean
-
-        retPrintFunction = RePrintJobOrder(transactionID, computerID, changeOrderID, saleMode, toTableID, strAllTableName, noCustomer, transactionName, False, orderStaffID, _
-                                           staffCode, staffFirstName, staffLastName, saleDate, orderFromComID, transactionType, reasonForChange, allText, canSplitVoidDetail, True, resultText)
-        Return retPrintFunction
+        Return RePrintJobOrder(transactionID, computerID, changeOrderID, saleMode, toTableID, strAllTableName, noCustomer, transactionName, False, orderStaffID, _
+                               staffCode, staffFirstName, staffLastName, saleDate, orderFromComID, transactionType, reasonForChange, allText, canSplitVoidDetail, True, resultText)
 
     End Function
 

@@ -53,7 +53,7 @@ Partial Public Class POSPrintJobOrder
         Dim strTableNoForMergeTable As String
         Dim receiptReferenceNo As String
         Dim OrderStaffName As String
-        Dim tmpNoGroupBy As String
+        Dim listOfPrinterName As String
         Dim queueNo As String
 
         ' A table order on the main counter prints no queue number; every other case reads it for
@@ -66,8 +66,7 @@ Partial Public Class POSPrintJobOrder
 
         ' Property 82 set to 2 is the only value that fills a bill receipt reference number; any
         ' other value leaves it empty.
-        Dim tmpCalculateCheckNoOption As Integer = GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramProperty.PrintBillReceiptReferenceNo, 0)
-        If tmpCalculateCheckNoOption = 2 Then
+        If GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramProperty.PrintBillReceiptReferenceNo, 0) = 2 Then
             receiptReferenceNo = CheckAndGetBillReceiptReferenceNo(transID, comID, currentSaleDate)
         Else
             receiptReferenceNo = ""
@@ -149,19 +148,19 @@ Partial Public Class POSPrintJobOrder
             Loop
 
             ' Properties 44 and 59 each print one summary slip when above zero, using their text
-            ' value as tmpNoGroupBy. The two calls differ only in the True/False argument, so one
+            ' value as the printer list. The two calls differ only in the True/False argument, so one
             ' reprint gives zero, one or two slips from the same order data and print time.
             If GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramProperty.PrintInquiryOrder, 0) > 0 Then
-                tmpNoGroupBy = GetProgramPropertyTextValue(clsUtilData.POSProgramPropertyList, ProgramProperty.PrintInquiryOrder, "")
+                listOfPrinterName = GetProgramPropertyTextValue(clsUtilData.POSProgramPropertyList, ProgramProperty.PrintInquiryOrder, "")
                 GenerateAndPrintReceiptForPrintSummaryPrice(saleMode, transID, comID, dtOrderForPrint, dtOrderDetail, tableID, strTableNo, strTableNoForMergeTable, "", OrderStaffName, noCustomer, customerName _
-                                                            , queueNo, receiptReferenceNo, tmpNoGroupBy, "", "", noSubmitOrder, frontFunctionID _
+                                                            , queueNo, receiptReferenceNo, listOfPrinterName, "", "", noSubmitOrder, frontFunctionID _
                                                             , isFromTempTable, printDate, orderFromComID, New DataTable, New DataTable, clsUtilData.POSCurrentDate, True, bolFindOrderInTemp)
             End If
 
             If GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, ProgramProperty.PrintProductPriceForCustomer, 0) > 0 Then
-                tmpNoGroupBy = GetProgramPropertyTextValue(clsUtilData.POSProgramPropertyList, ProgramProperty.PrintProductPriceForCustomer, "")
+                listOfPrinterName = GetProgramPropertyTextValue(clsUtilData.POSProgramPropertyList, ProgramProperty.PrintProductPriceForCustomer, "")
                 GenerateAndPrintReceiptForPrintSummaryPrice(saleMode, transID, comID, dtOrderForPrint, dtOrderDetail, tableID, strTableNo, strTableNoForMergeTable, "", OrderStaffName, noCustomer, customerName _
-                                                            , queueNo, receiptReferenceNo, tmpNoGroupBy, "", "", noSubmitOrder, frontFunctionID _
+                                                            , queueNo, receiptReferenceNo, listOfPrinterName, "", "", noSubmitOrder, frontFunctionID _
                                                             , isFromTempTable, printDate, orderFromComID, New DataTable, New DataTable, clsUtilData.POSCurrentDate, False, bolFindOrderInTemp)
             End If
 
@@ -198,12 +197,11 @@ Partial Public Class POSPrintJobOrder
         Dim previousPrintNo As Integer
         Dim dtPrintOrder As DataTable
         Dim rowIndex As Integer
-        Dim currentPrintAtFrontQueue As Boolean
-        Dim printJobDataList_Tmp As List(Of POSTypeClass.PrintDataListToPrinter_Data)
+        Dim isRedColor As Boolean
         Dim dateBegin As Date = GetServerCurrentDateTime(clsVariable.POSDBUtil, clsVariable.POSConn)
         Dim newPrintFont As Drawing.Font
         Dim printJobDataListForPrintDirectToPrinterName As POSTypeClass.PrintDataListToPrinter_Data
-        Dim tmpCheckPrintNo As String
+        Dim groupOfPrintNo As String
         Dim receiptDateText As String = FormatDateTimeForMySQL(dateBegin)
         Dim printJobOrderLogMsg As String
 
@@ -212,10 +210,9 @@ Partial Public Class POSPrintJobOrder
         dtPrintOrder = GetPrintJobOrderLineDetailForPrint(clsVariable.POSDBUtil, clsVariable.POSConn,
                                                     transID, transComID, True, -99, dateBegin, True, "")
 
-        tmpCheckPrintNo = ""
+        groupOfPrintNo = ""
 
         ReDim printJobDataList(-1)
-        printJobDataList_Tmp = New List(Of POSTypeClass.PrintDataListToPrinter_Data)
         ReDim realPrintDataList(-1)
 
         Try
@@ -233,21 +230,21 @@ Partial Public Class POSPrintJobOrder
                     ' printJobDataGroupOfPrintNo. The move and the print calls receive it as the
                     ' group to act on. For PrintNo 12 and 13 it reads "12, 13, " until the
                     ' trailing separator is cut below.
-                    tmpCheckPrintNo &= dtPrintOrder.Rows(rowIndex)("PrintNo") & ", "
+                    groupOfPrintNo &= dtPrintOrder.Rows(rowIndex)("PrintNo") & ", "
                 End If
 
-                ' Any nonzero IsRedColor sets the front-queue flag of the line.
+                ' Any nonzero IsRedColor sets the red-colour flag of the line.
                 If dtPrintOrder.Rows(rowIndex)("IsRedColor") = 0 Then
-                    currentPrintAtFrontQueue = False
+                    isRedColor = False
                 Else
-                    currentPrintAtFrontQueue = True
+                    isRedColor = True
                 End If
 
                 realPrintDataList(realPrintDataList.Length - 1).Add(PrintJobOrder_Data.NewPrintOrderData(dtPrintOrder.Rows(rowIndex)("LeftText") _
                                                                                                       , dtPrintOrder.Rows(rowIndex)("CenterText") _
                                                                                                       , dtPrintOrder.Rows(rowIndex)("RightText") _
                                                                                                       , dtPrintOrder.Rows(rowIndex)("JobOrderLineType") _
-                                                                                                      , currentPrintAtFrontQueue, dtPrintOrder.Rows(rowIndex)("UseFontType")))
+                                                                                                      , isRedColor, dtPrintOrder.Rows(rowIndex)("UseFontType")))
 
 
                 previousPrintNo = dtPrintOrder.Rows(rowIndex)("PrintNo")
@@ -255,7 +252,7 @@ Partial Public Class POSPrintJobOrder
 
         Catch ex As Exception
             printJobOrderLogMsg = "Error At GetOrderSummaryPriceListFromDB Function. JobOrderComputerID = " & fromComputerID _
-                               & ", TransactionID = " & transID & ", ComputerID = " & transComID & ", PrintNo IN (" & tmpCheckPrintNo & ") " & vbLf & ex.ToString
+                               & ", TransactionID = " & transID & ", ComputerID = " & transComID & ", PrintNo IN (" & groupOfPrintNo & ") " & vbLf & ex.ToString
             InsertErrorDetail(clsVariable.POSDBUtil, clsVariable.POSConn, printJobOrderLogMsg)
             Return False
         End Try
@@ -400,9 +397,9 @@ Partial Public Class POSPrintJobOrder
         ' Drops the last ", ", so "12, 13, " becomes "12, 13". When no rows were read the string
         ' stays empty, and WebService_MoveFinishJobOrderToRealTable then returns True without
         ' touching the database.
-        If tmpCheckPrintNo <> "" Then tmpCheckPrintNo = Mid(tmpCheckPrintNo, 1, Len(tmpCheckPrintNo) - 2)
-        printJobDataGroupOfPrintNo = tmpCheckPrintNo
-        printJobOrderLogMsg = "WebService_GetOrderSummaryPriceListFromDB : PrintJobDataGroupOfPrintNo = '" & tmpCheckPrintNo & "', TransactionID = " & transID & ", ComputerID = " & transComID
+        If groupOfPrintNo <> "" Then groupOfPrintNo = Mid(groupOfPrintNo, 1, Len(groupOfPrintNo) - 2)
+        printJobDataGroupOfPrintNo = groupOfPrintNo
+        printJobOrderLogMsg = "WebService_GetOrderSummaryPriceListFromDB : PrintJobDataGroupOfPrintNo = '" & groupOfPrintNo & "', TransactionID = " & transID & ", ComputerID = " & transComID
         clsUtilData.WriteJobOrderToLogFile(printJobOrderLogMsg, " ", clsVariable.LogFileExtName)
 
         Return True

@@ -215,18 +215,18 @@ Partial Public Class POSPrintJobOrder
 
         Dim updateCommandType As Short = GetProgramPropertyValue(clsUtilData.POSProgramPropertyList, 26, 0)
         Dim refreshKDSID As String
-        Dim arrayNewProductID() As Integer = {}
-        Dim hasKDSProcessID As String
-        Dim hasChangeCommandKDSType As Integer
+        Dim arrayKDSHeaderID() As Integer = {}
+        Dim kdsOrderIDList As String
+        Dim kdsHeaderSaleMode As Integer
 
         refreshKDSID = ""
 
-        hasChangeCommandKDSType = 0
-        hasKDSProcessID = ""
+        kdsHeaderSaleMode = 0
+        kdsOrderIDList = ""
         ' An empty order ID means all orders of the transaction not yet recorded in the KDS
         ' process detail are collected.
         If orderIDForKDS = "" Then
-            orderIDForKDS = JobOrderSQL.GetOrderIDNotAlreadyInKDSOrderProcessDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, "", arrayNewProductID)
+            orderIDForKDS = JobOrderSQL.GetOrderIDNotAlreadyInKDSOrderProcessDetail(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, "", arrayKDSHeaderID)
         End If
 
         ' The order time comes from the database server's clock rather than this computer's.
@@ -240,7 +240,7 @@ Partial Public Class POSPrintJobOrder
                                        transID, comID, orderIDForKDS, _
                                        clsUtilData.POSAssignSeatWhenOrder, orderStaffID, orderStaffDateTime, tableID, saleDate, _
                                        clsUtilData.POSShopID, orderFromComID, CInt(updateCommandType), True, _
-                                       arrayNewProductID, refreshKDSID, hasKDSProcessID, hasChangeCommandKDSType)
+                                       arrayKDSHeaderID, refreshKDSID, kdsOrderIDList, kdsHeaderSaleMode)
 
         If clsUtilData.POSSaveToLogFile Then
             clsUtilData.WriteJobOrderToLogFile("Send Message To Print Manager For Refresh KDS.", "", clsVariable.LogFileExtName)
