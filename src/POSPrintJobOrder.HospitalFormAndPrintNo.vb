@@ -291,8 +291,8 @@ Partial Public Class POSPrintJobOrder
         Dim saveOrderID() As Integer = New Integer() {}
 
         Dim startPos As Integer
-        Dim pp As String
-        Dim dtPrinter As List(Of JobOrderSummaryPrinterListProperty_Data)
+        Dim printerPropertyText As String
+        Dim summaryPrinterList As List(Of JobOrderSummaryPrinterListProperty_Data)
 
         ' Only the print manager looks up the ordering computer's printer, once, and only if
         ' some row uses printer 0. The name stays in the field for later calls.
@@ -452,7 +452,7 @@ Partial Public Class POSPrintJobOrder
                     MessageDialog("Error At PrintJobOrderOnlyHeaderToEachPrinter Function." & vbLf & ex.ToString, "PrintJobOrderOnlyHeaderToEachPrinter Error", MessageBoxIcon.Error)
                 End If
                 ' This failure is logged even when a message was shown.
-                InsertErrorDetail(clsVariable.POSDBUtil, clsVariable.POSConn, "Error At PrintJobOrderOnlyHeaderToEachPrinter Function.(Order From ComputerID = " & CStr(orderFromComID) & vbLf & ex.ToString)
+                InsertErrorDetail(clsVariable.POSDBUtil, clsVariable.POSConn, "Error At PrintJobOrderOnlyHeaderToEachPrinter Function.(Order From ComputerID = " & orderFromComID & vbLf & ex.ToString)
                 Return False
             End Try
         End If
@@ -462,19 +462,19 @@ Partial Public Class POSPrintJobOrder
             ' layout property is "xyz". The caller's array entry is cut down to the name part.
             startPos = InStr(additionalPrinterName(i), ":")
             If startPos <> 0 Then
-                pp = Mid(additionalPrinterName(i), startPos + 1)
-                jobOrderProperty = JobOrderProperty_Data.SetJobOrderPrinterPropertyForPrint(defaultJobOrderPaperWidth, pp)
+                printerPropertyText = Mid(additionalPrinterName(i), startPos + 1)
+                jobOrderProperty = JobOrderProperty_Data.SetJobOrderPrinterPropertyForPrint(defaultJobOrderPaperWidth, printerPropertyText)
                 additionalPrinterName(i) = Mid(additionalPrinterName(i), 1, startPos - 1)
 
-                propertyName = pp
+                propertyName = printerPropertyText
             Else
                 jobOrderProperty = New JobOrderProperty_Data(defaultJobOrderPaperWidth)
                 propertyName = ""
 
             End If
 
-            dtPrinter = JobOrderSummaryPrinterListProperty_Data.CreateListOfJobOrderSummaryProperty(additionalPrinterName(i))
-            For Each printerProperty As JobOrderSummaryPrinterListProperty_Data In dtPrinter
+            summaryPrinterList = JobOrderSummaryPrinterListProperty_Data.CreateListOfJobOrderSummaryProperty(additionalPrinterName(i))
+            For Each printerProperty As JobOrderSummaryPrinterListProperty_Data In summaryPrinterList
                 For h = 0 To printerProperty.PrinterName.Length - 1
                     pdocJobOrder.PrinterSettings.PrinterName = Trim(printerProperty.PrinterName(h))
                     ' An invalid extra printer silently falls back to the default printer.

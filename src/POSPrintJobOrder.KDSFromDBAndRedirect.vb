@@ -67,7 +67,7 @@ Partial Public Class POSPrintJobOrder
             arrayPOSKDSToPrint.Clear()
             Dim curPrintNo As Integer = -1
             Dim curPrinterID As Integer = -1
-            Dim i, j As Integer
+            Dim i, kdsOrderNo As Integer
 
             For i = 0 To dtsKDSPrintJobOrderDetail.Rows.Count - 1
                 ' Rows are grouped by PrintNo and PrinterID, and a group ends only when the
@@ -159,12 +159,12 @@ Partial Public Class POSPrintJobOrder
                 ' KDSOrderNo is optional in the result; when the column is absent, -1 is
                 ' passed instead.
                 If dtsKDSPrintJobOrderDetail.Columns.Contains("KDSOrderNo") = False Then
-                    j = -1
+                    kdsOrderNo = -1
                 Else
-                    j = dtsKDSPrintJobOrderDetail.Rows(i).Item("KDSOrderNo")
+                    kdsOrderNo = dtsKDSPrintJobOrderDetail.Rows(i).Item("KDSOrderNo")
                 End If
 
-                KDSDetailForPrint_Data.InsertKDSDetailToPrintList(arrayPOSKDSToPrint, dtsKDSPrintJobOrderDetail.Rows(i)("TransactionID"), dtsKDSPrintJobOrderDetail.Rows(i)("ComputerID"), dtsKDSPrintJobOrderDetail.Rows(i)("OrderDetailID"), dtsKDSPrintJobOrderDetail.Rows(i)("ProcessID"), dtsKDSPrintJobOrderDetail.Rows(i)("SaleMode"), dtsKDSPrintJobOrderDetail.Rows(i)("SaleModeName"), dtsKDSPrintJobOrderDetail.Rows(i)("ProductHeader"), dtsKDSPrintJobOrderDetail.Rows(i)("ProductName"), dtsKDSPrintJobOrderDetail.Rows(i)("ProductComment"), dtsKDSPrintJobOrderDetail.Rows(i)("ProductSetType"), dtsKDSPrintJobOrderDetail.Rows(i)("OrderLinkID"), dtsKDSPrintJobOrderDetail.Rows(i)("Amount"), dtsKDSPrintJobOrderDetail.Rows(i)("KDSDate"), dtsKDSPrintJobOrderDetail.Rows(i)("KDSStartTime"), dtsKDSPrintJobOrderDetail.Rows(i)("KDSFinishTime"), dtsKDSPrintJobOrderDetail.Rows(i)("ProcessStartTime"), dtsKDSPrintJobOrderDetail.Rows(i)("ProcessFinishTime"), dtsKDSPrintJobOrderDetail.Rows(i)("ProcessMinute"), dtsKDSPrintJobOrderDetail.Rows(i)("DisplayTableName"), dtsKDSPrintJobOrderDetail.Rows(i)("SeatNo"), j, dtsKDSPrintJobOrderDetail.Rows(i)("KDSStatus"), dtsKDSPrintJobOrderDetail.Rows(i)("PrintStaffName"), dtsKDSPrintJobOrderDetail.Rows(i)("IsPrintSummary"))
+                KDSDetailForPrint_Data.InsertKDSDetailToPrintList(arrayPOSKDSToPrint, dtsKDSPrintJobOrderDetail.Rows(i)("TransactionID"), dtsKDSPrintJobOrderDetail.Rows(i)("ComputerID"), dtsKDSPrintJobOrderDetail.Rows(i)("OrderDetailID"), dtsKDSPrintJobOrderDetail.Rows(i)("ProcessID"), dtsKDSPrintJobOrderDetail.Rows(i)("SaleMode"), dtsKDSPrintJobOrderDetail.Rows(i)("SaleModeName"), dtsKDSPrintJobOrderDetail.Rows(i)("ProductHeader"), dtsKDSPrintJobOrderDetail.Rows(i)("ProductName"), dtsKDSPrintJobOrderDetail.Rows(i)("ProductComment"), dtsKDSPrintJobOrderDetail.Rows(i)("ProductSetType"), dtsKDSPrintJobOrderDetail.Rows(i)("OrderLinkID"), dtsKDSPrintJobOrderDetail.Rows(i)("Amount"), dtsKDSPrintJobOrderDetail.Rows(i)("KDSDate"), dtsKDSPrintJobOrderDetail.Rows(i)("KDSStartTime"), dtsKDSPrintJobOrderDetail.Rows(i)("KDSFinishTime"), dtsKDSPrintJobOrderDetail.Rows(i)("ProcessStartTime"), dtsKDSPrintJobOrderDetail.Rows(i)("ProcessFinishTime"), dtsKDSPrintJobOrderDetail.Rows(i)("ProcessMinute"), dtsKDSPrintJobOrderDetail.Rows(i)("DisplayTableName"), dtsKDSPrintJobOrderDetail.Rows(i)("SeatNo"), kdsOrderNo, dtsKDSPrintJobOrderDetail.Rows(i)("KDSStatus"), dtsKDSPrintJobOrderDetail.Rows(i)("PrintStaffName"), dtsKDSPrintJobOrderDetail.Rows(i)("IsPrintSummary"))
 
                 If POSSaveToLogFile Then
                     Dim strLogFullText As String

@@ -134,7 +134,7 @@ Partial Public Class POSPrintJobOrder
             If isPrintToDefaultPrinter = True Then
                 ' Summary printing always reads steps 99 and 100, whatever kdsStep was passed.
                 ' kdsStep is still used in the log text and by PrintKDSOrder.
-                kdsStepStr = CStr(99) & ", " & CStr(100)
+                kdsStepStr = "99, 100"
             Else
                 kdsStepStr = CStr(kdsStep)
             End If

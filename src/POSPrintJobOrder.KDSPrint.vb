@@ -33,11 +33,11 @@ Partial Public Class POSPrintJobOrder
                                    ByVal printFromComID As Integer,
                                    ByVal isFromTempTable As Boolean,
                                    ByVal forPrintType As Integer) As Boolean
-        Dim forPrintCompID As Integer = -1
+        Dim currentPrinterID As Integer = -1
 
         Dim i As Integer
-        Dim j As Integer
-        Dim k As Integer
+        Dim kdsOrderNo As Integer
+        Dim kdsStatus As Integer
         Dim intQty As Integer
         Dim strPrinterName As String = ""
         Dim strPrinterProperty As String = ""
@@ -55,7 +55,7 @@ Partial Public Class POSPrintJobOrder
         Dim AllSeatname() As DataRow
         Dim dtSeatName As DataTable = GetSeatName(clsVariable.POSDBUtil, clsVariable.POSConn, 0)
         Dim strTmpPrintStaffFirstname As String
-        Dim strTmpSQLstr As String
+        Dim logText As String
 
         ' The computer's own printer is looked up only once, and only when some row uses
         ' OrderPrinterID 0.
@@ -92,10 +92,10 @@ Partial Public Class POSPrintJobOrder
 
             If bolIsError = False Then
                 Try
-                    ' forPrintCompID starts at -1 and such rows are skipped, so the first accepted
+                    ' currentPrinterID starts at -1 and such rows are skipped, so the first accepted
                     ' row always opens a batch. strPrinterName is still empty at that point, so
                     ' nothing is flushed.
-                    If tmpdtOrder.Rows(i)("OrderPrinterID") <> forPrintCompID Then
+                    If tmpdtOrder.Rows(i)("OrderPrinterID") <> currentPrinterID Then
                         'Print Old Printer
                         If strPrinterName <> "" Then
                             If clsUtilData.POSSaveToLogFile Then
@@ -104,7 +104,7 @@ Partial Public Class POSPrintJobOrder
 
                             If clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                                 KDS_SaveKDSPrintJobOrderIntoDB(transID, transComID, processID, kdsStep, kdsID, printFromComID, forPrintType,
-                                                               forPrintCompID, strPrinterName, strPrinterProperty, True)
+                                                               currentPrinterID, strPrinterName, strPrinterProperty, True)
                             Else
                                 PrintKDSOrderToPrinter(True)
                             End If
@@ -124,14 +124,14 @@ Partial Public Class POSPrintJobOrder
                                 strPrinterName = tmpdtOrder.Rows(i)("PrinterName")
                         End Select
 
-                        forPrintCompID = tmpdtOrder.Rows(i)("OrderPrinterID")
+                        currentPrinterID = tmpdtOrder.Rows(i)("OrderPrinterID")
                         ' Null is replaced first so that the property can be read as a string on
                         ' the next two lines.
                         If IsDBNull(tmpdtOrder.Rows(i)("PrinterProperty")) Then tmpdtOrder.Rows(i)("PrinterProperty") = ""
                         jobOrderProperty = JobOrderProperty_Data.SetJobOrderPrinterPropertyForPrint(defaultJobOrderPaperWidth, tmpdtOrder.Rows(i)("PrinterProperty"))
                         strPrinterProperty = tmpdtOrder.Rows(i)("PrinterProperty")
 
-                        If forPrintCompID <> -1 Then
+                        If currentPrinterID <> -1 Then
                             If clsUtilData.POSSaveToLogFile Then
                                 clsUtilData.WriteJobOrderToLogFile("Set Printer To " & strPrinterName, "", clsVariable.LogFileExtName)
                             End If
@@ -206,9 +206,9 @@ Partial Public Class POSPrintJobOrder
                     ' KDSOrderNo is optional in dtOrder. Without that column the order number is
                     ' -1.
                     If tmpdtOrder.Columns.Contains("KDSOrderNo") Then
-                        j = tmpdtOrder.Rows(i)("KDSOrderNo")
+                        kdsOrderNo = tmpdtOrder.Rows(i)("KDSOrderNo")
                     Else
-                        j = -1
+                        kdsOrderNo = -1
                     End If
 
                     ' The staff lookup reuses the seat array. A staff member who is not found
@@ -223,18 +223,18 @@ Partial Public Class POSPrintJobOrder
                     ' KDSStatus is read only for forPrintType 0.
                     Select Case forPrintType
                         Case 0
-                            k = tmpdtOrder.Rows(i)("KDSStatus") 'for KDS Print, KDSStatus to know current step
+                            kdsStatus = tmpdtOrder.Rows(i)("KDSStatus") 'for KDS Print, KDSStatus to know current step
                         Case Else
                             'do nothing
                     End Select
 
                     Call KDSDetailForPrint_Data.InsertKDSDetailToPrintList(arrayPOSKDSToPrint, tmpdtOrder.Rows(i)("TransactionID"), tmpdtOrder.Rows(i)("ComputerID"), tmpdtOrder.Rows(i)("OrderDetailID"), tmpdtOrder.Rows(i)("ProcessID"), tmpdtOrder.Rows(i)("SaleModeID"),
                                                      tmpdtOrder.Rows(i)("SaleModeName"), tmpdtOrder.Rows(i)("ProductHeaderName"), tmpdtOrder.Rows(i)("ProductName"), tmpdtOrder.Rows(i)("ProductComment"), tmpdtOrder.Rows(i)("ProductSetType"), tmpdtOrder.Rows(i)("OrderLinkID"), tmpdtOrder.Rows(i)("ProductAmount"), tmpdtOrder.Rows(i)("OrderDate"),
-                                                     dtmTmpKDSStartTime, dtmTmpKDSFinishTime, dtmTmpProcessStartTime, dtmTmpProcessFinishTime, intTmpProcessTime, tmpdtOrder.Rows(i)("DisplayTableName"), tmpdtOrder.Rows(i)("SeatNo"), j, k, strTmpPrintStaffFirstname, forPrintType)
+                                                     dtmTmpKDSStartTime, dtmTmpKDSFinishTime, dtmTmpProcessStartTime, dtmTmpProcessFinishTime, intTmpProcessTime, tmpdtOrder.Rows(i)("DisplayTableName"), tmpdtOrder.Rows(i)("SeatNo"), kdsOrderNo, kdsStatus, strTmpPrintStaffFirstname, forPrintType)
 
                     If clsUtilData.POSSaveToLogFile And clsUtilData.POSJobOrderToDBFeature = JobOrderToDBFeature_Data.NoneFeature Then
-                        strTmpSQLstr = "OrderDetailID = " & tmpdtOrder.Rows(i)("OrderDetailID") & ", ProcessID = " & tmpdtOrder.Rows(i)("ProcessID") & ", ProductName = " & tmpdtOrder.Rows(i)("ProductName") & ", DisplayTableName = " & tmpdtOrder.Rows(i)("DisplayTableName")
-                        clsUtilData.WriteJobOrderToLogFile("Insert KDS Data : " & strTmpSQLstr, "", clsVariable.LogFileExtName)
+                        logText = "OrderDetailID = " & tmpdtOrder.Rows(i)("OrderDetailID") & ", ProcessID = " & tmpdtOrder.Rows(i)("ProcessID") & ", ProductName = " & tmpdtOrder.Rows(i)("ProductName") & ", DisplayTableName = " & tmpdtOrder.Rows(i)("DisplayTableName")
+                        clsUtilData.WriteJobOrderToLogFile("Insert KDS Data : " & logText, "", clsVariable.LogFileExtName)
                     End If
                 Catch ex As Exception
                     If clsVariable.FromPrintManager = False Then
@@ -249,7 +249,7 @@ Partial Public Class POSPrintJobOrder
 
         ' The loop flushes a batch only when the printer changes, so the last batch is sent here.
         ' -1 means no row was accepted.
-        If forPrintCompID <> -1 Then
+        If currentPrinterID <> -1 Then
             Try
                 If clsUtilData.POSSaveToLogFile Then
                     clsUtilData.WriteJobOrderToLogFile("Print KDS Job Order To Printer : " & strPrinterName, "", clsVariable.LogFileExtName)
@@ -257,7 +257,7 @@ Partial Public Class POSPrintJobOrder
 
                 If clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                     KDS_SaveKDSPrintJobOrderIntoDB(transID, transComID, processID, kdsStep, kdsID, printFromComID, forPrintType,
-                                                   forPrintCompID, strPrinterName, strPrinterProperty, True)
+                                                   currentPrinterID, strPrinterName, strPrinterProperty, True)
                 Else
                     PrintKDSOrderToPrinter(True)
                 End If

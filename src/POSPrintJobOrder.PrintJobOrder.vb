@@ -57,7 +57,7 @@ Partial Public Class POSPrintJobOrder
             ' get sorted and printed.
             Call SplitPrintOrderByAmount(dtOrder, -1)
         ElseIf clsVariable.JobOrderPrintForm = JobOrderPrintFormat.Full Then
-            Call SplitPrintOrderByAmount(dtOrder, 2)
+            Call SplitPrintOrderByAmount(dtOrder, ISFORPRINTKDS_PRINTZAPPDELIVERY)
         End If
         '#End
 
@@ -103,7 +103,7 @@ Partial Public Class POSPrintJobOrder
         'Modified on 10-04-2015 Parameter ที่ใช้ Sort เพื่อพิมพ์
         dv.Sort = "PrinterID, PrintGroup DESC, SplitNo, OrderLinkID, OrderGroupID, PrintOrdering, OrderDetailID "
         '#End 10-04-2015
-        Dim spaComponent As New DataTable
+        Dim dtComponent As New DataTable
         ' Lines left over from an earlier call must not be printed with this order.
         Me.arrayPOSOrderToPrint.Clear()
 
@@ -122,7 +122,7 @@ Partial Public Class POSPrintJobOrder
 
         Dim prevOrderLinkID As Int32
         Dim checkSortForPrint As Boolean
-        Dim needPrintHeader As Boolean
+        Dim stayOnCurrentTicket As Boolean
         Dim startPrint As Boolean
         Dim checkPartialCutVariableIsSet As Boolean
         Dim checkOrderBookChange As Boolean
@@ -172,7 +172,7 @@ Partial Public Class POSPrintJobOrder
                         If jobOrderPrinterName <> "" Then 'Modified 21 Feb 2007'
                             ' Footers are added only to KDS type 0 tickets. Melnevex tickets (type
                             ' 2) never get the shared footer.
-                            If dtJobOrderFooter.Rows.Count <> 0 And curForPrintKDSType = 0 Then
+                            If dtJobOrderFooter.Rows.Count <> 0 And curForPrintKDSType = ISFORPRINTKDS_NORMAL Then
                                 Call GenerateJobOrderForHeaderOrFooter(clsVariable, dtJobOrderFooter, False, 0)
                             End If
 
@@ -195,7 +195,7 @@ Partial Public Class POSPrintJobOrder
                                 'ADDED END on 20-06-2012'
 
                                 'Added on 15-08-2015 Melnevex Delivery'
-                                If curForPrintKDSType = 2 Then
+                                If curForPrintKDSType = ISFORPRINTKDS_PRINTZAPPDELIVERY Then
                                     Call JobOrderForZapDelivery.PrintJobOrderForMelnevexDeliveryToPrinter(clsVariable, False, True, jobOrderProperty, jobOrderFormat, jobOrderPrinterName, JOBORDER_DOCUMENTNAME, arrayPOSOrderToPrint)
                                 Else
                                     Call PrintJobOrderToPrinter(False, True)
@@ -301,7 +301,7 @@ Partial Public Class POSPrintJobOrder
                             End If
 
                             'Modified on 15-08-2015'
-                            If dv(ordRowCount)("ForPrintKDSType") = 2 Then '2 Melnevex Delivery Print Job Order By Bartender Software
+                            If dv(ordRowCount)("ForPrintKDSType") = ISFORPRINTKDS_PRINTZAPPDELIVERY Then '2 Melnevex Delivery Print Job Order By Bartender Software
                                 ' The Melnevex header takes DurationTime and no billRefNo. The
                                 ' normal header takes billRefNo instead.
                                 Call GenerateJobOrderHeader_MelnevexDelivery(transactionSaleMode, printDateTime, orderBookTextHeader, orderStaffName, reprintHeader, dtJobOrderHeader, dtDepositDetail,
@@ -318,24 +318,23 @@ Partial Public Class POSPrintJobOrder
                     ElseIf dv(ordRowCount)("PrintGroup") = 0 Then
                         'check same printID and next printGroup = 0 mean print for different order to same printer'
                         'check print next flexible product'
-                        needPrintHeader = False
+                        stayOnCurrentTicket = False
 
                         startPrint = True
 
                         Select Case dv(ordRowCount)("ProductSetType")
                             Case EnumProductSetType.ProductSet, EnumProductSetType.ProductAddInProductSet
-                                ' needPrintHeader set True here means no new ticket is opened.
                                 ' A row of the same product set (same OrderLinkID) with
                                 ' PrintFlexibleProductFromItsOwnPrinter = 1 stays on the
                                 ' current ticket.
                                 If prevOrderLinkID = dv(ordRowCount)("OrderLinkID") And dv(ordRowCount)("PrintFlexibleProductFromItsOwnPrinter") = 1 Then
-                                    needPrintHeader = True
+                                    stayOnCurrentTicket = True
                                 End If
                         End Select
 
-                        If Not needPrintHeader Then
+                        If Not stayOnCurrentTicket Then
                             If jobOrderPrinterName <> "" Then
-                                If dtJobOrderFooter.Rows.Count <> 0 And curForPrintKDSType = 0 Then
+                                If dtJobOrderFooter.Rows.Count <> 0 And curForPrintKDSType = ISFORPRINTKDS_NORMAL Then
                                     Call GenerateJobOrderForHeaderOrFooter(clsVariable, dtJobOrderFooter, False, 0)
                                 End If
 
@@ -349,7 +348,7 @@ Partial Public Class POSPrintJobOrder
                                     '#End'
                                 Else
                                     'Added on 15-08-2015'
-                                    If curForPrintKDSType = 2 Then
+                                    If curForPrintKDSType = ISFORPRINTKDS_PRINTZAPPDELIVERY Then
                                         Call JobOrderForZapDelivery.PrintJobOrderForMelnevexDeliveryToPrinter(clsVariable, False, True, jobOrderProperty, jobOrderFormat, jobOrderPrinterName, JOBORDER_DOCUMENTNAME, arrayPOSOrderToPrint)
                                     Else
                                         Call PrintJobOrderToPrinter(False, True)
@@ -364,7 +363,7 @@ Partial Public Class POSPrintJobOrder
                             ' The header reuses orderBookTextHeader from the last printer
                             ' change or order book change. This branch does not read the row's
                             ' order book values.
-                            If dv(ordRowCount)("ForPrintKDSType") = 2 Then '2 Melnevex Delivery Print Job Order By Bartender Software
+                            If dv(ordRowCount)("ForPrintKDSType") = ISFORPRINTKDS_PRINTZAPPDELIVERY Then '2 Melnevex Delivery Print Job Order By Bartender Software
                                 Call GenerateJobOrderHeader_MelnevexDelivery(transactionSaleMode, printDateTime, orderBookTextHeader, orderStaffName, reprintHeader, dtJobOrderHeader, dtDepositDetail,
                                                                          tableNo, allMergeTableNo, noCustomer, dv(ordRowCount)("OrderComputerName"), memberCode, customerName, queueNo, printRedColor, dv(ordRowCount)("PrintRecordNo"), dv(ordRowCount)("DurationTime"))
                             Else
@@ -396,7 +395,7 @@ Partial Public Class POSPrintJobOrder
                         ' ticket.
                         If jobOrderOrderNumber <> newOrderNumber Or jobOrderOrderBookNo <> newOrderBookNo Then
                             If jobOrderPrinterName <> "" Then
-                                If dtJobOrderFooter.Rows.Count <> 0 And curForPrintKDSType = 0 Then
+                                If dtJobOrderFooter.Rows.Count <> 0 And curForPrintKDSType = ISFORPRINTKDS_NORMAL Then
                                     Call GenerateJobOrderForHeaderOrFooter(clsVariable, dtJobOrderFooter, False, 0)
                                 End If
 
@@ -406,7 +405,7 @@ Partial Public Class POSPrintJobOrder
 
                                     ReDim orderIDToUpdateSaveOrderID(-1)
                                 Else
-                                    If curForPrintKDSType = 2 Then
+                                    If curForPrintKDSType = ISFORPRINTKDS_PRINTZAPPDELIVERY Then
                                         Call JobOrderForZapDelivery.PrintJobOrderForMelnevexDeliveryToPrinter(clsVariable, False, True, jobOrderProperty, jobOrderFormat, jobOrderPrinterName, JOBORDER_DOCUMENTNAME, arrayPOSOrderToPrint)
                                     Else
                                         Call PrintJobOrderToPrinter(False, True)
@@ -422,7 +421,7 @@ Partial Public Class POSPrintJobOrder
                             jobOrderOrderNumber = newOrderNumber
                             orderBookTextHeader = jobOrderOrderBookNo & " / " & jobOrderOrderNumber
 
-                            If dv(ordRowCount)("ForPrintKDSType") = 2 Then '2 Melnevex Delivery Print Job Order By Bartender Software
+                            If dv(ordRowCount)("ForPrintKDSType") = ISFORPRINTKDS_PRINTZAPPDELIVERY Then '2 Melnevex Delivery Print Job Order By Bartender Software
                                 Call GenerateJobOrderHeader_MelnevexDelivery(transactionSaleMode, printDateTime, orderBookTextHeader, orderStaffName, reprintHeader, dtJobOrderHeader, dtDepositDetail,
                                                                          tableNo, allMergeTableNo, noCustomer, dv(ordRowCount)("OrderComputerName"), memberCode, customerName, queueNo, printRedColor, dv(ordRowCount)("PrintRecordNo"), dv(ordRowCount)("DurationTime"))
                             Else
@@ -462,7 +461,7 @@ Partial Public Class POSPrintJobOrder
                                 End If
 
                                 'Print Flexible Product'
-                                If dv(ordRowCount)("ForPrintKDSType") = 0 Then
+                                If dv(ordRowCount)("ForPrintKDSType") = ISFORPRINTKDS_NORMAL Then
                                     Call GenerateJobOrderForFlexibleProductHeader(dv, dv(ordRowCount)("OrderLinkID"), dtComment, printRedColor, False, linkRefNo)
                                 End If
                                 ' This is updated for every KDS type, although only type 0
@@ -473,35 +472,35 @@ Partial Public Class POSPrintJobOrder
                     End Select
 
                     'Added on 01-07-2014
-                    spaComponent = New DataTable
-                    If FrontUtil.clsUtilData.POSShopProperty("PrintProductComponentAmountToKitchen") <> 0 Then
+                    dtComponent = New DataTable
+                    If FrontUtil.clsUtilData.POSShopProperty("PrintProductComponentAmountToKitchen") <> PrintComponent_Property_Enum.None Then
                         'Select Case the Product type to check for print Recipe'
                         Select Case dv(ordRowCount)("ProductSetType")
                             Case EnumProductType.Normal, EnumProductType.ComponentProduct, EnumProductSetType.ProductSet, EnumProductSetType.Package,
                                 EnumProductSetType.ProductAddInProductSet, EnumProductSetType.SingleFreeProduct, EnumProductSetType.ComponentFreeProduct
                                 Select Case FrontUtil.clsUtilData.POSShopProperty("PrintProductComponentAmountToKitchen")
-                                    Case 1
-                                        ' spaComponent is emptied for every row above, so a
+                                    Case PrintComponent_Property_Enum.IsPrint
+                                        ' dtComponent is emptied for every row above, so a
                                         ' row whose type or setting is not matched here prints
                                         ' no components. Settings 1 and 2 differ only in the
                                         ' boolean argument; any other value fetches nothing.
-                                        spaComponent = GetSelectComponentForPrint(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, dv(ordRowCount)("OrderDetailID"), dv(ordRowCount)("ProductID"), dv(ordRowCount)("SaleMode"), saleDate, False, isFromTempTable)
-                                    Case 2
-                                        spaComponent = GetSelectComponentForPrint(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, dv(ordRowCount)("OrderDetailID"), dv(ordRowCount)("ProductID"), dv(ordRowCount)("SaleMode"), saleDate, True, isFromTempTable)
+                                        dtComponent = GetSelectComponentForPrint(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, dv(ordRowCount)("OrderDetailID"), dv(ordRowCount)("ProductID"), dv(ordRowCount)("SaleMode"), saleDate, False, isFromTempTable)
+                                    Case PrintComponent_Property_Enum.IsOverwriteAmount
+                                        dtComponent = GetSelectComponentForPrint(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, dv(ordRowCount)("OrderDetailID"), dv(ordRowCount)("ProductID"), dv(ordRowCount)("SaleMode"), saleDate, True, isFromTempTable)
                                 End Select
                         End Select
                     End If
                     'Added END on 01-07-2014
 
                     'Modified on 15-08-2015'
-                    If dv(ordRowCount)("ForPrintKDSType") = 2 Then
-                        Call GenerateJobOrderForNormalProduct_MelnevexDelivery(transactionSaleMode, dv, ordRowCount, spaComponent, dtComment, tableNo, printRedColor, False, 0, linkRefNo)
+                    If dv(ordRowCount)("ForPrintKDSType") = ISFORPRINTKDS_PRINTZAPPDELIVERY Then
+                        Call GenerateJobOrderForNormalProduct_MelnevexDelivery(transactionSaleMode, dv, ordRowCount, dtComponent, dtComment, tableNo, printRedColor, False, 0, linkRefNo)
                     ElseIf dv(ordRowCount)("DurationTime") = 0 Then
                         ' DurationTime 0 means a normal kitchen line. A nonzero duration
                         ' prints a spa line with the assigned staff from dtSpaStaff.
-                        Call GenerateJobOrderForNormalProduct(transactionSaleMode, dv(ordRowCount), spaComponent, dtComment, tableNo, printRedColor, False, 0, linkRefNo)
+                        Call GenerateJobOrderForNormalProduct(transactionSaleMode, dv(ordRowCount), dtComponent, dtComment, tableNo, printRedColor, False, 0, linkRefNo)
                     Else
-                        Call GenerateJobOrderForSpaProduct(dv(ordRowCount), dtSpaStaff, spaComponent, dtComment, printRedColor, 0)
+                        Call GenerateJobOrderForSpaProduct(dv(ordRowCount), dtSpaStaff, dtComponent, dtComment, printRedColor, 0)
                     End If
 
                     'Added on 21-06-2010'
@@ -540,7 +539,7 @@ Partial Public Class POSPrintJobOrder
                 startPrint = False
                 printedForPrintKDSType = dv(ordRowCount)("ForPrintKDSType")
 
-            ElseIf curForPrintKDSType = 2 And curForPrintKDSType <> dv(ordRowCount)("ForPrintKDSType") Then
+            ElseIf curForPrintKDSType = ISFORPRINTKDS_PRINTZAPPDELIVERY And curForPrintKDSType <> dv(ordRowCount)("ForPrintKDSType") Then
                 If FrontUtil.clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                     Call SavePrintJobOrderIntoDB(transID, transComID, orderIDToUpdateSaveOrderID, orderFromComID, curForPrintKDSType,
                                              jobOrderPrevPrinterID, jobOrderPrinterName, jobOrderPrinterProperty, saleDate, True)
@@ -561,7 +560,7 @@ Partial Public Class POSPrintJobOrder
                 ' after it.
                 curForPrintKDSType = printedForPrintKDSType
 
-                If dtJobOrderFooter.Rows.Count <> 0 And curForPrintKDSType = 0 Then
+                If dtJobOrderFooter.Rows.Count <> 0 And curForPrintKDSType = ISFORPRINTKDS_NORMAL Then
                     Call GenerateJobOrderForHeaderOrFooter(clsVariable, dtJobOrderFooter, False, 0)
                 End If
 
@@ -577,7 +576,7 @@ Partial Public Class POSPrintJobOrder
 
                 Else
                     'Added on 15-08-2015'
-                    If curForPrintKDSType = 2 Then
+                    If curForPrintKDSType = ISFORPRINTKDS_PRINTZAPPDELIVERY Then
                         Call JobOrderForZapDelivery.PrintJobOrderForMelnevexDeliveryToPrinter(clsVariable, False, True, jobOrderProperty, jobOrderFormat, jobOrderPrinterName, JOBORDER_DOCUMENTNAME, arrayPOSOrderToPrint)
                     Else
                         Call PrintJobOrderToPrinter(False, True)

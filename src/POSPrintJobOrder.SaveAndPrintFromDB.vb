@@ -304,7 +304,7 @@ Partial Public Class POSPrintJobOrder
 
                         ' This flag is True only when the group's own printer passed IsValid.
                         If isPrintSuccessFromDefaultPrinter = True Then
-                            If prevPrintSummary = 2 Then
+                            If prevPrintSummary = ISFORPRINTKDS_PRINTZAPPDELIVERY Then
                                 resultPrint = PrintJobOrderForMelnevexDeliveryToPrinter(clsVariable,
                                      False, True, jobOrderProperty, jobOrderFormat, currentPrinterName, pdocJobOrder.DocumentName, arrayPOSOrderToPrint)
                             Else
@@ -390,7 +390,7 @@ Partial Public Class POSPrintJobOrder
                 End If
 
                 If isPrintSuccessFromDefaultPrinter = True Then
-                    If prevPrintSummary = 2 Then
+                    If prevPrintSummary = ISFORPRINTKDS_PRINTZAPPDELIVERY Then
                         resultPrint = PrintJobOrderForMelnevexDeliveryToPrinter(clsVariable,
                                        False, True, jobOrderProperty, jobOrderFormat, currentPrinterName, pdocJobOrder.DocumentName, arrayPOSOrderToPrint)
                     Else
