@@ -65,7 +65,7 @@ Module JobOrderForZapDelivery
                     If (clsUtilData.POSSaveToLogFile = True) Then
                         clsUtilData.WriteJobOrderToLogFile("Print Order To Copy Printer (Melnevex Delivery)", "", clsVariable.LogFileExtName)
                     End If
-                    Dim tmpPrinter As String = pdocJobOrderDelivery.PrinterSettings.PrinterName
+                    Dim mainPrinterName As String = pdocJobOrderDelivery.PrinterSettings.PrinterName
                     pdocJobOrderDelivery.PrinterSettings.PrinterName = jobOrderPrintCopyPrinterName_Melnevex
                     ' If the copy printer is not valid, the copy goes to the default printer. The
                     ' user is warned, or the error is logged when the call comes from the print
@@ -99,8 +99,8 @@ Module JobOrderForZapDelivery
                     pdocJobOrderDelivery.Print()
 
                     ' This puts the main printer name back on the shared document.
-                    If (tmpPrinter <> jobOrderPrintCopyPrinterName_Melnevex) Then
-                        pdocJobOrderDelivery.PrinterSettings.PrinterName = tmpPrinter
+                    If (mainPrinterName <> jobOrderPrintCopyPrinterName_Melnevex) Then
+                        pdocJobOrderDelivery.PrinterSettings.PrinterName = mainPrinterName
                     End If
 
 
@@ -132,16 +132,16 @@ Module JobOrderForZapDelivery
 
         Dim xPos As Single
         Dim yPos As Single
-        Dim font2 As Font = clsUtilData.POSJobOrderCustomerSummaryFont
+        Dim headerFont As Font = clsUtilData.POSJobOrderCustomerSummaryFont
         Dim fontBold As New Font(clsUtilData.POSJobOrderCustomerSummaryFont.Name, clsUtilData.POSJobOrderCustomerSummaryFont.Size, FontStyle.Bold)
-        Dim font3Small As Font = clsUtilData.POSJobOrderCustomerSummaryFont
+        Dim commentFont As Font = clsUtilData.POSJobOrderCustomerSummaryFont
 
         ' Fonts larger than 12 pt fall back to Tahoma 10 so text fits the 35 mm column.
-        If (font2.Size > 12) Then
+        If (headerFont.Size > 12) Then
             fontBold.Dispose()
-            font2 = New Font("Tahoma", 10)
+            headerFont = New Font("Tahoma", 10)
             fontBold = New Font("Tahoma", 10, FontStyle.Bold)
-            font3Small = New Font("Tahoma", 10, FontStyle.Regular)
+            commentFont = New Font("Tahoma", 10, FontStyle.Regular)
         End If
 
         Dim i As Integer
@@ -182,18 +182,18 @@ Module JobOrderForZapDelivery
             For i = 0 To arrayMelnevexOrderToPrint.Count - 1
                 jobLine = arrayMelnevexOrderToPrint(i)
                 Select Case jobLine.LineType
-                    Case Is = PRINT_MELNEVEX_DELIVERY_HEADER
+                    Case PRINT_MELNEVEX_DELIVERY_HEADER
 
                         xPos = startXPos
-                        PrintLeft(e.Graphics, font2, jobLine.PrintAtLeft, xPos, yPos)
+                        PrintLeft(e.Graphics, headerFont, jobLine.PrintAtLeft, xPos, yPos)
                         ' The right-hand text is drawn left-aligned at 17 mm (5 + 12), not against
                         ' the right edge.
                         xPos = startXPos + 12
-                        PrintLeft(e.Graphics, font2, jobLine.PrintAtRight, xPos, yPos)
+                        PrintLeft(e.Graphics, headerFont, jobLine.PrintAtRight, xPos, yPos)
 
-                        yPos = NextLine(e.Graphics, font2, yPos, 1) + jobOrderProperty_Melnevex.SpaceBetweenLine
+                        yPos = NextLine(e.Graphics, headerFont, yPos, 1) + jobOrderProperty_Melnevex.SpaceBetweenLine
 
-                    Case Is = PRINT_MELNEVEX_DELIVERY_DETAIL
+                    Case PRINT_MELNEVEX_DELIVERY_DETAIL
 
                         Dim arrPrintText() As String
 
@@ -219,7 +219,7 @@ Module JobOrderForZapDelivery
 
                         End If
 
-                    Case Is = PRINT_MELNEVEX_DELIVERY_PRICE
+                    Case PRINT_MELNEVEX_DELIVERY_PRICE
 
                         ' The price is framed by a rule above and below, with fixed fractional
                         ' gaps around it.
@@ -231,16 +231,16 @@ Module JobOrderForZapDelivery
 
                         yPos = PrintLineAcrossPage(e.Graphics, fontBold, startXPos, endXPos, yPos)
                         yPos = NextLine(e.Graphics, fontBold, yPos, 0.55)
-                    Case Is = PRINT_MELNEVEX_DELIVERY_COMMENT
+                    Case PRINT_MELNEVEX_DELIVERY_COMMENT
                         ' Only the first comment line gets the extra 0.4-line gap. Later comments
                         ' follow on directly.
                         If groupStart = True Then
-                            yPos = NextLine(e.Graphics, font3Small, yPos, 0.4)
+                            yPos = NextLine(e.Graphics, commentFont, yPos, 0.4)
                             groupStart = False
                         End If
 
-                        PrintLeft(e.Graphics, font3Small, jobLine.PrintAtLeft, startXPos, yPos)
-                        yPos = NextLine(e.Graphics, font3Small, yPos, 1) + jobOrderProperty_Melnevex.SpaceBetweenLine
+                        PrintLeft(e.Graphics, commentFont, jobLine.PrintAtLeft, startXPos, yPos)
+                        yPos = NextLine(e.Graphics, commentFont, yPos, 1) + jobOrderProperty_Melnevex.SpaceBetweenLine
 
                 End Select
             Next
@@ -261,8 +261,8 @@ Module JobOrderForZapDelivery
             ' The fonts made above are let go; the shared summary font stays.
             fontBold.Dispose()
             If clsUtilData.POSJobOrderCustomerSummaryFont.Size > 12 Then
-                font2.Dispose()
-                font3Small.Dispose()
+                headerFont.Dispose()
+                commentFont.Dispose()
             End If
         End Try
     End Sub

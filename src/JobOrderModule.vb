@@ -1,27 +1,27 @@
 Module JobOrderModule
     Friend Function CreateStringForPrintProductNameToKitchen(ByVal printLeft As String, ByVal printRight As String) As String()
-        Dim textLine As Integer
-        Dim positionInString As Integer
+        Dim splitPosition As Integer
+        Dim paddedWidth As Integer
         Dim returnData(1) As String
 
         ' Pads the left text to its length plus two, capped at 6. "2" becomes "2  ", and text of
         ' six or more characters gets no padding.
-        positionInString = Len(printLeft) + 2
-        If positionInString > 6 Then
-            positionInString = 6
+        paddedWidth = Len(printLeft) + 2
+        If paddedWidth > 6 Then
+            paddedWidth = 6
         End If
 
-        Do While Len(printLeft) < positionInString
+        Do While Len(printLeft) < paddedWidth
             printLeft += " "
         Loop
 
         ' "Rice.(no salt)" splits into "Rice" and "(no salt)", and the period is dropped.
-        textLine = InStr(printRight, ".(")
+        splitPosition = InStr(printRight, ".(")
 
         returnData(0) = printLeft
-        If textLine <> 0 Then
-            returnData(0) += Mid(printRight, 1, textLine - 1)
-            returnData(1) = Mid(printRight, textLine + 1)
+        If splitPosition <> 0 Then
+            returnData(0) += Mid(printRight, 1, splitPosition - 1)
+            returnData(1) = Mid(printRight, splitPosition + 1)
         Else
             returnData(0) += printRight
             returnData(1) = ""
@@ -30,10 +30,10 @@ Module JobOrderModule
         If returnData(1) <> "" Then
             ' Indents the second line to the padded left width so it aligns under the product
             ' name.
-            positionInString = Len(printLeft)
+            paddedWidth = Len(printLeft)
 
             printLeft = " "
-            Do While Len(printLeft) < positionInString
+            Do While Len(printLeft) < paddedWidth
                 printLeft += " "
             Loop
 

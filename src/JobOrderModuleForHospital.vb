@@ -62,10 +62,6 @@ Module JobOrderModuleForHospital
     Public Const HOSPITAL_ZONE_YPOS As Single = 25
     Public Const HOSPITAL_ROOM_YPOS As Single = 55
 
-    ''' <summary>
-    ''' The "(page / total)" text in both form printers uses a literal 5, so a change here must
-    ''' change those too.
-    ''' </summary>
     Public Const HOSPITAL_DEFAULT_NOLINEPERPAGE As Integer = 5
 
     Public Const HOSPITAL_VERTICALFORM_HEIGH As Single = 205.0!
@@ -103,9 +99,8 @@ Module JobOrderModuleForHospital
         ypos = HOSPITAL_ENDHEADER_YPOS + 0.5
         e1.DrawLine(pen, HOSPITAL_HEADER_COLUMN1_XPOS, ypos, 205, ypos)
 
-        ' Y 60 matches HOSPITAL_STARTFOOTER_YPOS and separates the item lines from the remark
-        ' footer.
-        ypos = 60
+        ' The footer's top separates the item lines from the remark footer.
+        ypos = HOSPITAL_STARTFOOTER_YPOS
 
         e1.DrawLine(pen, HOSPITAL_HEADER_COLUMN1_XPOS, ypos, 205, ypos)
         pen.Dispose()
@@ -246,14 +241,14 @@ Module JobOrderModuleForHospital
         '**Middle of TopLine
         ypos = 25
         text = ""
-        PrintInCenter(e1, commentFont, text, 3, HOSPITAL_HEADER_COLUMN1_XPOS, ypos)
+        PrintInCenter(e1, commentFont, text, HOSPITAL_ZONEROOM__STARTXPOS, HOSPITAL_HEADER_COLUMN1_XPOS, ypos)
 
         'Middle of Hospital Order
         ypos = 55
         ' The zone name is centred in the left strip between X 3 and the rule at X 28.
         text = hospitalOrder.ZoneName
 
-        PrintInCenter(e1, commentFont, text, 3, HOSPITAL_HEADER_COLUMN1_XPOS, ypos)
+        PrintInCenter(e1, commentFont, text, HOSPITAL_ZONEROOM__STARTXPOS, HOSPITAL_HEADER_COLUMN1_XPOS, ypos)
 
         ypos = HOSPITAL_STARTBODY_YPOS
 
@@ -262,16 +257,16 @@ Module JobOrderModuleForHospital
 
         ' Page count rounds up. For example, 12 lines give 12 \ 5 = 2 plus 1 for the remainder, so
         ' 3 pages.
-        If hospitalOrder.MealList(mealIndex).OrderList.Count > 5 Then
+        If hospitalOrder.MealList(mealIndex).OrderList.Count > HOSPITAL_DEFAULT_NOLINEPERPAGE Then
 
-            totalPage = hospitalOrder.MealList(mealIndex).OrderList.Count \ 5
-            If hospitalOrder.MealList(mealIndex).OrderList.Count Mod 5 <> 0 Then
+            totalPage = hospitalOrder.MealList(mealIndex).OrderList.Count \ HOSPITAL_DEFAULT_NOLINEPERPAGE
+            If hospitalOrder.MealList(mealIndex).OrderList.Count Mod HOSPITAL_DEFAULT_NOLINEPERPAGE <> 0 Then
                 totalPage += 1
             End If
 
             ' startOrderPageIndex is always 0 or a multiple of 5, so the division is exact. For
             ' example, start 10 gives page 3.
-            curPage = (startOrderPageIndex / 5) + 1
+            curPage = (startOrderPageIndex / HOSPITAL_DEFAULT_NOLINEPERPAGE) + 1
             text = text & "   (" & curPage & " / " & totalPage & ")"
 
         End If
@@ -308,7 +303,7 @@ Module JobOrderModuleForHospital
         Next i
 
         '#End Remark
-        ypos = 60
+        ypos = HOSPITAL_STARTFOOTER_YPOS
 
         'PrintFooter
         xpos = HOSPITAL_FOOTER_REMARK_STARTXPOS
@@ -333,7 +328,7 @@ Module JobOrderModuleForHospital
         '#Print Remark
         xpos = HOSPITAL_FOOTER_REMARKDETAIL_STARTXPOS
         ' The remark runs from X 35 to 160, where the "Printed Date" column starts.
-        endXPos = 160
+        endXPos = HOSPITAL_FOOTER_PRINTDATE_XPOS
         text = hospitalOrder.MealList(mealIndex).Remark
         ypos = PrintAcrossPage(e1, menuNameFont, text, xpos, endXPos, ypos)
 
@@ -604,13 +599,13 @@ Module JobOrderModuleForHospital
         '**Middle of TopLine
         ypos = 44
         text = ""
-        PrintInCenterVerticalAlignment(e1, commentFont, text, 3, HOSPITAL_HEADER_COLUMN1_XPOS, ypos, Brushes.Black)
+        PrintInCenterVerticalAlignment(e1, commentFont, text, HOSPITAL_ZONEROOM__STARTXPOS, HOSPITAL_HEADER_COLUMN1_XPOS, ypos, Brushes.Black)
 
         'Middle of Hospital Order
         ypos = 14
         text = hospitalOrder.ZoneName
 
-        PrintInCenterVerticalAlignment(e1, commentFont, text, 3, HOSPITAL_HEADER_COLUMN1_XPOS, ypos, Brushes.Black)
+        PrintInCenterVerticalAlignment(e1, commentFont, text, HOSPITAL_ZONEROOM__STARTXPOS, HOSPITAL_HEADER_COLUMN1_XPOS, ypos, Brushes.Black)
 
         ypos = 43
         xpos = HOSPITAL_BODY_MENU_XPOS
@@ -621,14 +616,14 @@ Module JobOrderModuleForHospital
         text = "Menu"
 
         ' This uses the same rounding-up page count and page number as the horizontal form.
-        If hospitalOrder.MealList(mealIndex).OrderList.Count > 5 Then
+        If hospitalOrder.MealList(mealIndex).OrderList.Count > HOSPITAL_DEFAULT_NOLINEPERPAGE Then
 
-            totalPage = hospitalOrder.MealList(mealIndex).OrderList.Count \ 5
-            If hospitalOrder.MealList(mealIndex).OrderList.Count Mod 5 <> 0 Then
+            totalPage = hospitalOrder.MealList(mealIndex).OrderList.Count \ HOSPITAL_DEFAULT_NOLINEPERPAGE
+            If hospitalOrder.MealList(mealIndex).OrderList.Count Mod HOSPITAL_DEFAULT_NOLINEPERPAGE <> 0 Then
                 totalPage += 1
             End If
 
-            curPage = (startOrderPageIndex / 5) + 1
+            curPage = (startOrderPageIndex / HOSPITAL_DEFAULT_NOLINEPERPAGE) + 1
             text = text & "   (" & curPage & " / " & totalPage & ")"
 
         End If
@@ -701,7 +696,7 @@ Module JobOrderModuleForHospital
 
         '#Print Remark
         xpos = HOSPITAL_FOOTER_REMARKDETAIL_STARTXPOS
-        endXPos = 160
+        endXPos = HOSPITAL_FOOTER_PRINTDATE_XPOS
         If bolUseAdjustLen Then
             xpos = xpos - 3
             endXPos = endXPos - 10
@@ -873,7 +868,7 @@ Module JobOrderModuleForHospital
         Dim hasTotalCaloriesOfMeal As Boolean
 
         For i = 0 To dtResult.Rows.Count - 1
-            If (dtResult.Rows(i)("ProductSetType") = 7) And dtResult.Rows(i)("AlreadyProcess") = 0 Then
+            If (dtResult.Rows(i)("ProductSetType") = ProductSetType.Flexible) And dtResult.Rows(i)("AlreadyProcess") = 0 Then
                 'DataRow in Meal
 
                 dtProductSet = JobOrderSQL.GetProductSetFromFlexibleProductForHospital(clsVariable.POSDBUtil, clsVariable.POSConn, dtResult.Rows(i)("ProductID"))
@@ -1037,9 +1032,7 @@ Module JobOrderModuleForHospital
 
             ' NoCopy 0 or less gives an upper bound below zero. Then no page is printed, yet the
             ' function still records the job and returns True.
-            Dim topRoundQty As Integer = hospitalPrintProperty.NoCopy - 1
-
-            For iPrintCopy = 0 To topRoundQty
+            For iPrintCopy = 0 To hospitalPrintProperty.NoCopy - 1
 
                 '#NoCopy
                 hospital_currentPrinterID = -1
@@ -1131,7 +1124,7 @@ Module JobOrderModuleForHospital
                     JobOrderSQL.MovePrintJobOrderDetailToRealTable(clsVariable.POSDBUtil, clsVariable.POSConn, tran, _
                                                                                    clsVariable.dtPrintJobOrderField, transID, transComID, _
                                                                                    groupOfPrintNoForPrintJobOrderInDB, FormatDateTimeForMySQL(printDateTime), currentDateTimeForMySQL, _
-                                                                                   clsUtilData.POSComputerID, CInt(PrintJobOrderDetail_Data.ItemPrintStatus.Removed))
+                                                                                   clsUtilData.POSComputerID, PrintJobOrderDetail_Data.ItemPrintStatus.Removed)
 
                     tran.Commit()
                     bolRetryMoveData = True

@@ -29,7 +29,7 @@ Module KDSPrintOrderModule
         If kdsPrintOrderList.Count = 0 Then Exit Sub
 
         Dim isPrintKDSOrderNo As Integer = 0
-        Dim kdsPrintFomr As Integer = 0
+        Dim kdsPrintForm As Integer = 0
         Dim i As Integer
         For i = 0 To POSKDSSaleModeProperty.Rows.Count - 1
             ' The layout and barcode flag come from the sale mode of the first row only.
@@ -37,7 +37,7 @@ Module KDSPrintOrderModule
                 ' A value that fails to convert skips Exit For, so the search goes on to later
                 ' rows of the same sale mode. If all fail, form 0 and no barcode are used.
                 Try
-                    kdsPrintFomr = POSKDSSaleModeProperty.Rows(i)("KDSPrintForm")
+                    kdsPrintForm = POSKDSSaleModeProperty.Rows(i)("KDSPrintForm")
                     ' Without the IsPrintKDSOrderNo column the barcode stays off.
                     If POSKDSSaleModeProperty.Columns.Contains("IsPrintKDSOrderNo") Then
                         isPrintKDSOrderNo = POSKDSSaleModeProperty.Rows(i)("IsPrintKDSOrderNo")
@@ -50,7 +50,7 @@ Module KDSPrintOrderModule
 
         ' Form 1 is the compact layout; any other value, including 0 when no row matched, gives
         ' the in/out layout.
-        Select Case kdsPrintFomr
+        Select Case kdsPrintForm
             Case 1
                 KDS_PrintOrder_OnlyTableAndProductNameForm(clsVariable, e, marginLeft, marginRight, jobOrderProperty, isPrintKDSOrderNo, kdsPrintOrderList)
 
@@ -78,7 +78,7 @@ Module KDSPrintOrderModule
 
         If kdsPrintOrderList.Count = 0 Then Exit Sub
 
-        Dim strIN As Single
+        Dim timeStartXPos As Single
         Dim x2 As Single
         Dim marginLeftForOutIn As Single
 
@@ -92,16 +92,16 @@ Module KDSPrintOrderModule
         Dim i, j As Integer
 
         Dim kdsOrder As KDSDetailForPrint_Data
-        Dim yMaxComment As Single
+        Dim leftColumnBottomY As Single
         Dim imgFile As String
         Dim logoImage As Image
         Dim drKDSSaleMode() As DataRow
         Dim isPrintBySaleModeType As Boolean
 
         ' The left 3/5 holds the names and the rest the logo and times; the labels fill the next
-        ' 1/6. With margins 0 and 300: 180 here, strIN = 180 + 50 = 230, times from 230 to 300.
+        ' 1/6. With margins 0 and 300: 180 here, timeStartXPos = 180 + 50 = 230, times from 230 to 300.
         marginLeftForOutIn = (3 * (marginRight - marginLeft) / 5)
-        strIN = marginLeftForOutIn + (marginRight - marginLeft) / 6
+        timeStartXPos = marginLeftForOutIn + (marginRight - marginLeft) / 6
         If kdsPrintOrderList(0).ForPrintType = KDSDetailForPrint_Data.KDSPrintType.RePrintKDS Or _
             kdsPrintOrderList(0).ForPrintType = KDSDetailForPrint_Data.KDSPrintType.RePrintSummary Then
             currentDateTime = POSDBSQLFront.POSUtilSQL.GetServerCurrentDateTime(clsVariable.POSDBUtil, clsVariable.POSConn)
@@ -184,10 +184,10 @@ Module KDSPrintOrderModule
                             If strLine <> "" Then
                                 PritUtilNET.PrintLeft(e, POSJobOrderDetailFont, strLine, x, x2 - x, y)
                                 y = NextLine(e, POSJobOrderDetailFont, y)
-                                GoTo pggg123456
+                                GoTo EndOfTransactionName
                             End If
                         Next
-pggg123456:
+EndOfTransactionName:
 
                     Case Else
                         y = NextLine(e, POSJobOrderHeaderFont, y)
@@ -202,7 +202,7 @@ pggg123456:
 
             ' Keep the bottom of the left column; the right column then restarts at y1, the top of
             ' the header, so both columns print side by side.
-            yMaxComment = y
+            leftColumnBottomY = y
             y = y1
 
             x = marginLeftForOutIn
@@ -243,7 +243,7 @@ pggg123456:
 
             If isPrintKDSForm Then
                 x = marginLeftForOutIn
-                x2 = strIN
+                x2 = timeStartXPos
                 y1 = y
                 strLine = "IN"
                 PritUtilNET.PrintLeft(e, POSJobOrderHeaderFont, strLine, x, x2 - x, y)
@@ -295,8 +295,8 @@ pggg123456:
 
             ' Continue below whichever column ended lower, so the dotted line clears both the name
             ' block and the logo and times.
-            If yMaxComment > y Then
-                y = yMaxComment
+            If leftColumnBottomY > y Then
+                y = leftColumnBottomY
             End If
             y = PritUtilNET.PrintDotLineAcrossPage(e, POSJobOrderDetailFont, x, x2, y)
 
@@ -453,7 +453,7 @@ pggg123456:
 
 
                 x = marginLeftForOutIn
-                x2 = strIN
+                x2 = timeStartXPos
                 ' y1 briefly holds the top of the IN/OUT/KT labels so the times can print on the
                 ' same lines.
                 y1 = y
