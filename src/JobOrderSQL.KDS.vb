@@ -110,12 +110,12 @@ Partial Public Module JobOrderSQL
     ''' The orders of the processes still open on the KDS screens (the checker step left out), each
     ''' order's rows next to each other.
     ''' </summary>
-    Public Function GetKDSOrderProcessForAutoPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderProcessDetailIDList As String) As DataTable
+    Public Function GetKDSOrderProcessForAutoPrint(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal processIDList As String) As DataTable
         Dim parameterValues As New List(Of Object)
         parameterValues.Add(transID)
         parameterValues.Add(computerID)
         Return dbUtil.List("SELECT TransactionID, ComputerID, OrderDetailID, ProcessID, KDSID, KDSStep FROM KDS_OrderProcessDetailFront" &
-                           " WHERE TransactionID = @p0 AND ComputerID = @p1 AND ProcessID IN (" & InList(orderProcessDetailIDList, parameterValues) & ")" &
+                           " WHERE TransactionID = @p0 AND ComputerID = @p1 AND ProcessID IN (" & InList(processIDList, parameterValues) & ")" &
                            " AND KDSStep < 99 AND KDSStatus IN (0, 1) ORDER BY OrderDetailID, KDSStep", conn, parameterValues.ToArray())
     End Function
 

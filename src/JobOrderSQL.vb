@@ -54,9 +54,9 @@ Public Module JobOrderSQL
         Return dbUtil.List("SELECT PrinterID, PrinterName, PrinterDeviceName, PrinterStatus FROM Printers WHERE PrinterDeviceName IN (" & nameList & ")", conn, parameterValues.ToArray())
     End Function
 
-    Public Function GetGroupOfPrinterName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal printerNameList As String) As DataTable
+    Public Function GetGroupOfPrinterName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal printerIDList As String) As DataTable
         Dim parameterValues As New List(Of Object)
-        Return dbUtil.List("SELECT PrinterID, PrinterName FROM Printers WHERE PrinterID IN (" & InList(printerNameList, parameterValues) & ")", conn, parameterValues.ToArray())
+        Return dbUtil.List("SELECT PrinterID, PrinterName FROM Printers WHERE PrinterID IN (" & InList(printerIDList, parameterValues) & ")", conn, parameterValues.ToArray())
     End Function
 
     Public Function ListGroupOfPrinterDeviceName(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal printerIDList As String, ByVal hasPrinterFromPrintByTableZone As Boolean, ByVal tableID As Integer) As DataTable
@@ -149,14 +149,13 @@ Public Module JobOrderSQL
         dbUtil.Execute("DELETE FROM OrderBookRecord WHERE TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID = @p2", conn, transID, computerID, orderDetailID)
     End Sub
 
-    Public Function GetProductForUpdateOutOfStockProduct(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal whereProductID As String) As DataTable
-        ' The products of the given orders with the amount ordered of each (whereProductID holds
-        ' order detail IDs).
+    Public Function GetProductForUpdateOutOfStockProduct(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String) As DataTable
+        ' The products of the given orders with the amount ordered of each.
         Dim parameterValues As New List(Of Object)
         parameterValues.Add(transID)
         parameterValues.Add(computerID)
         Return dbUtil.List("SELECT od.ProductID, p.ProductSetType, od.SaleMode, SUM(od.Amount) AS TotalAmount FROM OrderDetailFront od INNER JOIN Products p ON p.ProductID = od.ProductID" &
-                           " WHERE od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID IN (" & InList(whereProductID, parameterValues) & ")" &
+                           " WHERE od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ")" &
                            " GROUP BY od.ProductID, p.ProductSetType, od.SaleMode", conn, parameterValues.ToArray())
     End Function
 
@@ -179,10 +178,10 @@ Public Module JobOrderSQL
                            " WHERE od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderPrintStatus = 0 ORDER BY od.OrderDetailID", conn, transID, computerID)
     End Function
 
-    Public Sub InsertAllTransactionDataIntoPrinterDetailTemp(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal printerIDList As String(), ByVal isFromTempTable As Boolean, ByVal processID As String, ByVal kdsStepList As String, ByVal kdsID As Integer, ByVal isForKDS As Boolean, ByVal option2 As Boolean, ByVal orderFromComID As Integer, ByVal secondIDList As String(), ByVal forPrintKDSType As Integer)
+    Public Sub InsertAllTransactionDataIntoPrinterDetailTemp(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal printerIDList As String(), ByVal isFromTempTable As Boolean, ByVal processID As String, ByVal kdsStepList As String, ByVal kdsID As Integer, ByVal isForKDS As Boolean, ByVal option2 As Boolean, ByVal orderFromComID As Integer, ByVal extraPrinterIDList As String(), ByVal forPrintKDSType As Integer)
         ' Each order goes to every printer of its product; an order whose product has no printer
         ' of its own (or lets the front choose) goes to the printer saved with it. printerIDList,
-        ' when given, replaces them all; secondIDList adds printers whose rows carry
+        ' when given, replaces them all; extraPrinterIDList adds printers whose rows carry
         ' forPrintKDSType.
         ' KDS prints pick their orders by process and step instead (JobOrderSQL.KDS.vb).
         If isForKDS Then
@@ -205,11 +204,11 @@ Public Module JobOrderSQL
                            " UNION SELECT od.TransactionID, od.ComputerID, od.OrderDetailID, od.PrinterID, 0, @p2 FROM " & orderDetail & " od WHERE" & orderFilter &
                            " AND od.PrinterID >= 0 AND NOT EXISTS (SELECT 1 FROM ProductPrinter pp WHERE pp.ProductID = od.ProductID AND pp.PrinterID >= 0)", conn, parameterValues.ToArray())
         End If
-        If secondIDList.Length > 0 Then
+        If extraPrinterIDList.Length > 0 Then
             parameterValues.Add(forPrintKDSType)
             Dim kdsTypeParameter As String = "@p" & (parameterValues.Count - 1)
             dbUtil.Execute(insertInto & "SELECT od.TransactionID, od.ComputerID, od.OrderDetailID, pr.PrinterID, " & kdsTypeParameter & ", @p2 FROM " & orderDetail & " od, Printers pr" &
-                           " WHERE" & orderFilter & " AND pr.PrinterID IN (" & InList(String.Join(",", secondIDList), parameterValues) & ")", conn, parameterValues.ToArray())
+                           " WHERE" & orderFilter & " AND pr.PrinterID IN (" & InList(String.Join(",", extraPrinterIDList), parameterValues) & ")", conn, parameterValues.ToArray())
         End If
     End Sub
 
@@ -242,9 +241,9 @@ Public Module JobOrderSQL
         parameterValues.Add(clsUtilData.POSComputerID)
         parameterValues.Add(hasPrinterFromPrintByTableZone)
         Dim orderFilter As String = " od.TransactionID = @p0 AND od.ComputerID = @p1 AND od.OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ")"
-        Dim printerID As String = "IFNULL(pz.ZonePrinterID, t.PrinterID)"
+        Dim printerIDColumn As String = "IFNULL(pz.ZonePrinterID, t.PrinterID)"
         Dim dtOrder As DataTable = dbUtil.List("SELECT od.OrderDetailID, od.ProductID, p.ProductName, IFNULL(sm.PrefixTextPrinting, '') AS PrefixTextPrinting, p.ProductSetType," &
-                " p.PrintFlexibleProductFromItsOwnPrinter, " & printerID & " AS PrinterID, IFNULL(pr.PrinterDeviceName, '') AS PrinterName, IFNULL(pr.PrinterStatus, 0) AS PrinterStatus," &
+                " p.PrintFlexibleProductFromItsOwnPrinter, " & printerIDColumn & " AS PrinterID, IFNULL(pr.PrinterDeviceName, '') AS PrinterName, IFNULL(pr.PrinterStatus, 0) AS PrinterStatus," &
                 " IFNULL(pr.PrinterProperty, '') AS PrinterProperty, IFNULL(od.PrintGroup, p.PrintGroup) AS PrintGroup, od.SplitNo, od.OrderLinkID, od.OrderGroupID," &
                 " IFNULL(og.GroupNoPrintName, '') AS GroupNoPrintName, p.PrintOrdering, t.ForPrintKDSType, IFNULL(c.ComputerName, '') AS OrderComputerName," &
                 " IFNULL(op.ProcessOrderNo, -1) AS ProcessOrderNo, IFNULL(ob.OrderBookNo, '') AS OrderBookNo, IFNULL(ob.OrderNumber, 0) AS OrderNumber," &
@@ -257,7 +256,7 @@ Public Module JobOrderSQL
                 " LEFT JOIN " & SaleTable("OrderTransaction", isFromTempTable) & " ot ON ot.TransactionID = od.TransactionID AND ot.ComputerID = od.ComputerID" &
                 " LEFT JOIN TableNo tn ON tn.TableID = ot.TableID" &
                 " LEFT JOIN PrinterZone pz ON @p3 AND pz.PrinterID = t.PrinterID AND pz.ZoneID = tn.ZoneID" &
-                " LEFT JOIN Printers pr ON pr.PrinterID = " & printerID &
+                " LEFT JOIN Printers pr ON pr.PrinterID = " & printerIDColumn &
                 " LEFT JOIN SaleMode sm ON sm.SaleModeID = od.SaleMode" &
                 " LEFT JOIN " & SaleTable("OrderGroup", isFromTempTable) & " og ON og.TransactionID = od.TransactionID AND og.ComputerID = od.ComputerID AND og.OrderGroupID = od.OrderGroupID" &
                 " LEFT JOIN ComputerName c ON c.ComputerID = od.OrderComputerID" &
@@ -267,7 +266,7 @@ Public Module JobOrderSQL
                 " LEFT JOIN Products lp ON lp.ProductID = lo.ProductID" &
                 " LEFT JOIN TableSeat ts ON ts.SeatName = od.SeatNo AND od.SeatNo <> ''" &
                 " LEFT JOIN Room rm ON rm.RoomID = od.RoomID" &
-                " WHERE" & orderFilter & " AND p.ProductSetType NOT IN (14, 15) ORDER BY " & printerID & ", od.OrderDetailID", conn, parameterValues.ToArray())
+                " WHERE" & orderFilter & " AND p.ProductSetType NOT IN (14, 15) ORDER BY " & printerIDColumn & ", od.OrderDetailID", conn, parameterValues.ToArray())
         dtOrderCommentOrKDS = dbUtil.List("SELECT DISTINCT od.OrderDetailID, od.OrderLinkID AS CommentForOrderID, p.ProductName AS Comment, od.Amount, od.Price, p.ProductSetType," &
                 " IFNULL(sm.PrefixTextPrinting, '') AS PrefixTextPrinting, t.ForPrintKDSType" &
                 " FROM " & orderDetail & " od INNER JOIN Products p ON p.ProductID = od.ProductID LEFT JOIN SaleMode sm ON sm.SaleModeID = od.SaleMode" &
@@ -329,11 +328,11 @@ Public Module JobOrderSQL
                                     conn, transaction, parameterValues.ToArray())
     End Sub
 
-    Public Sub UpdatePrinterIDForPrintOrder(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal printerIDList As String, ByVal printGroup As Integer, ByVal updateDataInDepositOrderTable As Boolean)
+    Public Sub UpdatePrinterIDForPrintOrder(ByVal dbUtil As CDBUtil, ByVal conn As MySqlConnection, ByVal transaction As MySqlTransaction, ByVal transID As Integer, ByVal computerID As Integer, ByVal orderDetailIDList As String, ByVal printerID As String, ByVal printGroup As Integer, ByVal updateDataInDepositOrderTable As Boolean)
         Dim parameterValues As New List(Of Object)
         parameterValues.Add(transID)
         parameterValues.Add(computerID)
-        parameterValues.Add(CInt(printerIDList))
+        parameterValues.Add(CInt(printerID))
         parameterValues.Add(printGroup)
         dbUtil.ExecuteInTransaction("UPDATE OrderDetailFront SET PrinterID = @p2, PrintGroup = @p3" &
                                     " WHERE TransactionID = @p0 AND ComputerID = @p1 AND OrderDetailID IN (" & InList(orderDetailIDList, parameterValues) & ")",

@@ -59,11 +59,11 @@ Friend Class frmInsertSubmitOrderDetail
         'Add any initialization after the InitializeComponent() call.
         clsVariable = jobOrderVariable
 
-        Dim slideDistance As Single
+        Dim formHeight As Single
 
         Dim currentLocaY As Single
         currentLocaY = 8
-        slideDistance = 40
+        formHeight = 40
 
         Select Case POSShopProperty("InsertStaffWhenSubmitOrder")
             Case INSERTSTAFF_STAFFCODE
@@ -73,7 +73,7 @@ Friend Class frmInsertSubmitOrderDetail
                 grbOrderStaff.Visible = True
                 grbOrderStaff.Top = currentLocaY
                 currentLocaY = currentLocaY + grbOrderStaff.Height
-                slideDistance = slideDistance + grbOrderStaff.Height
+                formHeight = formHeight + grbOrderStaff.Height
             Case INSERTSTAFF_STAFFCODEPASSWORD
                 grbOrderStaff.Height = INSERTSTAFF_HEIGHT_STAFFCODEANDPASSWORD
                 lblStaffPassword.Visible = True
@@ -81,7 +81,7 @@ Friend Class frmInsertSubmitOrderDetail
                 grbOrderStaff.Visible = True
                 grbOrderStaff.Top = currentLocaY
                 currentLocaY = currentLocaY + grbOrderStaff.Height
-                slideDistance = slideDistance + grbOrderStaff.Height
+                formHeight = formHeight + grbOrderStaff.Height
             Case Else
                 grbOrderStaff.Visible = False
         End Select
@@ -91,7 +91,7 @@ Friend Class frmInsertSubmitOrderDetail
             grbOrderBookRecord.Visible = True
             grbOrderBookRecord.Top = currentLocaY
             currentLocaY = currentLocaY + grbOrderBookRecord.Height
-            slideDistance = slideDistance + grbOrderBookRecord.Height
+            formHeight = formHeight + grbOrderBookRecord.Height
         Else
             grbOrderBookRecord.Visible = False
         End If
@@ -112,12 +112,9 @@ Friend Class frmInsertSubmitOrderDetail
 
         End If
         pnlSubmitOrderDetail.Top = currentLocaY
-        slideDistance = slideDistance + pnlSubmitOrderDetail.Height
+        formHeight = formHeight + pnlSubmitOrderDetail.Height
 
-        Dim formSize As System.Drawing.Size
-        formSize = New Size(FORM_WIDTH, slideDistance)
-
-        Me.Size = clsAdjustFormAndControl.AdjustForm.AdjustSizeByScreenResolution(formSize)
+        Me.Size = clsAdjustFormAndControl.AdjustForm.AdjustSizeByScreenResolution(New Size(FORM_WIDTH, formHeight))
 
         AdjustForm.AdjustControlByScreenResolution(Me)
 
@@ -216,7 +213,7 @@ Friend Class frmInsertSubmitOrderDetail
         End If
 
         If POSComputerProperty("RecordInOrderBook") = 1 Then
-            If Trim(txtBookNumber.Text) = "" And Trim((txtNumber.Text = "") = True) Then
+            If Trim(txtBookNumber.Text) = "" And txtNumber.Text = "" Then
                 POSFrontAuthorizeAndMessage.MessageDialog(POSLanguageFunction.GetLanguageText(26, 15, "กรุณาใส่หมายเลขของรายการสั่งอาหาร"), POSLanguageFunction.GetLanguageText(26, 9, "ผิดพลาด"), MessageBoxIcon.Exclamation)
                 txtBookNumber.Select()
                 txtTarget = txtBookNumber
@@ -436,10 +433,10 @@ Friend Class frmInsertSubmitOrderDetail
 
     Private Sub xcmdKeyPadBack_ButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles xcmdKeyPadBack.Click
 
-        If txtTarget.Text = "" = False Then
+        If txtTarget.Text <> "" Then
             txtTarget.Text = Mid(txtTarget.Text, 1, Len(txtTarget.Text) - 1)
 
-        ElseIf txtTarget.Text = "" = True Then
+        ElseIf txtTarget.Text = "" Then
             If txtTarget Is txtNumber Then
                 txtBookNumber.Select()
                 txtTarget = txtBookNumber

@@ -168,7 +168,7 @@ Friend Class frmSelectPrinter
             Next
 
             ' Unused buttons stay visible but disabled, with Tag -1.
-            For i = dtPrinterName.Rows.Count To 11
+            For i = dtPrinterName.Rows.Count To NUMBERBUTTON_OF_PRINTERNAME - 1
                 bt.Visible = True
                 bt.Enabled = False
                 bt.BackColor = selectPrinterButtonColor

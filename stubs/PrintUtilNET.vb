@@ -34,10 +34,10 @@ Namespace PrintUtilNET
         End Sub
 
         ''' <summary>
-        ''' Prints one line from xPos, cut at widthOrRight millimetres from xPos.
+        ''' Prints one line from xPos, cut at width millimetres from xPos.
         ''' </summary>
-        Public Shared Sub PrintLeft(ByVal g As Graphics, ByVal font As Font, ByVal text As String, ByVal xPos As Single, ByVal widthOrRight As Single, ByVal yPos As Single)
-            DrawTextLine(g, font, text, Brushes.Black, xPos, widthOrRight, yPos, StringAlignment.Near)
+        Public Shared Sub PrintLeft(ByVal g As Graphics, ByVal font As Font, ByVal text As String, ByVal xPos As Single, ByVal width As Single, ByVal yPos As Single)
+            DrawTextLine(g, font, text, Brushes.Black, xPos, width, yPos, StringAlignment.Near)
         End Sub
 
         Public Shared Sub PrintRight(ByVal g As Graphics, ByVal font As Font, ByVal text As String, ByVal rightXPos As Single, ByVal yPos As Single)
@@ -275,13 +275,13 @@ Namespace PrintUtilNET
         End Sub
 
         ''' <summary>
-        ''' Like PrintLeftVerticalAlignment from xPos to endXPos, wrapped when flag is True (else
+        ''' Like PrintLeftVerticalAlignment from xPos to endXPos, wrapped when wrapText is True (else
         ''' one cut line). Each line moves yPos down by lineFactor lines plus spaceBetweenLine;
         ''' returns the yPos of the line after the text.
         ''' </summary>
-        Public Shared Function PrintAcrossPageVerticalAlignment(ByVal g As Graphics, ByVal font As Font, ByVal text As String, ByVal yPos As Single, ByVal xPos As Single, ByVal endXPos As Single, ByVal brush As Brush, ByVal spaceBetweenLine As Integer, ByVal lineFactor As Single, ByVal flag As Boolean) As Single
+        Public Shared Function PrintAcrossPageVerticalAlignment(ByVal g As Graphics, ByVal font As Font, ByVal text As String, ByVal yPos As Single, ByVal xPos As Single, ByVal endXPos As Single, ByVal brush As Brush, ByVal spaceBetweenLine As Integer, ByVal lineFactor As Single, ByVal wrapText As Boolean) As Single
             Dim lines() As String
-            If flag Then
+            If wrapText Then
                 lines = TextArrayForMultilpleLine(g, font, text, xPos, endXPos)
             Else
                 lines = New String() {If(text, "")}
