@@ -40,7 +40,7 @@ Partial Public Class POSPrintJobOrder
 
         Dim dtReturn As New DataTable
         Dim dtReturnComment As New DataTable
-        Dim dtTemp As DataTable
+        Dim dtOrderForPrint As DataTable
 
         Dim arrayOrderDetailID() As Integer
 
@@ -67,8 +67,8 @@ Partial Public Class POSPrintJobOrder
 
         arrayPOSOrderToPrint.Clear()
 
-        Dim arrayItemTextIDToPrintSelect(-1) As String
-        Dim arrayProductRow(-1) As String
+        Dim emptyPrinterIDList(-1) As String
+        Dim emptyExtraPrinterIDList(-1) As String
 
         ReDim arrayOrderDetailID(-1)
 
@@ -78,9 +78,9 @@ Partial Public Class POSPrintJobOrder
         Dim currentDateTimeForMySQL As String = FormatDateTimeForMySQL(currentDateTime)
 
         'insert all transaction data into tbltransactionprinterdetailtemp
-        JobOrderSQL.InsertAllTransactionDataIntoPrinterDetailTemp(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, strOrderID, arrayItemTextIDToPrintSelect, True, 0, "", 0, False, False, editComID, arrayProductRow, 0)
+        JobOrderSQL.InsertAllTransactionDataIntoPrinterDetailTemp(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, strOrderID, emptyPrinterIDList, True, 0, "", 0, False, False, editComID, emptyExtraPrinterIDList, 0)
 
-        dtTemp = JobOrderSQL.GetOrderForPrint(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, strOrderID, clsUtilData.POSComputerProperty("RecordInOrderBook"), clsUtilData.POSShopProperty("HasCheckerSystem"), clsUtilData.POSDisplayPriceAtProductSetParent, clsUtilData.POSAssignSeatWhenOrder, clsUtilData.POSAssignGroupNoWhenOrder, editComID, dtReturn, dtReturnComment, isSplitTransaction, bolHasPrinterFromPrintByTableZone, quantityOfAutoGetOrderDetail, True, True, clsUtilData.POSComputerProperty("PrintToKitchen"), False, clsUtilData.dtOrderDetailField)
+        dtOrderForPrint = JobOrderSQL.GetOrderForPrint(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, strOrderID, clsUtilData.POSComputerProperty("RecordInOrderBook"), clsUtilData.POSShopProperty("HasCheckerSystem"), clsUtilData.POSDisplayPriceAtProductSetParent, clsUtilData.POSAssignSeatWhenOrder, clsUtilData.POSAssignGroupNoWhenOrder, editComID, dtReturn, dtReturnComment, isSplitTransaction, bolHasPrinterFromPrintByTableZone, quantityOfAutoGetOrderDetail, True, True, clsUtilData.POSComputerProperty("PrintToKitchen"), False, clsUtilData.dtOrderDetailField)
 
         Dim allTableNo As String
         If POSMainSystemCompany = POSTypeClass.MainSystemForCompany.CalvoTor Then
@@ -95,23 +95,23 @@ Partial Public Class POSPrintJobOrder
         If GetProgramPropertyValue(POSProgramPropertyList, ProgramProperty.SetPaperPrintNoForOrderForPrintWhenSubmitOrder, 0) = 1 Then
             ' This runs before the empty-row check, so it is reached even when no order rows came
             ' back.
-            SetPaperPrintNoForOrderForPrintForReprintOrder(transID, comID, dtTemp, True)
+            SetPaperPrintNoForOrderForPrintForReprintOrder(transID, comID, dtOrderForPrint, True)
         End If
 
-        If dtTemp.Rows.Count = 0 Then
+        If dtOrderForPrint.Rows.Count = 0 Then
             Exit Sub
         End If
 
-        SetProductNameBySaleMode(dtTemp, "ProductName", "PrefixTextPrinting")
+        SetProductNameBySaleMode(dtOrderForPrint, "ProductName", "PrefixTextPrinting")
         SetProductNameBySaleMode(dtReturnComment, "Comment", "PrefixTextPrinting")
-        CheckAndRemoveNotAvailablePrinterFromDataTable(dtTemp, True)
+        CheckAndRemoveNotAvailablePrinterFromDataTable(dtOrderForPrint, True)
 
         Try
             Dim reprintHeaderText As String = JobOrderSQL.GetReprintHeaderText(clsVariable.POSDBUtil, clsVariable.POSConn, frontFunctionID, POSShopID)
             ' IDs 0 and 1 are tested before the -1/empty-name case, so for those two the
             ' PrinterName column is ignored. ID 0 uses this computer's printer and falls back to
             ' the Windows default. ID 1 always uses the Windows default.
-            If dtTemp.Rows(0).Item("PrinterID") = 0 Then 'Computer Printer
+            If dtOrderForPrint.Rows(0).Item("PrinterID") = 0 Then 'Computer Printer
                 currentPrinterName = jobOrderComputerPrinterName
                 currentPrinterID = 0
 
@@ -119,15 +119,15 @@ Partial Public Class POSPrintJobOrder
                 If currentPrinterName = "" Then
                     currentPrinterName = PritUtilNET.PrintDocumentDefaultPrinter(pdocJobOrder.PrinterSettings)
                 End If
-            ElseIf dtTemp.Rows(0).Item("PrinterID") = 1 Then ' Kitchen Printer
+            ElseIf dtOrderForPrint.Rows(0).Item("PrinterID") = 1 Then ' Kitchen Printer
                 currentPrinterName = PritUtilNET.PrintDocumentDefaultPrinter(pdocJobOrder.PrinterSettings)
                 currentPrinterID = 1
-            ElseIf dtTemp.Rows(0).Item("PrinterID") = -1 Or dtTemp.Rows(0).Item("PrinterName") = "" Then
+            ElseIf dtOrderForPrint.Rows(0).Item("PrinterID") = -1 Or dtOrderForPrint.Rows(0).Item("PrinterName") = "" Then
                 currentPrinterID = -1
                 currentPrinterName = ""
             Else
-                currentPrinterName = dtTemp.Rows(0).Item("PrinterName")
-                currentPrinterID = dtTemp.Rows(0).Item("PrinterID")
+                currentPrinterName = dtOrderForPrint.Rows(0).Item("PrinterName")
+                currentPrinterID = dtOrderForPrint.Rows(0).Item("PrinterID")
             End If
 
             If currentPrinterID <> -1 Then
@@ -150,8 +150,8 @@ Partial Public Class POSPrintJobOrder
                 Dim orderNumber As String
                 ' Without order-book recording, the order number line is left empty.
                 If POSComputerProperty("RecordInOrderBook") <> 0 Then
-                    orderBook = dtTemp.Rows(0).Item("OrderBookNo")
-                    orderNumber = orderBook & " / " & dtTemp.Rows(0).Item("OrderNumber")
+                    orderBook = dtOrderForPrint.Rows(0).Item("OrderBookNo")
+                    orderNumber = orderBook & " / " & dtOrderForPrint.Rows(0).Item("OrderNumber")
                 Else
                     orderNumber = ""
                 End If
@@ -163,20 +163,20 @@ Partial Public Class POSPrintJobOrder
                     computerName = ""
                 End If
 
-                GenerateJobOrderHeader(1, currentDateTime, orderNumber, editStaffName, reprintHeaderText, New DataTable, New DataTable, tableNo, allTableNo, noCustomer, computerName, "", customerName, transactionQueueNo, billReferenceNo, printRedColor, dtTemp.Rows(0).Item("PrintRecordNo"))
+                GenerateJobOrderHeader(1, currentDateTime, orderNumber, editStaffName, reprintHeaderText, New DataTable, New DataTable, tableNo, allTableNo, noCustomer, computerName, "", customerName, transactionQueueNo, billReferenceNo, printRedColor, dtOrderForPrint.Rows(0).Item("PrintRecordNo"))
 
                 ' When the quantity changed, two lines are printed: the product name on its own,
                 ' then a "changed from old to new" line.
-                If newAmount <> dtTemp.Rows(0).Item("Amount") Then
+                If newAmount <> dtOrderForPrint.Rows(0).Item("Amount") Then
                     Dim sText As String
                     Dim strProductName As String
 
-                    strProductName = dtTemp.Rows(0).Item("ProductName")
+                    strProductName = dtOrderForPrint.Rows(0).Item("ProductName")
                     sText = " "
 
                     arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(strProductName, sText, 1, printRedColor))
 
-                    sText = "  " & GetLanguageText(25, 6, "เปลี่ยนจำนวนจาก") & " " & Format(dtTemp.Rows(0).Item("Amount"), StringFormat_Amount) & " " &
+                    sText = "  " & GetLanguageText(25, 6, "เปลี่ยนจำนวนจาก") & " " & Format(dtOrderForPrint.Rows(0).Item("Amount"), StringFormat_Amount) & " " &
                     GetLanguageText(25, 7, "เป็น") & " " & Format(newAmount, StringFormat_Amount)
 
                     strProductName = sText
@@ -188,11 +188,11 @@ Partial Public Class POSPrintJobOrder
                     Dim sText As String
                     Dim strProductName As String
 
-                    strProductName = dtTemp.Rows(0).Item("ProductName")
+                    strProductName = dtOrderForPrint.Rows(0).Item("ProductName")
                     ' The amount is padded with spaces to at least six characters so product names
                     ' line up. For example, a formatted amount of three characters gets three
                     ' spaces. Longer amounts are left as they are.
-                    sText = Format(dtTemp.Rows(0).Item("Amount"), StringFormat_Amount)
+                    sText = Format(dtOrderForPrint.Rows(0).Item("Amount"), StringFormat_Amount)
                     Do While Len(sText) < 6
                         sText = sText & " "
                     Loop
@@ -203,12 +203,12 @@ Partial Public Class POSPrintJobOrder
                 'save order id ของ order นั้น เพื่อการ save productstatus usage
                 If clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                     'save order id ของ order นั้น เพื่อการ save productstatus usage
-                    InsertOrderIDToSaveOrderID(dtTemp.Rows(0).Item("OrderDetailID"), arrayOrderDetailID)
+                    InsertOrderIDToSaveOrderID(dtOrderForPrint.Rows(0).Item("OrderDetailID"), arrayOrderDetailID)
                 End If
 
                 ' Order comments are generated with the amount stored on the row before the edit,
                 ' not newAmount.
-                GenerateJobOrderForOrderComment(dtTemp.Rows(0).Item("OrderDetailID"), dtTemp.Rows(0).Item("Amount"), dtReturnComment, printRedColor, False)
+                GenerateJobOrderForOrderComment(dtOrderForPrint.Rows(0).Item("OrderDetailID"), dtOrderForPrint.Rows(0).Item("Amount"), dtReturnComment, printRedColor, False)
 
                 'Add String For Edit Comment
                 If Trim(strComment) <> "" Then
@@ -253,8 +253,8 @@ Partial Public Class POSPrintJobOrder
                 End If
 
                 'Record Reprint History
-                For intRow = 0 To dtTemp.Rows.Count - 1
-                    JobOrderSQL.InsertReprintOrderHistory(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, dtTemp.Rows(intRow).Item("OrderDetailID"), tableID, dtTemp.Rows(intRow).Item("ProductID"), dtTemp.Rows(intRow).Item("ProductName"), dtTemp.Rows(intRow).Item("Amount"), editComID, editStaffID, currentDateTimeForMySQL, frontFunctionID)
+                For intRow = 0 To dtOrderForPrint.Rows.Count - 1
+                    JobOrderSQL.InsertReprintOrderHistory(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, dtOrderForPrint.Rows(intRow).Item("OrderDetailID"), tableID, dtOrderForPrint.Rows(intRow).Item("ProductID"), dtOrderForPrint.Rows(intRow).Item("ProductName"), dtOrderForPrint.Rows(intRow).Item("Amount"), editComID, editStaffID, currentDateTimeForMySQL, frontFunctionID)
                 Next
             Catch ex As Exception
                 If clsVariable.FromPrintManager = False Then

@@ -382,11 +382,11 @@ Partial Public Class POSPrintJobOrder
     '## Create DataTable Order of Own Printer which have PrinterID = -99
     Private Function DataTableForSelectPrinter(ByVal transID As Integer, ByVal transComID As Integer, ByVal dtPrintOrder As DataTable) As DataTable
         Dim dtForPrinter As New DataTable
-        Dim orderDetailID As String = ""
-        Dim haveNegativeOrderDetailID As Boolean
+        Dim orderDetailIDList As String = ""
+        Dim isForOwnPrinter As Boolean
         Dim i As Integer
         For i = 0 To dtPrintOrder.Rows.Count - 1
-            haveNegativeOrderDetailID = False
+            isForOwnPrinter = False
             ' Rows with PrinterID -99 must come first in dtPrintOrder, because the loop stops at
             ' the first row that has any other printer and never looks at rows after it.
             If dtPrintOrder.Rows(i).Item("PrinterID") <> -99 Then
@@ -399,27 +399,27 @@ Partial Public Class POSPrintJobOrder
             Select Case dtPrintOrder.Rows(i).Item("ProductSetType")
                 Case -6
                     If dtPrintOrder.Rows(i).Item("PrintFlexibleProductFromItsOwnPrinter") = 0 Then
-                        haveNegativeOrderDetailID = True
+                        isForOwnPrinter = True
                     End If
                 Case 6, 7
                     If dtPrintOrder.Rows(i).Item("PrintFlexibleProductFromItsOwnPrinter") = 1 Then
-                        haveNegativeOrderDetailID = True
+                        isForOwnPrinter = True
                     End If
                 Case Else
-                    haveNegativeOrderDetailID = True
+                    isForOwnPrinter = True
             End Select
 
-            If haveNegativeOrderDetailID Then
-                orderDetailID = orderDetailID & dtPrintOrder.Rows(i).Item("OrderDetailID") & ", "
+            If isForOwnPrinter Then
+                orderDetailIDList = orderDetailIDList & dtPrintOrder.Rows(i).Item("OrderDetailID") & ", "
             End If
         Next
 
         ' Mid drops the trailing ", ", so "12, 15, " becomes "12, 15". When nothing is picked,
         ' "-1" is passed so the query never gets an empty ID list.
-        If orderDetailID <> "" Then
-            orderDetailID = Mid(orderDetailID, 1, Len(orderDetailID) - 2)
+        If orderDetailIDList <> "" Then
+            orderDetailIDList = Mid(orderDetailIDList, 1, Len(orderDetailIDList) - 2)
         Else
-            orderDetailID = "-1"
+            orderDetailIDList = "-1"
         End If
 
         Dim bolDone As Boolean = False
@@ -428,7 +428,7 @@ Partial Public Class POSPrintJobOrder
         ' an empty DataTable instead of throwing.
         Do Until bolDone
             Try
-                dtForPrinter = JobOrderSQL.GetOrderForDisplayInSelectOwnPrinter(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, orderDetailID)
+                dtForPrinter = JobOrderSQL.GetOrderForDisplayInSelectOwnPrinter(clsVariable.POSDBUtil, clsVariable.POSConn, transID, transComID, orderDetailIDList)
                 bolDone = True
             Catch ex As Exception
                 attemptCount += 1

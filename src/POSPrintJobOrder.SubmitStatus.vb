@@ -37,7 +37,7 @@ Partial Public Class POSPrintJobOrder
     Private Sub KDS_AutoSetKDSStatusAndPrint(ByVal transID As Integer, ByVal transComID As Integer, ByVal kdsProcessID() As Integer, ByVal orderStaffID As Integer, ByVal finishDateTime As DateTime, ByVal toPrinterID As Integer)
         Dim i As Integer
         Dim dtAllDetail As DataTable
-        Dim OrderDetailID As Integer = -1
+        Dim previousOrderDetailID As Integer = -1
         Dim lsDetail As New List(Of KDSDetailForAutoPrint_Data)
         Dim kdsDetail As KDSDetailForAutoPrint_Data
 
@@ -62,13 +62,13 @@ Partial Public Class POSPrintJobOrder
         ''Prepare Data For Update KDS status And Print out
         For i = 0 To dtAllDetail.Rows.Count - 1
             ' Keeps only the first row of each OrderDetailID. This only removes duplicates
-            ' when rows with the same OrderDetailID are next to each other. OrderDetailID
+            ' when rows with the same OrderDetailID are next to each other. previousOrderDetailID
             ' starts at -1, so the first row is always added.
-            If OrderDetailID <> dtAllDetail.Rows(i)("OrderDetailID") Then
+            If previousOrderDetailID <> dtAllDetail.Rows(i)("OrderDetailID") Then
                 lsDetail.Add(KDSDetailForAutoPrint_Data.NewKDSDetailForAutoPrint(dtAllDetail.Rows(i)("TransactionID"), dtAllDetail.Rows(i)("ComputerID"), dtAllDetail.Rows(i)("OrderDetailID"), dtAllDetail.Rows(i)("ProcessID"), dtAllDetail.Rows(i)("KDSID"), dtAllDetail.Rows(i)("KDSStep")))
             End If
 
-            OrderDetailID = dtAllDetail.Rows(i)("OrderDetailID")
+            previousOrderDetailID = dtAllDetail.Rows(i)("OrderDetailID")
         Next
 
         '''''''''''''''''''''''''''''''''''''''''''Update printer ID in KDS Order Process Detail here

@@ -26,7 +26,7 @@ Partial Public Class POSPrintJobOrder
 
         ' Rebuilds the print data for the transaction and prints the summary-price slips. Returns
         ' False after three failed reads, or from the outer Catch on any later error.
-        Dim arrayPOSPromotionID() As String
+        Dim emptyExtraPrinterIDList() As String
         Dim bolFindOrderInTemp As Boolean
         Dim bolResult As Boolean
         Dim dtOrderDetail As DataTable
@@ -47,7 +47,7 @@ Partial Public Class POSPrintJobOrder
             End If
         End If
 
-        Dim arrayProductID() As String
+        Dim emptyPrinterIDList() As String
         Dim printDate As Date
         Dim tryCount As Integer
         Dim strTableNoForMergeTable As String
@@ -96,8 +96,8 @@ Partial Public Class POSPrintJobOrder
         dtOrderDetail = New DataTable
         dtOrderForPrint = New DataTable
         ' Zero-length arrays, not Nothing, are passed as the product and promotion lists.
-        ReDim arrayProductID(-1)
-        ReDim arrayPOSPromotionID(-1)
+        ReDim emptyPrinterIDList(-1)
+        ReDim emptyExtraPrinterIDList(-1)
 
         Try
             bolResult = False
@@ -105,14 +105,14 @@ Partial Public Class POSPrintJobOrder
             Do While bolResult = False
                 Try
                     InsertAllTransactionDataIntoPrinterDetailTemp(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, strOrderID _
-                                                                  , arrayProductID _
+                                                                  , emptyPrinterIDList _
                                                                   , isFromTempTable _
                                                                   , 0, "" _
                                                                   , 0 _
                                                                   , False _
                                                                   , bolFindOrderInTemp _
                                                                   , orderFromComID _
-                                                                  , arrayPOSPromotionID _
+                                                                  , emptyExtraPrinterIDList _
                                                                   , 1)
 
                     dtOrderForPrint = GetOrderForPrint(clsVariable.POSDBUtil, clsVariable.POSConn, transID, comID, strOrderID _

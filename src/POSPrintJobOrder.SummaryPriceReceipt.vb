@@ -26,7 +26,7 @@ Partial Public Class POSPrintJobOrder
         Dim totalAmount, serviceCharge, serviceChargeVAT, excludeVATAmount, discountAmount As Decimal
         Dim dtGetOrderForPrint, dtTransactionDetail, dtGetOrder, dtGetCustomerPriceAndDiscount As DataTable
         Dim dtForMoveOrderFrom As DataTable
-        Dim rowIndex, colIndex, isIncludeComment, printOrderNoPaymentTime As Integer
+        Dim rowIndex, colIndex, isIncludeComment, printCopyCount As Integer
         Dim listOfSaveOrderID() As Integer
         Dim isDisplayPrice As Boolean
         Dim orderIDText As String
@@ -35,7 +35,7 @@ Partial Public Class POSPrintJobOrder
         Dim IsCombineProduct As Boolean
         Dim isValid As Boolean
         Dim isPrintSpaceBetweenOrder As Boolean
-        Dim isIncludeDetailComment As Boolean
+        Dim isPrintOrderNoAndDateFooter As Boolean
         Dim printerListAndProperty() As String
         Dim printerProperty As String
         Dim listOfPrintJobOrderSummaryProperty As List(Of JobOrderSummaryPrinterListProperty_Data)
@@ -104,9 +104,9 @@ Partial Public Class POSPrintJobOrder
         Select Case frontFunctionID
             Case 17
                 ' For example, NoCopyForVoidOrder = 2 gives 3 prints per printer.
-                printOrderNoPaymentTime = 1 + jobOrderSummaryPrintProperty.NoCopyForVoidOrder
+                printCopyCount = 1 + jobOrderSummaryPrintProperty.NoCopyForVoidOrder
             Case Else
-                printOrderNoPaymentTime = 1
+                printCopyCount = 1
         End Select
 
         For Each oneOrderSummaryPrinterListProperty In listOfPrintJobOrderSummaryProperty
@@ -505,7 +505,7 @@ Partial Public Class POSPrintJobOrder
                         ' and reason are printed, and that footer is skipped.
                         Select Case programPropertyValue
                             Case PRINTSUMMARYPRICE_DISPLAYASPRINTTOKITCHEN
-                                isIncludeDetailComment = True
+                                isPrintOrderNoAndDateFooter = True
                             Case Else
                                 printText = POSLanguageFunction.GetLanguageText(25, 13, "Cancel Time:") & " " & pRoMiSeUtil.pRoMiSeUtil.FormatDateTimeForDisplay(printDateTime, clsUtilData.StringFormat_PrintReceiptDateTime, clsUtilData.CurrentCultureString)
                                 arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(printText, "", 0, False))
@@ -523,13 +523,13 @@ Partial Public Class POSPrintJobOrder
                                     arrayPOSOrderToPrint.Add(PrintJobOrder_Data.NewPrintOrderData(printText, "", 0, False))
                                 End If
 
-                                isIncludeDetailComment = False
+                                isPrintOrderNoAndDateFooter = False
                         End Select
                     Case Else
-                        isIncludeDetailComment = True
+                        isPrintOrderNoAndDateFooter = True
                 End Select
 
-                If isIncludeDetailComment = True Then
+                If isPrintOrderNoAndDateFooter = True Then
                     'print no paymentOrder and date time at footer of the job order
                     If noSubmitOrder <> -1 Then
                         printText = POSLanguageFunction.GetLanguageText(25, 15, "Order No.") & " " & CStr(noSubmitOrder)
@@ -736,10 +736,10 @@ Partial Public Class POSPrintJobOrder
                                                                  "", clsVariable.LogFileExtName)
                         End If
 
-                        ' Repeats the output printOrderNoPaymentTime times for each printer. In
+                        ' Repeats the output printCopyCount times for each printer. In
                         ' database mode every repeat saves a separate queued job instead of
                         ' printing.
-                        For colIndex = 0 To printOrderNoPaymentTime - 1
+                        For colIndex = 0 To printCopyCount - 1
                             If clsUtilData.POSJobOrderToDBFeature <> JobOrderToDBFeature_Data.NoneFeature Then
                                 'save data to print job order table in the server
                                 SavePrintJobOrderIntoDB(transID, transComID, listOfSaveOrderID, orderFromComID, 1, 0, _
